@@ -1,0 +1,9 @@
+Option Strict Off
+Option Explicit On
+
+''' <summary>
+''' Base of the signal lists.
+''' </summary>
+Public MustInherit Class CSignalsBase
+
+End Class

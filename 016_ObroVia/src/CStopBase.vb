@@ -1,0 +1,9 @@
+Option Strict Off
+Option Explicit On
+
+''' <summary>
+''' Base of the stops.
+''' </summary>
+Public MustInherit Class CStopBase
+
+End Class
