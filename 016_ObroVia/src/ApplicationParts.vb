@@ -64,6 +64,7 @@ End Enum
     enuRequestData
     enuInitializeRealTime
 #End Region
+    SetMode = enuModeChange
 End Enum
 
 <Guid("707E698D-A01C-4D4D-A660-27D09928350E")> Public Enum enuCalculationType
@@ -98,6 +99,16 @@ End Enum
     enuDPCalculationTypePointAndFigure
     enuDPCalculationSWLevels
     enuDPCalculationEquityCurve
+    Indi_Volatility = enuDPCalculationTypeVolatility
+    Indi_TrendLines = enuDPCalculationTypeTrendLines
+    Indi_ZigZags = enuDPCalculationTypePivotPoints
+    Indi_Median = enuDPCalculationTypeMedian
+    Indi_COT = enuDPCalculationTypeCOTNetLongData
+    Indi_PointAndFigure = enuDPCalculationTypePointAndFigure
+    Indi_SwingLevels = enuDPCalculationSWLevels
+    Indi_EquityCurve = enuDPCalculationEquityCurve
+    Indi_ADX = 10
+    Indi_ATR = 11
 End Enum
 
 <Guid("15B94E9F-6FAF-462f-A75C-58D65CFFF65B")> Public Enum enuDeleteData
@@ -208,6 +219,12 @@ End Enum
     ''' BlackWhite leaves this at 6.
     ''' </summary>
     enuChartColorLast = 6
+    Custom = enuChartColorSchemeCustom
+    Normal = enuChartColorSchemeNormal
+    Grey = enuChartColorSchemeGrey
+    Reversed = enuChartColorSchemeReversed
+    ClassicOT = enuChartColorSchemeClasssicOT
+    BlackWhite = enuChartColorSchemeBlackWhite
 End Enum
 
 <Guid("9D179DAD-2110-4508-909C-22ED1E3F596D")> Public Enum enuChartField
@@ -278,6 +295,7 @@ End Enum
     enuDPConfirmationSector
     enuDPConfirmationGroup
     enuDPConfirmationSubGroup
+    notNone = enuDPConfirmationTimeFrame
 End Enum
 
 <Guid("DF779C99-0241-4456-B9FD-CBB6F5AFFD35")> Public Enum enuDataChangedType
@@ -286,6 +304,7 @@ End Enum
     enuRTData_ReduceBarsPC
     enuRTData_StatusChanged
     enuRTData_StatusChangedPC
+    LATEST_BARS_AVAILABLE = enuRTData_DPChanged
 End Enum
 
 <Guid("9A080F0C-6B22-439C-A42F-58D774D6522D")> Public Enum enuDrawCommand

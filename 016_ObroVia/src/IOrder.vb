@@ -27,6 +27,22 @@ Imports System.Runtime.InteropServices
         enuOrderReplaceRejected = 11
         enuOrderExecuting = 12
 
+        unknown = 0
+        Received = enuOrderAcknowleged
+        OrderLive = enuOrderLive
+        Executed = enuOrderExecuted
+        OrderFilled = enuOrderExecuted
+        Canceled = enuOrderCanceled
+        Rejected = enuOrderRejected
+        OrderSubmitted = enuOrderEnter
+        ePendingNew = enuOrderEnter
+        PartiallyExecuted = enuOrderExecuting
+        [Error] = 13
+        OrderError = [Error]
+        Expired = 14
+        AutoExpired = 15
+        BracketOrderNotExecuted = 16
+        Cancelable = 17
     End Enum
 
     '******************************************************************************
@@ -75,6 +91,62 @@ Imports System.Runtime.InteropServices
         enuTTOOrder = 31
         enuLimitStop = 32        ' Limit + Stop order.
         enuBarOpen = 33
+        Unknown = enuNoOrder
+        Limit = enuLimit
+        LimitOnClose = enuLimitClose
+        LimitOnOpen = enuLimitOpen
+        AtMarket = enuMarket
+        eMarket = enuMarket
+        AtMOC = enuMarketClose
+        MarketOnClose = enuMarketClose
+        MOC = enuMarketClose
+        AtMOO = enuMarketOpen
+        MarketOnOpen = enuMarketOpen
+        StopLimit = enuStopLimit
+        AtStop = enuStopMarket
+        [Stop] = enuStopMarket
+        SimpleStop = enuStopMarket
+        [Error] = 34
+        PercentAwayStop = 35
+        Complex_ATR = 36
+        Complex_ATR_Stop = 37
+        Original_Sys_Exit = 38
+        ArbCloseReenter1 = 39
+        ArbCloseReenter2 = 40
+        ArbOpenReenter1 = 41
+        ArbOpenReenter2 = 42
+        BOCancelSource = 43
+        BOCancelTarget = 44
+        BOCancelTargetDualComplete = 45
+        BOSource = 46
+        BOStopLoss = 47
+        BOStopLossTgt = 48
+        LimitSpreadCross = 49
+        OTONotOptionGroupDel = 50
+        OTONotOptionGroupSh = 51
+        OptionExecute = 52
+        OptionExercise = 53
+        OptionNakedExecute = 54
+        OptionNakedExercise = 55
+        SpreadCreateTrailing = 56
+        SpreadMarket = 57
+        SpreadMarketToLimit = 58
+        SpreadMidPoint = 59
+        StopLoss = 60
+        StopLossTarget = 61
+        STCCreateStop = 62
+        STCCreateStopLossAndTarget = 63
+        STCCreateStopLossTarget = 64
+        STCDeleteStopLossAndTarget = 65
+        STCDeleteStopLossTarget = 66
+        STCModifyStop = 67
+        STCOCAStopLossTarget = 68
+        STCTrailing = 69
+        TrailingStopCloseExecutions = 70
+        TrailingStopCloseSharesRemaining = 71
+        TrailingStopOpenExecutions = 72
+        TrailingStopOpenSharesRemaining = 73
+        VenueRouting = 74
     End Enum
 
     ''' <summary>
@@ -88,11 +160,21 @@ Imports System.Runtime.InteropServices
         enuGTC = 4
         enuIOC = 5
         enuOPG = 6
+        unknown = enuNone
+        Day = enuDay
+        eDay = enuDay
+        GoodTilCancel = enuGTC
+        ImmedOrCancel = enuIOC
+        WaitTillMarketOpen = enuOPG
+        FillOrKill = 7
+        GoodTilDate = 8
     End Enum
 
     <Guid("63080006-AE24-4DC9-8FA5-76EAD266124F")> Enum enuVolumeType
         enuAON = 1
         enuNORMAL = 2
+        Shares = 3
+        Percent = 4
     End Enum
 
     <Guid("AD6B80B2-A8FE-48DD-85E7-4F8C8897AC94")> Enum enuOrderAction
@@ -101,6 +183,18 @@ Imports System.Runtime.InteropServices
         enuSell = 2
         enuSellShort = 3
         enuCover = 4
+        Buy = enuBuy
+        Sell = enuSell
+        Sell_Short = enuSellShort
+        ShortSale = enuSellShort
+        Buy_To_Cover = enuCover
+        eBuyToOpen = enuBuy
+        eSell = enuSell
+        eSellShort = enuSellShort
+        eBuyToClose = enuCover
+        eUndefined = enuNoAction
+        Cancel = 5
+        CancelReplace = 6
     End Enum
 
     ''' <summary>
@@ -132,6 +226,7 @@ Imports System.Runtime.InteropServices
         enuOffsetUnitPercent
         enuOffsetUnitPoints
         enuOffsetVirtualLevel
+        Chasing = 5
     End Enum
 
     ''' <summary>

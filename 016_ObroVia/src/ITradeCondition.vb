@@ -75,6 +75,9 @@ Public Interface ITradeCondition
         enuVirtual = &H1
         enuOrder = &H2
         enuBoth = &H3
+        Virtual = enuVirtual
+        [Stop] = &H4
+        Satisfy = &H8
     End Enum
 
 
@@ -89,6 +92,8 @@ Public Interface ITradeCondition
         enuIndicator = &H1
         enuSystem = &H2
         enuVBA = &H3
+        [Stop] = enuStop
+        VBA = enuVBA
     End Enum
 
 #End Region

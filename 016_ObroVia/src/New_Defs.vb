@@ -12,6 +12,7 @@ Option Explicit On
     AUTOBUILD = 2
     PRERELEASE = 3
     OFFICIALRELEASE = 4
+    RELEASE_TYPE_RELEASE = OFFICIALRELEASE
 End Enum
 
 <System.Runtime.InteropServices.Guid("A2306169-4BD5-4B17-8A16-FF1FE0906E35")> Public Enum enuReportTypes
@@ -36,6 +37,9 @@ End Enum
     enuTradeReport = 18
     enuTradesStatsReport = 19
     enuConsensusReport = 20
+    PerformanceDetail = enuSymbolPerformanceDetail
+    PerformanceSummary = enuSymbolPerformanceSummary
+    Equity = enuPortfolioEquity
 End Enum
 
 <System.Runtime.InteropServices.Guid("1B0752EA-EF85-4C5C-B62D-409A691873D2")> Public Enum enuScanList
@@ -82,6 +86,18 @@ End Enum
     enuSignalsPendingLong = &H1000S
     enuSignalsPendingShort = &H2000S
     enuSignalsPendingExit = &H800S
+    None = enuSignalsNone
+    NeutalSignal = enuSignalsNone
+    Buy = enuSignalsLong
+    BuySignal = enuSignalsLong
+    SecondBuySignal = enuSignalsLong
+    TPEntryLong = enuSignalsLong
+    [Short] = enuSignalsShort
+    SellSignal = enuSignalsShort
+    SecondSellSignal = enuSignalsShort
+    TPEntryShort = enuSignalsShort
+    TPOrderBarExit = enuSignalsExit
+    LoseMoreFromHere = &H8
 End Enum
 
 <System.Runtime.InteropServices.Guid("4FAD13F9-5891-4158-BB63-6FBB0FA78332")> Public Enum enuSimulationPeriod
@@ -201,6 +217,46 @@ End Enum
     enuSymbolTypeOption = 10
     enuSymbolTypeForex = 11
     enuSymbolTypeForexBase = 12
+    unknown = enuSymbolTypeInvalid
+    stNONE = enuSymbolTypeInvalid
+    Stocks = enuSymbolTypeStock
+    Equity = enuSymbolTypeStock
+    eStock = enuSymbolTypeStock
+    enuStock = enuSymbolTypeStock
+    AT_INDEX = enuSymbolTypeIndex
+    Spread = enuSymbolTypeStockSpread
+    FuturesContinuous = enuSymbolTypeCommodity
+    eCommodityFutures = enuSymbolTypeCommodity
+    Contract = enuSymbolTypeFuture
+    eIndexFutures = enuSymbolTypeFuture
+    eMiniFutures = enuSymbolTypeFuture
+    MUTUAL_FUND = enuSymbolTypeFund
+    Complex = enuSymbolTypeComposite
+    Options = enuSymbolTypeOption
+    eOption = enuSymbolTypeOption
+    Forex = enuSymbolTypeForex
+    eForex = enuSymbolTypeForex
+    stForex = enuSymbolTypeForex
+    eForwardForex = enuSymbolTypeForex
+    Custom = 13
+    Coin = 14
+    BalanceOfPayments = 15
+    BondRating = 16
+    ConsumerPriceIndex = 17
+    CorpOrMuniBond = 18
+    GovernmentBond = 19
+    GovernmentNote = 20
+    IndustrialProd = 21
+    Intrest = 22
+    LeadingIndicator = 23
+    MoneySupply = 24
+    NonFarmPayroll = 25
+    QuarterlyGDP = 26
+    RateOfChange = 27
+    TBill = 28
+    TradeWeightedDollar = 29
+    USUnemploymentRate = 30
+    WeeklyUnemploymentClaim = 31
 End Enum
 
 <System.Runtime.InteropServices.Guid("F0271879-FD2E-48C3-8726-B22F8AFFC67F")> Public Enum enuSystemClass
@@ -240,6 +296,7 @@ End Enum
     enuTermShort = 0
     enuTermMedium = 1
     enuTermLong = 2
+    [Long] = enuTermLong
 End Enum
 
 <System.Runtime.InteropServices.Guid("D4BD151A-ACBF-45A9-99F8-CCFCD91A88F8")> Public Enum enuTestPeriodType
@@ -310,6 +367,7 @@ End Enum
     enuShorts = &H1S
     enuLongs = &H2S
     enuBoth = &H3S
+    futures_trades = enuBoth
 End Enum
 
 ''' <summary>
@@ -331,6 +389,7 @@ End Enum
 <System.Runtime.InteropServices.Guid("A48E763D-67AF-41E3-B522-E43143839E2D")> Public Enum enuUnitType
     enuUnitPrice = 1
     enuUnitReturn = 2
+    eUnit_Percent = enuUnitReturn
 End Enum
 
 <System.Runtime.InteropServices.Guid("C39E0E03-3849-47D2-905B-A065FCB5B199")> Public Enum enuVBACompileProject
@@ -349,6 +408,12 @@ End Enum
     enuCompileStrategies = 12
     enuCompileColorCharts = 13
     enuCompileTradePlans = 14
+    AllProjects = enuCompileAll
+    SpecificProject = enuCompileUserDefined
+    Strategies = enuCompileStrategies
+    enuCPStrategyScript = enuCompileStrategies
+    enuOmniPilot = enuCompileOuterloop
+    enuCurrentScript = 15
 End Enum
 
 <System.Runtime.InteropServices.Guid("9847B6E2-9C6C-447A-8F10-7E8B2A7516CB")> Public Enum enuVotingStrategy
@@ -389,6 +454,7 @@ End Enum
     enuEnd = 3
     enuExitProcess = 4
     enuWMCLOSE = 5
+    enuShutdownByUser = enuExitOT
 End Enum
 
 <System.Runtime.InteropServices.Guid("0F8EE861-86DF-4A9F-8DFC-05198552149E")> Public Enum enumVBAScriptType
@@ -412,6 +478,23 @@ End Enum
     enuMeasurement = 12
     enuEndEnum = 12
     enuAny = 13
+    INDICATOR = enuIndicator
+    Indicators = enuIndicator
+    enuSecurity = enuIndicator
+    SYSTEM = enuSystem
+    Systems = enuSystem
+    enuTrade = enuSystem
+    [STOP] = enuStop
+    enuOrder = enuStop
+    Functions = enuFloatFunc
+    OmniPilot = enuOmniPilot
+    TradePlans = enuTradePlans
+    MEASUREMENT = enuMeasurement
+    enuList = 14
+    enuAlert = 15
+    enuIditionStrategy = 16
+    enuSTStrategy = 17
+    enuDynamic = 18
 End Enum
 
 ''' <summary>

@@ -12,4 +12,5 @@ Public Enum enuFieldType
 	enuFieldTypeSingle = 4
 	enuFieldTypeDouble = 5
 	enuFieldTypeBinary = 6
+	OTTrueFalse = enuFieldTypeBoolean
 End Enum

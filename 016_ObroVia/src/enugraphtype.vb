@@ -25,4 +25,8 @@ Public Enum enuGraphType
 	enuGraphTypeEquityCurve = 16
 	enuGraphTypeFulcrum = 17
 	enuGraphTypeStrategyFinderCurve = 18
+	eTrendLine = enuGraphTypeLine
+	eBollingerBands = 19
+	eEnvelope = 20
+	ePraboleBands = 21
 End Enum

@@ -13,4 +13,7 @@ Public Enum enuLineStyle
 	enuLineStyleDashDot = 3
 	enuLineStyleDashDotDot = 4
 	enuLineStyleLast = 4
+	enSolid = enuLineStyleSolid
+	Dashed = enuLineStyleDash
+	enDot = enuLineStyleDot
 End Enum

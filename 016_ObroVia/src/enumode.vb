@@ -17,4 +17,14 @@ Public Enum enuMode
 	REMOTE_MODE = 9
 	SIMULATION_MODE = 10
 	HOT_STRATEGY_FINDER_MODE = 11
+	eAuto = AUTO_MODE
+	eSim = SIMULATION_MODE
+	SimTrade = SIMULATION_MODE
+	enuModeTestProfile = SIMULATION_MODE
+	SimLog = LAB_MODE
+	enuModeGameSim = GAME_MODE
+	CodeGee = 12
+	DATA = 13
+	SimNews = 14
+	enuModeProfilerManager = 15
 End Enum

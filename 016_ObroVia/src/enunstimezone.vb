@@ -85,4 +85,5 @@ Public Enum enuNSTimeZone
 	enuTZNewZealand = 73
 	enuTZTonga = 74
 	enuTZLast = 74
+	NSTIMEZONE_EXCHANGE = 75
 End Enum

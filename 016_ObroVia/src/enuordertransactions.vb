@@ -11,4 +11,8 @@ Public Enum enuOrderTransactions
 	enuOrderTransactionsCover = 4
 	enuOrderTransactionsNone = 5
 	enuOrderTransactionsInLong = 6
+	enuBuy = enuOrderTransactionsBuy
+	enuSell = enuOrderTransactionsSell
+	enuNoPosition = enuOrderTransactionsNone
+	enuNoAction = 7
 End Enum

@@ -12,4 +12,6 @@ Public Enum enuParamType
 	enuParamTypeEnum = 4
 	enuParamTypePeriod = 5
 	enuParamTypePlot = 6
+	liString = enuParamTypeString
+	liEnum = enuParamTypeEnum
 End Enum

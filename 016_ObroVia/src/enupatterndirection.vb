@@ -13,4 +13,7 @@ Public Enum enuPatternDirection
 	enuShortDistant = -6
 	enuNone = -7
 	enuBoth = -8
+	enuNAIrrelevant = enuNone
+	enuBuyTestAll = -9
+	enuSellTestAll = -10
 End Enum

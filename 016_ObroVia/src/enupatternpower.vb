@@ -12,4 +12,6 @@ Public Enum enuPatternPower
 	enuPatternPower3 = 3
 	enuPatternPower4 = 4
 	enuPatternPower5 = 5
+	enuPatternWeak = enuPatternPower1
+	enuVeryStrongPattern = enuPatternPower5
 End Enum

@@ -53,4 +53,9 @@ Public Enum enuPCDChartZone
 	enuChartZoneFibMT = 50
 	enuChartZoneFibLT = 51
 	enuChartZoneChevron = 52
+	ValueNotSet = 0
+	None = enuChartZoneNone
+	PriceChart = enuChartZonePricePlot
+	Custom1 = enuChartZonePlot1
+	Custom16 = enuChartZonePlot16
 End Enum

@@ -40,4 +40,5 @@ Public Enum enuPCDPalette
 	enuPalSysConfirmEntry = 28
 	enuPalSysConfirmExit = 29
 	enuPalSysBlue = 30
+	MONOCHROME = enuPalScale
 End Enum

@@ -15,4 +15,20 @@ Public Enum enuPeriodicity
 	enuPeriodQuarterly
 	enuPeriodYearly
 	enuPeriodAll = 255
+	Unknown = enuPeriodInvalid
+	Tick = enuPeriodTicks
+	Intraday = enuPeriodMinutes
+	EveryMinute = enuPeriodMinutes
+	Daily = enuPeriodDaily
+	Daily_1 = enuPeriodDaily
+	EndOfDay = enuPeriodDaily
+	avDaily = enuPeriodDaily
+	pdDay = enuPeriodDaily
+	Weekly = enuPeriodWeekly
+	EndOfWeek = enuPeriodWeekly
+	Monthly = enuPeriodMonthly
+	Quarterly = enuPeriodQuarterly
+	EveryFiveMinutes = 7
+	EveryHour = 8
+	No_Periodic_Processing = 9
 End Enum

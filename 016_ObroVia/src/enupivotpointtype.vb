@@ -8,4 +8,6 @@ Public Enum enuPivotPointType
 	enuPeak = 0
 	enuValley = 1
 	enuAny = 2
+	PreviousPivotHigh = enuPeak
+	PreviousPivotLow = enuValley
 End Enum

@@ -14,4 +14,9 @@ Public Enum enuPlotType
 	enuPlotTypeTradePlans = 6
 	enuPlotTypeMeasurement = 7
 	enuNumPlotTypes = 8
+	System = enuPlotTypeSystem
+	[Stop] = enuPlotTypeStops
+	Pattern = enuPlotTypePatterns
+	TradePlan = enuPlotTypeTradePlans
+	TradePlans = enuPlotTypeTradePlans
 End Enum

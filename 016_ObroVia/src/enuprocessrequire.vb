@@ -19,4 +19,5 @@ Public Enum enuProcessRequire
 	EmptyCallstack = 64
 	NoUserInteraction = 128
 	AlwaysRunThroughTheQueue = 256
+	ScanNLL = 512
 End Enum

@@ -9,4 +9,11 @@ Public Enum enuProfileMode
 	enuEOD = 0
 	enuRT = 1
 	enuTest = 2
+	kProfileModeEOD = enuEOD
+	kProfileModeRT = enuRT
+	eRealtime = enuRT
+	kProfileModeTEST = enuTest
+	enuModeTestProfile = enuTest
+	AllRecs = 3
+	CurrentProfile = 4
 End Enum

@@ -9,4 +9,7 @@ Public Enum enuProfileType
 	enuStocks = 0
 	enuFutures = 1
 	enuFunds = 2
+	kProfileTypeSTOCKS = enuStocks
+	kProfileTypeFUTURES = enuFutures
+	kProfileTypeFUNDS = enuFunds
 End Enum

@@ -8,4 +8,5 @@ Public Enum enuRTStartup
 	enuAlways = 0
 	enuRTProfile = 1
 	enuManual = 2
+	eLive = enuManual
 End Enum
