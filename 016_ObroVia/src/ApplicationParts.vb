@@ -108,7 +108,7 @@ End Enum
     Indi_SwingLevels = enuDPCalculationSWLevels
     Indi_EquityCurve = enuDPCalculationEquityCurve
     Indi_ADX = 10
-    Indi_ATR = 11
+    Indi_ATR = enuDPCalculationTypeVolatility
 End Enum
 
 <Guid("15B94E9F-6FAF-462f-A75C-58D65CFFF65B")> Public Enum enuDeleteData
