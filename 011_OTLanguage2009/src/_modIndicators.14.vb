@@ -220,7 +220,7 @@ Partial Public Module _modIndicators
         End Try
     End Function
 
-    Private Function PluginData(ByVal sIndicatorName As String, ByVal bLong As Boolean, ByVal afParam() As Single) As Single()
+    Private Function PluginData(ByVal sIndicatorName As String, ByVal bLong As Boolean, ByVal ParamArray afParam() As Single) As Single()
         Dim sProgID As String
 
         If CLanguageLib.mcolIndicators.Contains(sIndicatorName) Then
@@ -235,7 +235,7 @@ Partial Public Module _modIndicators
 
     End Function
 
-    Private Function IndicatorData(ByVal sProgID As String, ByVal bLong As Boolean, ByVal afParam() As Single) As Single()
+    Private Function IndicatorData(ByVal sProgID As String, ByVal bLong As Boolean, ByVal ParamArray afParam() As Single) As Single()
         Dim anLData() As Single
         Dim anSData() As Single
         Dim bHasExitPeriods As Boolean

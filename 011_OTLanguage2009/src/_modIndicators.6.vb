@@ -5,12 +5,6 @@ Partial Public Module _modIndicators
 
 #Region "Retained OTLanguage2007 _modIndicators Code/Declarations:"
 
-    ''' <summary>
-    ''' Every indicator in this module goes through this one shared instance, so it must be set
-    ''' before any of these functions is called. If it is Nothing, each call throws before any
-    ''' result array exists.
-    ''' </summary>
-    Private moIndicators As ObroVia.CIndicatorLibBase
 
 #End Region
 
