@@ -11,4 +11,14 @@ Public Module modMain
     ''' </summary>
     Public gbAutoTesting As Boolean
 
+    ''' <summary>
+    ''' The program's busy cursor and drag state; the start sets it.
+    ''' </summary>
+    Public goMouse As INSMouse
+
+    ''' <summary>
+    ''' How long internet requests may take (CGlobals.InternetTimeOut reads and writes it).
+    ''' </summary>
+    Public gnInternetTimeOut As Integer
+
 End Module

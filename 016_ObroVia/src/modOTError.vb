@@ -89,6 +89,18 @@ Public Module modOTError
     End Sub
 
     ''' <summary>
+    ''' Ends the handling of an exception the caller has logged: with bGenerateRunTimeErrors it is
+    ''' thrown on to the caller, else the user is told (titled sTitle) when bDisplay is True, unless
+    ''' the program is being tested automatically.
+    ''' </summary>
+    Public Sub CheckException(ByVal ex As Exception, ByVal bDisplay As Boolean, ByVal bGenerateRunTimeErrors As Boolean, ByVal sTitle As String)
+        If bGenerateRunTimeErrors Then Throw ex
+        If bDisplay AndAlso Not gbAutoTesting Then
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation, sTitle)
+        End If
+    End Sub
+
+    ''' <summary>
     ''' Writes a message to the log; with arguments, sMessage is a String.Format pattern.
     ''' </summary>
     Public Sub Log(ByVal sMessage As String, ByVal ParamArray aoArgs() As Object)
