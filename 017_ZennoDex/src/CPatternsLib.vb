@@ -8,9 +8,7 @@ Imports ObroVia.modOTError
 ''' These GUIDs identify the class and its interface to registered COM clients, so changing them
 ''' breaks existing callers.
 ''' </summary>
-<ClassInterface(ClassInterfaceType.None), _
-  Guid("D3B1DF31-C9A2-465D-A765-7C1042815F4E"), _
-  ComClass("D3B1DF31-C9A2-465D-A765-7C1042815F4E", _
+<ComClass("D3B1DF31-C9A2-465D-A765-7C1042815F4E", _
               "07214407-652F-4C62-851E-EA5838E8436F")> _
 Public Class CPatternsLib
   Public Sub InitError(ByVal sPath As String, _

@@ -7,6 +7,9 @@ Imports ObroVia
 
 Public Class CMouseEventArgs
     Inherits MouseEventArgs
+    Public Sub New(ByVal nButton As MouseButtons, ByVal nClicks As Integer, ByVal nX As Integer, ByVal nY As Integer, ByVal nDelta As Integer)
+        MyBase.New(nButton, nClicks, nX, nY, nDelta)
+    End Sub
     Private mbHandled As Boolean
     Public Shadows Property Handled() As Boolean
         Get
