@@ -10,11 +10,10 @@ Namespace Global.System.Runtime.InteropServices
         ''' The framework's answer where it has one, else IntPtr.Zero (no native exception information).
         ''' </summary>
         Public Shared Function GetExceptionPointers() As IntPtr
-            Try
-                Return CType(GetType(Object).Assembly.GetType("System.Runtime.InteropServices.Marshal").GetMethod("GetExceptionPointers").Invoke(Nothing, Nothing), IntPtr)
-            Catch ex As Exception
-                Return IntPtr.Zero
-            End Try
+            ' No Try/Catch: a Visual Basic Catch clears Err, and the caller's handler logs Err.Number
+            ' and Err.Description next. Mono's method throws, so under Mono there is no answer.
+            If Type.GetType("Mono.Runtime") IsNot Nothing Then Return IntPtr.Zero
+            Return CType(GetType(Object).Assembly.GetType("System.Runtime.InteropServices.Marshal").GetMethod("GetExceptionPointers").Invoke(Nothing, Nothing), IntPtr)
         End Function
 
     End Class
