@@ -56,10 +56,10 @@ Imports ObroVia
         Dim nCurrent As enuSignals
         ' Only the low two bits are compared. LastSignal is read before the new slot is written,
         ' so it is the previous stored signal.
-        Dim nAdd As enuSignals = CType(nSignal And 3, enuSignals)
+        Dim nAdd As enuSignals = CType(nSignal And 7, enuSignals)
         nCurrent = CType(LastSignal And 3, enuSignals)
         ' The full value is stored only when the low bits flip between 1 and 2, or for
-        ' LoseMoreFromHere. Otherwise only the low two bits are stored.
+        ' LoseMoreFromHere. Otherwise only the low three bits (long, short, exit) are stored.
         If (nCurrent = 2 And nAdd = 1) Or (nCurrent = 1 And nAdd = 2) Or nSignal = enuSignals.LoseMoreFromHere Then
             ' Add entry signals to walk forward in signal list.  Close is always next if long/short reverse
             manSignals(mnNumSignals) = nSignal

@@ -1,6 +1,7 @@
 Option Strict Off
 Option Explicit On
 
+Imports System.Globalization
 Imports System.IO
 Imports System.Text.RegularExpressions
 Imports Mono.Data.Sqlite
@@ -16,6 +17,9 @@ Imports Mono.Data.Sqlite
 Public Module JetSQL
 
     Private ReadOnly moParameters As New Regex("^\s*PARAMETERS\s+([^;]*);", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
+    ' Jet's #date# literals, and US dates written as text ('03/05/2009 14:07:09'), which Jet turns
+    ' into dates: SQLite gets them as 'yyyy-MM-dd HH:mm:ss'.
+    Private ReadOnly moDates As New Regex("#(\d{1,2}/\d{1,2}/\d{4}(?: \d{1,2}:\d{2}(?::\d{2})?)?)#|'(\d{2}/\d{2}/\d{4} \d{2}:\d{2}:\d{2})'")
 
     ''' <summary>
     ''' Opens the file; a missing file is created only when bCreate is True (else FileNotFoundException).
@@ -30,11 +34,13 @@ Public Module JetSQL
     End Function
 
     ''' <summary>
-    ''' Jet's "PARAMETERS [p] Type, ...;" clause is dropped and each [p] in the statement becomes @p.
+    ''' Jet's "PARAMETERS [p] Type, ...;" clause is dropped and each [p] in the statement becomes @p;
+    ''' dates become SQLite's text dates.
     ''' asParams gets the declared names in order.
     ''' </summary>
     Public Function Translate(ByVal sSQL As String, Optional ByRef asParams As List(Of String) = Nothing) As String
         asParams = New List(Of String)
+        sSQL = moDates.Replace(sSQL, Function(oDate As Match) "'" & Date.Parse(oDate.Groups(1).Value & oDate.Groups(2).Value, CultureInfo.GetCultureInfo("en-US")).ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture) & "'")
         Dim oMatch As Match = moParameters.Match(sSQL)
         If Not oMatch.Success Then Return sSQL
         sSQL = sSQL.Substring(oMatch.Length)

@@ -163,6 +163,10 @@ Public Class TableDefs
     ''' </summary>
     Default Public ReadOnly Property Item(ByVal sName As String) As TableDef
         Get
+            Dim colValues As New Dictionary(Of String, Object) From {{"name", sName}}
+            Using oCmd As SqliteCommand = JetSQL.CreateCommand(moDB.moConn, "SELECT COUNT(*) FROM sqlite_master WHERE type = 'table' AND name = @name COLLATE NOCASE", colValues)
+                If CLng(oCmd.ExecuteScalar()) = 0 Then Throw New ArgumentException("Item not found in this collection: " & sName)
+            End Using
             Return New TableDef(sName, moDB.OpenRecordset("SELECT * FROM [" & sName & "] LIMIT 0").Fields)
         End Get
     End Property

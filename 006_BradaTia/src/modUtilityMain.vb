@@ -1,0 +1,23 @@
+Option Strict Off
+Option Explicit On
+
+''' <summary>
+''' The program's shared objects. The start sets them; CGlobals forwards its goBrokerManager,
+''' goAlertManager and goMainWindow to the ones here.
+''' </summary>
+Public Module modUtilityMain
+
+    ''' <summary>
+    ''' The one CGlobals every part reads.
+    ''' </summary>
+    Public goGlobals As New CGlobals
+    ''' <summary>
+    ''' The open profile, or Nothing before one is opened.
+    ''' </summary>
+    Public goProfile As CProfile
+    Public goTradePeriodMgr As ITradePeriodMgr
+    Public goBrokerManager As ObroVia.IBrokerManager
+    Public goAlertManager As ObroVia.IAlertManager
+    Public goMainWindow As ObroVia.IWindowInfo
+
+End Module
