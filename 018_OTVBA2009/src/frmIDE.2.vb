@@ -74,7 +74,7 @@ Public Event Delete As DeleteEventHandler
         End Get
     End Property
 
-    Private Sub cmdOK_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub cmdOK_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdOK.Click
         Dim oMsg As String = String.Empty
 
         Try
@@ -89,7 +89,7 @@ Public Event Delete As DeleteEventHandler
         End Try
     End Sub
 
-    Private Sub frmIDE_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+    Private Sub frmIDE_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
         Dim oMsg As String = String.Empty
 
         Try
@@ -176,7 +176,7 @@ Public Event Delete As DeleteEventHandler
 
     End Sub
 
-    Private Sub mnuFile_Popup(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub mnuFile_Popup(ByVal sender As Object, ByVal e As EventArgs) Handles mnuFile.Popup
         Dim oMsg As String = String.Empty
         Dim bGotSelection As Boolean
 
@@ -192,7 +192,7 @@ Public Event Delete As DeleteEventHandler
         End Try
     End Sub
 
-    Private Sub mnuPopup_Popup(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub mnuPopup_Popup(ByVal sender As Object, ByVal e As EventArgs) Handles mnuPopup.Popup
         Dim oMsg As String = String.Empty
 
         Dim bGotSelection As Boolean
@@ -208,7 +208,7 @@ Public Event Delete As DeleteEventHandler
         End Try
     End Sub
 
-    Private Sub mnuFileClose_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub mnuFileClose_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuFileClose.Click
         Dim oMsg As String = String.Empty
 
         Try
@@ -222,7 +222,7 @@ Public Event Delete As DeleteEventHandler
         End Try
     End Sub
 
-    Private Sub mnuFileSave_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub mnuFileSave_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuFileSave.Click, mnuPopupSave.Click
         Dim oMsg As String = String.Empty
 
         Try
@@ -235,7 +235,7 @@ Public Event Delete As DeleteEventHandler
 
     End Sub
 
-    Private Sub cmdCompile_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub cmdCompile_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdCompile.Click
         Dim oMsg As String = String.Empty
 
         Try
@@ -247,7 +247,7 @@ Public Event Delete As DeleteEventHandler
         End Try
     End Sub
 
-    Private Sub mnuFileSaveAs_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub mnuFileSaveAs_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuFileSaveAs.Click, mnuPopupSaveAs.Click
         Dim oMsg As String = String.Empty
 
         Try
@@ -276,7 +276,7 @@ Public Event Delete As DeleteEventHandler
         End Try
     End Sub
 
-    Private Sub mnuFileNewIndicator_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub mnuFileNewIndicator_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuFileNewIndicator.Click, mnuPopupNewIndicator.Click
         Dim oMsg As String = String.Empty
 
         Try
@@ -292,7 +292,7 @@ Public Event Delete As DeleteEventHandler
     End Sub
 
 
-    Private Sub mnuFileNewSystem_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub mnuFileNewSystem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuFileNewSystem.Click, mnuPopupNewSystem.Click
         Dim oMsg As String = String.Empty
 
         Try
@@ -307,7 +307,7 @@ Public Event Delete As DeleteEventHandler
         End Try
     End Sub
 
-    Private Sub mnuFileNewStop_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub mnuFileNewStop_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuFileNewStop.Click, mnuPopupNewStop.Click
         Dim oMsg As String = String.Empty
 
         Try
@@ -322,7 +322,7 @@ Public Event Delete As DeleteEventHandler
         End Try
     End Sub
 
-    Private Sub mnuFileNewMeasurement_Click(sender As Object, e As EventArgs) Handles mnuPopupNewMeasurement.Click
+    Private Sub mnuFileNewMeasurement_Click(sender As Object, e As EventArgs) Handles mnuFileNewMeasurement.Click, mnuPopupNewMeasurement.Click
         'functions for measurement scripting are implemented in the premium version, only.
         'The free version lacks support for development of indicators which deviate from 'side by side' 
         'with the price. Therefore, the free version lacks support for measurement scripting.
@@ -336,7 +336,7 @@ Public Event Delete As DeleteEventHandler
         End Try
     End Sub
 
-    Private Sub mnuFileNewProject_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub mnuFileNewProject_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuFileNewProject.Click, mnuPopupNewProject.Click
         Dim oMsg As String = String.Empty
 
         Try
@@ -379,7 +379,7 @@ Public Event Delete As DeleteEventHandler
         End Try
     End Sub
 
-    Private Sub mnuFileDelete_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub mnuFileDelete_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuFileDelete.Click, mnuPopupDelete.Click
         Dim oMsg As String = String.Empty
         Dim FileName As String
         Dim dr As System.Windows.Forms.DialogResult
@@ -414,7 +414,7 @@ Public Event Delete As DeleteEventHandler
         End Try
     End Sub
 
-    Private Sub mnuFilePrint_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub mnuFilePrint_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuFilePrint.Click, mnuPopupPrint.Click
         Dim oMsg As String = String.Empty
         Dim fname As String
 
@@ -430,7 +430,7 @@ Public Event Delete As DeleteEventHandler
         End Try
     End Sub
 
-    Private Sub mnuEdit_Popup(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub mnuEdit_Popup(ByVal sender As Object, ByVal e As EventArgs) Handles mnuEdit.Popup
         Dim oMsg As String = String.Empty
         Dim bPaste As Boolean
         Dim bGotSelection As Boolean
@@ -468,7 +468,7 @@ Public Event Delete As DeleteEventHandler
         End Try
     End Sub
 
-    Private Sub mnuEditUndo_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub mnuEditUndo_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuEditUndo.Click
         Dim oMsg As String = String.Empty
         Try
             moTextEditorControl.Undo()
@@ -477,7 +477,7 @@ Public Event Delete As DeleteEventHandler
         End Try
     End Sub
 
-    Private Sub mnuEditRedo_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub mnuEditRedo_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuEditRedo.Click
         Dim oMsg As String = String.Empty
 
         Try

@@ -29,7 +29,7 @@ Partial Public Class frmIDE
 
 #Region "Event Handlers"
 
-    Private Sub mnuEditCut_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuEditCut_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuEditCut.Click
         ' The text is declared outside the Try so the exception filter can fill it and the Catch
         ' body can log it. The filter runs before the stack unwinds, which is why
         ' GetExceptionPointers is called there. If the filter returns False, this Catch does not
@@ -42,7 +42,7 @@ Partial Public Class frmIDE
         End Try
     End Sub
 
-    Private Sub mnuEditCopy_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuEditCopy_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuEditCopy.Click
         Dim sNativeExceptionInfo As String = String.Empty
         Try
             moTextEditorControl.CopyText()
@@ -51,7 +51,7 @@ Partial Public Class frmIDE
         End Try
     End Sub
 
-    Private Sub mnuEditPaste_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuEditPaste_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuEditPaste.Click
         Dim sNativeExceptionInfo As String = String.Empty
         Try
             moTextEditorControl.PasteText()
@@ -60,7 +60,7 @@ Partial Public Class frmIDE
         End Try
     End Sub
 
-    Private Sub mnuEditDelete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuEditDelete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuEditDelete.Click
         Dim sNativeExceptionInfo As String = String.Empty
         Try
             moTextEditorControl.Delete()
@@ -69,7 +69,7 @@ Partial Public Class frmIDE
         End Try
     End Sub
 
-    Private Sub mnuEditComment_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuEditComment_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuEditComment.Click
         Dim sNativeExceptionInfo As String = String.Empty
         Try
             moTextEditorControl.AddCommentBlock()
@@ -78,7 +78,7 @@ Partial Public Class frmIDE
         End Try
     End Sub
 
-    Private Sub mnuEditUncomment_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuEditUncomment_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuEditUncomment.Click
         Dim sNativeExceptionInfo As String = String.Empty
         Try
             moTextEditorControl.RemoveCommentBlock()
@@ -87,7 +87,7 @@ Partial Public Class frmIDE
         End Try
     End Sub
 
-    Private Sub mnuEditIncreaseIndent_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuEditIncreaseIndent_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuEditIncreaseIndent.Click
         Dim sNativeExceptionInfo As String = String.Empty
         Try
             moTextEditorControl.IncreaseLineIndent()
@@ -96,7 +96,7 @@ Partial Public Class frmIDE
         End Try
     End Sub
 
-    Private Sub mnuEditDecreaseIndent_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuEditDecreaseIndent_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuEditDecreaseIndent.Click
         Dim sNativeExceptionInfo As String = String.Empty
         Try
             moTextEditorControl.DecreaseLineIndent()
@@ -105,7 +105,7 @@ Partial Public Class frmIDE
         End Try
     End Sub
 
-    Private Sub mnuEditSelectAll_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuEditSelectAll_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuEditSelectAll.Click
         Dim sNativeExceptionInfo As String = String.Empty
         Try
             moTextEditorControl.SelectAll()
@@ -114,7 +114,7 @@ Partial Public Class frmIDE
         End Try
     End Sub
 
-    Private Sub mnuEditGoTo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuEditGoTo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuEditGoTo.Click
         Dim sNativeExceptionInfo As String = String.Empty
         Try
             Dim iNewLineNumber As Integer
@@ -155,7 +155,7 @@ Partial Public Class frmIDE
         End Try
     End Sub
 
-    Private Sub mnuBuildCompile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuBuildCompile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuBuildCompile.Click, mnuPopupCompile.Click
         Dim sNativeExceptionInfo As String = String.Empty
         Try
             Dim sParentDirectory As String
@@ -181,7 +181,7 @@ Partial Public Class frmIDE
         End Try
     End Sub
 
-    Private Sub mnuBuildCompileAll_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuBuildCompileAll_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuBuildCompileAll.Click
         Dim sNativeExceptionInfo As String = String.Empty
         Try
             ' Compile All saves and compiles through SaveAndCompile, not through the project
@@ -192,7 +192,7 @@ Partial Public Class frmIDE
         End Try
     End Sub
 
-    Private Sub mnuHelpContents_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuHelpContents_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuHelpContents.Click
         Dim sNativeExceptionInfo As String = String.Empty
         Try
             ' Contents, Index and Search all open the same help file under the application's
@@ -203,7 +203,7 @@ Partial Public Class frmIDE
         End Try
     End Sub
 
-    Private Sub mnuHelpIndex_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuHelpIndex_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuHelpIndex.Click
         Dim sNativeExceptionInfo As String = String.Empty
         Try
             CHTMLHelp.DisplayIndex(Me, AppPath() & "\Manuals\OmniLanguage.chm")
@@ -212,7 +212,7 @@ Partial Public Class frmIDE
         End Try
     End Sub
 
-    Private Sub mnuHelpSearch_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuHelpSearch_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuHelpSearch.Click
         Dim sNativeExceptionInfo As String = String.Empty
         Try
             CHTMLHelp.DisplaySearch(Me, AppPath() & "\Manuals\OmniLanguage.chm")
@@ -221,7 +221,7 @@ Partial Public Class frmIDE
         End Try
     End Sub
 
-    Private Sub TreeView1_AfterSelect(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs)
+    Private Sub TreeView1_AfterSelect(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles TreeView1.AfterSelect
         Dim sNativeExceptionInfo As String = String.Empty
         Try
             ' Save before DisplaySelection, because DisplaySelection replaces the editor text and
@@ -234,7 +234,7 @@ Partial Public Class frmIDE
         End Try
     End Sub
 
-    Private Sub TreeView1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub TreeView1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles TreeView1.MouseUp
         Dim sNativeExceptionInfo As String = String.Empty
         Try
             If e.Button = MouseButtons.Right Then
@@ -298,7 +298,7 @@ Partial Public Class frmIDE
     ''' Double-clicking either error box goes through ProcessErrorLine to reach the code for the
     ''' error line.
     ''' </summary>
-    Private Sub txtBuild_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub txtBuild_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtBuild.DoubleClick
         Dim sNativeExceptionInfo As String = String.Empty
         Try
             ProcessErrorLine(txtBuild)
@@ -307,7 +307,7 @@ Partial Public Class frmIDE
         End Try
     End Sub
 
-    Private Sub txtRuntimeErrors_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub txtRuntimeErrors_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtRuntimeErrors.DoubleClick
         Dim sNativeExceptionInfo As String = String.Empty
         Try
             ProcessErrorLine(txtRuntimeErrors)
@@ -316,7 +316,7 @@ Partial Public Class frmIDE
         End Try
     End Sub
 
-    Private Sub cmdInsert_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cmdInsert_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdInsert.Click
         Dim sNativeExceptionInfo As String = String.Empty
         Try
             ' The Insert button and the control's own insert event both insert the control's
@@ -327,7 +327,7 @@ Partial Public Class frmIDE
         End Try
     End Sub
 
-    Private Sub ctlFormulaBuildingBlocks1_InsertSelectedBlock(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ctlFormulaBuildingBlocks1_InsertSelectedBlock(ByVal sender As Object, ByVal e As System.EventArgs) Handles ctlFormulaBuildingBlocks1.InsertSelectedBlock
         Dim sNativeExceptionInfo As String = String.Empty
         Try
             ' This matches cmdInsert_Click and keeps both insertion paths identical.
@@ -337,7 +337,7 @@ Partial Public Class frmIDE
         End Try
     End Sub
 
-    Private Sub ctlFormulaBuildingBlocks1_CategoryChanged(ByVal sNewCategory As String)
+    Private Sub ctlFormulaBuildingBlocks1_CategoryChanged(ByVal sNewCategory As String) Handles ctlFormulaBuildingBlocks1.CategoryChanged
         Dim sNativeExceptionInfo As String = String.Empty
         Try
             Dim bAll As Boolean
@@ -353,7 +353,7 @@ Partial Public Class frmIDE
         End Try
     End Sub
 
-    Private Sub chkInsertParams_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub chkInsertParams_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkInsertParams.CheckedChanged
         Dim sNativeExceptionInfo As String = String.Empty
         Try
             ' Each checkbox writes straight through to the building-block control, which applies
@@ -364,7 +364,7 @@ Partial Public Class frmIDE
         End Try
     End Sub
 
-    Private Sub chkInsertLongNames_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub chkInsertLongNames_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkInsertLongNames.CheckedChanged
         Dim sNativeExceptionInfo As String = String.Empty
         Try
             ctlFormulaBuildingBlocks1.InsertLongNames = chkInsertLongNames.Checked
@@ -373,7 +373,7 @@ Partial Public Class frmIDE
         End Try
     End Sub
 
-    Private Sub chkInsertCodeOnly_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub chkInsertCodeOnly_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkInsertCodeOnly.CheckedChanged
         Dim sNativeExceptionInfo As String = String.Empty
         Try
             ctlFormulaBuildingBlocks1.InsertCodeOnly = chkInsertCodeOnly.Checked
