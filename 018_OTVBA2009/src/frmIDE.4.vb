@@ -361,7 +361,7 @@ Partial Public Class frmIDE
       If StrComp(oRootNode.Text, sKey, CompareMethod.Text) = 0 Then
         For Each oNode In oRootNode.Nodes
           If StrComp(oNode.Text, sFileName, CompareMethod.Text) = 0 Then
-            TreeView1.Nodes.Remove(oNode)
+            oNode.Remove()
             ' Leave at once after removing, since the enumeration must not go on over a changed
             ' collection. Only the first match is removed.
             Exit Sub
