@@ -44,7 +44,8 @@ Partial Public Class frmIDE
     End If
     ' Add directories that are not standard script types.
     sVBADir = modAppUtils.AppPath & "\VBA"
-    asDirs = Directory.GetDirectories(sVBADir)
+    ' Named as sVBADir names them, so the comparisons below hold where the separator is "/".
+    asDirs = Array.ConvertAll(Directory.GetDirectories(sVBADir), Function(sDir) sVBADir & "\" & Path.GetFileName(sDir))
     For nDir = 0 To asDirs.Length - 1
       bDirFound = False
       ' Compare the directory to standard types, then to the 'Temp' directory,
