@@ -49,6 +49,10 @@ Public MustInherit Class CNSDPBase
     Public MustOverride ReadOnly Property Compression() As Short
     Public MustOverride ReadOnly Property TickSize() As Double
     Public MustOverride Property ProfitData() As IProfitData
+    ''' <summary>
+    ''' The Commitments of Traders reports of the symbol, or Nothing.
+    ''' </summary>
+    Public MustOverride Function COTCmdtyData() As CCOTCommodityDataBase
 
     Public MustOverride ReadOnly Property TradePeriodPC() As INSTradePeriodPC
     ''' <summary>
