@@ -44,7 +44,8 @@ Partial Public Class frmIDE
     End If
     ' Add directories that are not standard script types.
     sVBADir = modAppUtils.AppPath & "\VBA"
-    asDirs = Directory.GetDirectories(sVBADir)
+    ' Named as sVBADir names them, so the comparisons below hold where the separator is "/".
+    asDirs = Array.ConvertAll(Directory.GetDirectories(sVBADir), Function(sDir) sVBADir & "\" & Path.GetFileName(sDir))
     For nDir = 0 To asDirs.Length - 1
       bDirFound = False
       ' Compare the directory to standard types, then to the 'Temp' directory,
@@ -361,7 +362,7 @@ Partial Public Class frmIDE
       If StrComp(oRootNode.Text, sKey, CompareMethod.Text) = 0 Then
         For Each oNode In oRootNode.Nodes
           If StrComp(oNode.Text, sFileName, CompareMethod.Text) = 0 Then
-            TreeView1.Nodes.Remove(oNode)
+            oNode.Remove()
             ' Leave at once after removing, since the enumeration must not go on over a changed
             ' collection. Only the first match is removed.
             Exit Sub
