@@ -8,7 +8,7 @@ Imports ObroVia
 ''' (weeks are dated by their Monday).
 ''' </summary>
 Friend Class TestSeries
-    Inherits COTDPBase
+    Inherits OTVotingEngine2009.CDP
 
     Private ReadOnly madDates() As Date
     Private ReadOnly mnPeriodicity As enuPeriodicity
@@ -86,108 +86,6 @@ Friend Class TestSeries
     End Function
 
     Public Overrides Function GetDPEx(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) As CNSDPBase
-        Throw New NotImplementedException()
-    End Function
-
-    ' CNSDPBase's other members; the BradaTia jobs do not read them.
-    Public Overrides Function ArrOpen() As Single()
-        Throw New NotImplementedException()
-    End Function
-    Public Overrides Function ArrHigh() As Single()
-        Throw New NotImplementedException()
-    End Function
-    Public Overrides Function ArrLow() As Single()
-        Throw New NotImplementedException()
-    End Function
-    Public Overrides Function ArrClose() As Single()
-        Throw New NotImplementedException()
-    End Function
-    Public Overrides Function ArrVolume() As Single()
-        Throw New NotImplementedException()
-    End Function
-    Public Overrides Function ArrDate() As Date()
-        Throw New NotImplementedException()
-    End Function
-    Public Overrides ReadOnly Property ArrOpenInt() As Single()
-        Get
-            Throw New NotImplementedException()
-        End Get
-    End Property
-    Public Overrides ReadOnly Property ArrTBO() As Integer()
-        Get
-            Throw New NotImplementedException()
-        End Get
-    End Property
-    Public Overrides ReadOnly Property Open(ByVal nRec As Integer) As Single
-        Get
-            Throw New NotImplementedException()
-        End Get
-    End Property
-    Public Overrides ReadOnly Property High(ByVal nRec As Integer) As Single
-        Get
-            Throw New NotImplementedException()
-        End Get
-    End Property
-    Public Overrides ReadOnly Property Low(ByVal nRec As Integer) As Single
-        Get
-            Throw New NotImplementedException()
-        End Get
-    End Property
-    Public Overrides ReadOnly Property Close(ByVal nRec As Integer) As Single
-        Get
-            Throw New NotImplementedException()
-        End Get
-    End Property
-    Public Overrides ReadOnly Property Volume(ByVal nRec As Integer) As Single
-        Get
-            Throw New NotImplementedException()
-        End Get
-    End Property
-    Public Overrides ReadOnly Property OpenInt(ByVal nRec As Integer) As Single
-        Get
-            Throw New NotImplementedException()
-        End Get
-    End Property
-    Public Overrides ReadOnly Property ATR(ByVal nRec As Integer) As Single
-        Get
-            Throw New NotImplementedException()
-        End Get
-    End Property
-    Public Overrides ReadOnly Property ATREx(ByVal nRec As Integer, ByVal lPeriods As Integer) As Single
-        Get
-            Throw New NotImplementedException()
-        End Get
-    End Property
-    Public Overrides ReadOnly Property TickSize() As Double
-        Get
-            Throw New NotImplementedException()
-        End Get
-    End Property
-    Public Overrides ReadOnly Property TradePeriod(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) As INSTradePeriodPC
-        Get
-            Throw New NotImplementedException()
-        End Get
-    End Property
-    Public Overrides Property TBO(ByVal nRec As Integer) As Integer
-        Get
-            Throw New NotImplementedException()
-        End Get
-        Set(ByVal Value As Integer)
-            Throw New NotImplementedException()
-        End Set
-    End Property
-    Public Overrides Property ProfitData() As IProfitData
-        Get
-            Throw New NotImplementedException()
-        End Get
-        Set(ByVal Value As IProfitData)
-            Throw New NotImplementedException()
-        End Set
-    End Property
-    Public Overrides Function COTCmdtyData() As CCOTCommodityDataBase
-        Throw New NotImplementedException()
-    End Function
-    Public Overrides Function FindRecordByTBO(ByVal lTBO As Integer) As Integer
         Throw New NotImplementedException()
     End Function
 
