@@ -8,7 +8,7 @@ Imports ObroVia
 ''' (weeks are dated by their Monday).
 ''' </summary>
 Friend Class TestSeries
-    Inherits COTDPBase
+    Inherits OTVotingEngine2009.CDP
 
     Private ReadOnly madDates() As Date
     Private ReadOnly mnPeriodicity As enuPeriodicity
