@@ -106,7 +106,7 @@ Public Class ScriptIDETests
         End Try
     End Sub
 
-    <Fact(Skip:="OmniPilot scripts are compiled against OTLanguage2009.dll, which joins the build with 011")>
+    <Fact>
     Public Sub OuterloopCompilesAScriptAndInvokesIt()
         Dim sDir As String = msVBA & "\OmniPilot"
         Dim sMark As String = Path.Combine(Path.GetTempPath(), "omnipilot_mark.txt")
