@@ -186,7 +186,7 @@ Public Class TextEditorControl
   Public Sub Delete()
     Dim sText As String = CurrentLf()
     Dim nStart As Integer = moBox.SelectionStart
-    Dim nLength As Integer = Math.Max(moBox.SelectionLength, If(nStart < sText.Length, 1, 0))
+    Dim nLength As Integer = Math.Max(SelectedLength(), If(nStart < sText.Length, 1, 0))
     If nLength > 0 Then Replace(sText, nStart, nLength, "")
   End Sub
 
@@ -194,7 +194,7 @@ Public Class TextEditorControl
   ''' Replaces the selection with sText and puts the caret after it.
   ''' </summary>
   Public Sub InsertText(ByVal sText As String)
-    Replace(CurrentLf(), moBox.SelectionStart, moBox.SelectionLength, ToLf(sText))
+    Replace(CurrentLf(), moBox.SelectionStart, SelectedLength(), ToLf(sText))
   End Sub
 
   Public Sub SelectAll()
@@ -250,13 +250,21 @@ Public Class TextEditorControl
     Dim sRaw As String = moBox.Text
     If sRaw.IndexOf(vbCr) < 0 Then Return sRaw
     Dim nStart As Integer = ToLf(sRaw.Substring(0, moBox.SelectionStart)).Length
-    Dim nEnd As Integer = ToLf(sRaw.Substring(0, moBox.SelectionStart + moBox.SelectionLength)).Length
+    Dim nEnd As Integer = ToLf(sRaw.Substring(0, moBox.SelectionStart + SelectedLength())).Length
     mbSetting = True
     moBox.Text = ToLf(sRaw)
     moBox.Select(nStart, nEnd - nStart)
     mbSetting = False
     msLastText = moBox.Text
     Return msLastText
+  End Function
+
+  ''' <summary>
+  ''' The selection's length in the box's text. Mono's SelectionLength counts each line end in
+  ''' the selection as two characters; SelectedText holds them once, as Text and SelectionStart do.
+  ''' </summary>
+  Private Function SelectedLength() As Integer
+    Return moBox.SelectedText.Length
   End Function
 
   ''' <summary>
@@ -301,8 +309,8 @@ Public Class TextEditorControl
     Dim sText As String = CurrentLf()
     Dim asLines() As String = sText.Split(CChar(vbLf))
     Dim nFirst As Integer = LineOf(sText, moBox.SelectionStart)
-    Dim nLast As Integer = LineOf(sText, moBox.SelectionStart + moBox.SelectionLength)
-    If nLast > nFirst AndAlso ColumnOf(sText, moBox.SelectionStart + moBox.SelectionLength) = 0 Then nLast -= 1
+    Dim nLast As Integer = LineOf(sText, moBox.SelectionStart + SelectedLength())
+    If nLast > nFirst AndAlso ColumnOf(sText, moBox.SelectionStart + SelectedLength()) = 0 Then nLast -= 1
     Dim bSelection As Boolean = (moBox.SelectionLength > 0)
     Dim nColumn As Integer = ColumnOf(sText, moBox.SelectionStart)
     Dim nOldLength As Integer = asLines(nFirst).Length

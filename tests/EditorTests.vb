@@ -39,4 +39,20 @@ Public Class EditorTests
         File.Delete(sFile)
     End Sub
 
+    ''' <summary>
+    ''' Edit > Select All, then frmIDE's Insert button (or Ctrl+V) replaces the whole text: the
+    ''' selection spans line ends, which Mono's RichTextBox counts twice in SelectionLength.
+    ''' </summary>
+    <Fact>
+    Public Sub InsertAfterSelectAllReplacesEveryLine()
+        Using oForm As New Form, oEditor As New Editor.TextEditorControl(False, "", "", False, True)
+            oForm.Controls.Add(oEditor)
+            oForm.Show()
+            oEditor.Text = "a" & vbCrLf & "b" & vbCrLf
+            oEditor.SelectAll()
+            oEditor.InsertText("Return 1")
+            Assert.Equal("Return 1", oEditor.GetCurrentText())
+        End Using
+    End Sub
+
 End Class
