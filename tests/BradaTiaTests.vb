@@ -23,7 +23,8 @@ Public Class BradaTiaTests
             End Using
 
             Using oIni As New CIni(sPath, "INI")
-                Assert.Equal(800, oIni.LoadData("Window", "Width", 0))
+                Assert.Equal(800.0, oIni.LoadData("Window", "Width", 0))
+                Assert.Equal("O'Neil", oIni.LoadData("WINDOW", "title", ""))
                 Assert.Equal("O'Neil", oIni.LoadData("Window", "Title", ""))
                 Assert.Equal(True, oIni.LoadData("Window", "Maximized", False))
                 Assert.Equal(#3/5/2009 2:07:09 PM#, oIni.LoadData("Chart", "Date", Date.MinValue))

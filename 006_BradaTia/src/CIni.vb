@@ -57,7 +57,8 @@ Public Class CIni
     End Sub
 
     ''' <summary>
-    ''' The stored value converted to the type of vDefault, or vDefault when nothing is stored.
+    ''' The stored value converted to the kind of vDefault (text, Boolean, date, enum, colour, number),
+    ''' or vDefault when nothing is stored.
     ''' </summary>
     Public Function LoadData(ByVal sSection As String, ByVal sKey As String, ByVal vDefault As Object) As Object
         Dim vValue As Object = Nothing
@@ -71,12 +72,15 @@ Public Class CIni
             oRS.Close()
         End If
 
+        If IsDBNull(vValue) AndAlso vDefault IsNot Nothing Then Return vDefault
         If vDefault Is Nothing OrElse TypeOf vValue Is Byte() OrElse IsDBNull(vValue) Then Return vValue
         If TypeOf vDefault Is String Then Return CStr(vValue)
+        If TypeOf vDefault Is Color Then Return Color.FromArgb(CInt(vValue))
         If TypeOf vDefault Is Boolean Then Return CBool(vValue)
         If TypeOf vDefault Is Date Then Return Date.Parse(CStr(vValue), CultureInfo.InvariantCulture)
         If TypeOf vDefault Is [Enum] Then Return [Enum].ToObject(vDefault.GetType(), CLng(Double.Parse(CStr(vValue), CultureInfo.InvariantCulture)))
-        Return Convert.ChangeType(Double.Parse(CStr(vValue), CultureInfo.InvariantCulture), vDefault.GetType(), CultureInfo.InvariantCulture)
+        ' A number comes back whole, whatever the default's type: the caller's variable converts it.
+        Return Double.Parse(CStr(vValue), CultureInfo.InvariantCulture)
     End Function
 
     ''' <summary>
@@ -92,6 +96,8 @@ Public Class CIni
             vText = CDate(vValue).ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture)
         ElseIf TypeOf vValue Is [Enum] Then
             vText = Convert.ToInt64(vValue).ToString(CultureInfo.InvariantCulture)
+        ElseIf TypeOf vValue Is Color Then
+            vText = CType(vValue, Color).ToArgb().ToString(CultureInfo.InvariantCulture)
         ElseIf TypeOf vValue Is Single OrElse TypeOf vValue Is Double Then
             vText = CDbl(vValue).ToString("R", CultureInfo.InvariantCulture)
         ElseIf vValue IsNot Nothing Then

@@ -107,7 +107,7 @@ End Enum
     Indi_PointAndFigure = enuDPCalculationTypePointAndFigure
     Indi_SwingLevels = enuDPCalculationSWLevels
     Indi_EquityCurve = enuDPCalculationEquityCurve
-    Indi_ADX = 10
+    Indi_ADX = enuDPCalculationTypeSimpleMovAvg
     Indi_ATR = enuDPCalculationTypeVolatility
 End Enum
 

@@ -16,6 +16,8 @@ Imports Mono.Data.Sqlite
 ''' </summary>
 Public Module JetSQL
 
+    ' Jet compares text without regard to case: the text columns of a new table get SQLite's NOCASE.
+    Private ReadOnly moTextColumns As New Regex("(?<!\[)\b(TEXT|CHAR|VARCHAR|MEMO|LONGTEXT)\b(\s*\(\s*\d+\s*\))?", RegexOptions.IgnoreCase)
     Private ReadOnly moParameters As New Regex("^\s*PARAMETERS\s+([^;]*);", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
     ' Jet's #date# literals, and US dates written as text ('03/05/2009 14:07:09'), which Jet turns
     ' into dates: SQLite gets them as 'yyyy-MM-dd HH:mm:ss'.
@@ -35,11 +37,12 @@ Public Module JetSQL
 
     ''' <summary>
     ''' Jet's "PARAMETERS [p] Type, ...;" clause is dropped and each [p] in the statement becomes @p;
-    ''' dates become SQLite's text dates.
+    ''' dates become SQLite's text dates; a new table's text columns compare without regard to case.
     ''' asParams gets the declared names in order.
     ''' </summary>
     Public Function Translate(ByVal sSQL As String, Optional ByRef asParams As List(Of String) = Nothing) As String
         asParams = New List(Of String)
+        If sSQL.TrimStart().StartsWith("CREATE TABLE", StringComparison.OrdinalIgnoreCase) Then sSQL = moTextColumns.Replace(sSQL, "$0 COLLATE NOCASE")
         sSQL = moDates.Replace(sSQL, Function(oDate As Match) "'" & Date.Parse(oDate.Groups(1).Value & oDate.Groups(2).Value, CultureInfo.GetCultureInfo("en-US")).ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture) & "'")
         Dim oMatch As Match = moParameters.Match(sSQL)
         If Not oMatch.Success Then Return sSQL
