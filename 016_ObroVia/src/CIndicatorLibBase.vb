@@ -531,14 +531,16 @@ Public MustInherit Class CIndicatorLibBase
     Return True
   End Function
 
-  ''' <summary>Trading channel index: CCI-like (typical price - its nPeriods1 EMA) / (0.015 * EMA of the absolute distance), smoothed by an nPeriods2 EMA.</summary>
+  ''' <summary>Trading channel index as its callers describe it: SMA = nPeriods1 average of the typical price,
+  ''' MD = mean of |typical price - SMA| over nPeriods2 bars, TCI = (close - SMA) / (0.015 * MD).</summary>
   Public Function indTradingChannelIndex(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer, ByRef afOutput() As Single) As Boolean
     Dim e As Integer, afTP() As Single = Nothing
     If Bad(nStart, nCount, e, {nPeriods1, nPeriods2}, afHigh, afLow, afClose) Then Return False
     indTypicalPrice(nStart, nCount, afHigh, afLow, afClose, afTP)
-    Dim afE() As Single = Ema(afTP, nStart, e, nPeriods1)
-    Dim afD() As Single = Ema(Each1(afHigh.Length, nStart, e, Function(i) Abs(afTP(i) - afE(i))), nStart, e, nPeriods1)
-    afOutput = Ema(Each1(afHigh.Length, nStart, e, Function(i) Q(afTP(i) - afE(i), 0.015 * afD(i))), nStart, e, nPeriods2) : Return True
+    Dim nFirst As Integer = nStart + nPeriods1 - 1
+    Dim afSMA() As Single = Sma(afTP, nStart, e, nPeriods1)
+    Dim afMD() As Single = Win(Each1(afHigh.Length, nFirst, e, Function(i) Abs(afTP(i) - afSMA(i))), nFirst, e, nPeriods2, AddressOf Mean)
+    afOutput = Each1(afHigh.Length, nFirst + nPeriods2 - 1, e, Function(i) Q(afClose(i) - afSMA(i), 0.015 * afMD(i))) : Return True
   End Function
 
   ''' <summary>Choppiness: 100 * log10(sum of true ranges / (highest high - lowest low)) / log10(nPeriods).</summary>

@@ -6,7 +6,8 @@ Imports ObroVia
 
 ''' <summary>
 ''' Floor pivot levels drawn on price: each bar gets the level worked from the previous bar's
-''' high, low and close. Parameter 0 is the level: 0 pivot, 1 R1, 2 S1, 3 R2, 4 S2, 5 R3, 6 S3.
+''' high, low and close. Parameter 0 is the level: 0 pivot, 1 R1, 2 S1, 3 R2, 4 S2, 5 R3 (the script
+''' functions fold level 6 onto 0).
 ''' </summary>
 Public NotInheritable Class CFloorPivot
   Inherits CIndicatorBase
@@ -27,7 +28,6 @@ Public NotInheritable Class CFloorPivot
       Case 3 : Return fPivot + (fHigh - fLow)
       Case 4 : Return fPivot - (fHigh - fLow)
       Case 5 : Return fHigh + 2 * (fPivot - fLow)
-      Case 6 : Return fLow - 2 * (fHigh - fPivot)
       Case Else : Return fPivot
     End Select
   End Function
@@ -47,8 +47,8 @@ Public NotInheritable Class CFloorPivot
   End Sub
 
   Public Overrides Function ValidParameters(ByRef sErrorDescription As String) As Boolean
-    If mafParamValue(0) < 0 Or mafParamValue(0) > 6 Then
-      sErrorDescription = "Level must be from zero (0) to six (6)."
+    If mafParamValue(0) < 0 Or mafParamValue(0) > 5 Then
+      sErrorDescription = "Level must be from zero (0) to five (5)."
       Return False
     End If
     Return True

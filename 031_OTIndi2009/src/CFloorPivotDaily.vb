@@ -35,8 +35,8 @@ Public NotInheritable Class CFloorPivotDaily
   End Sub
 
   Public Overrides Function ValidParameters(ByRef sErrorDescription As String) As Boolean
-    If mafParamValue(0) < 0 Or mafParamValue(0) > 6 Then
-      sErrorDescription = "Level must be from zero (0) to six (6)."
+    If mafParamValue(0) < 0 Or mafParamValue(0) > 5 Then
+      sErrorDescription = "Level must be from zero (0) to five (5)."
       Return False
     End If
     Return True
