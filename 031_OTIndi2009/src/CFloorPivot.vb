@@ -9,7 +9,7 @@ Imports ObroVia
 ''' high, low and close. Parameter 0 is the level: 0 pivot, 1 R1, 2 S1, 3 R2, 4 S2, 5 R3 (the script
 ''' functions fold level 6 onto 0).
 ''' </summary>
-Public NotInheritable Class CFloorPivot
+Public Class CFloorPivot
   Inherits CIndicatorBase
 
   Public Sub New()

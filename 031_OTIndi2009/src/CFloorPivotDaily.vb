@@ -9,11 +9,7 @@ Imports ObroVia
 ''' previous day's high, low and last close. Parameter 0 is the level, as in CFloorPivot.
 ''' </summary>
 Public NotInheritable Class CFloorPivotDaily
-  Inherits CIndicatorBase
-
-  Public Sub New()
-    manParamType(0) = enuParamType.enuParamTypeInteger
-  End Sub
+  Inherits CFloorPivot
 
   Public Overrides Sub Plot(ByVal oDP As CNSDPBase, ByVal oIndicators As CIndicatorLibBase, ByVal oPlot As CSystemPlotExBase, ByVal oSignals As CVoteLineBase)
     Dim sFuncName As String = String.Empty
@@ -33,14 +29,6 @@ Public NotInheritable Class CFloorPivotDaily
       modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sFuncName, False)
     End Try
   End Sub
-
-  Public Overrides Function ValidParameters(ByRef sErrorDescription As String) As Boolean
-    If mafParamValue(0) < 0 Or mafParamValue(0) > 5 Then
-      sErrorDescription = "Level must be from zero (0) to five (5)."
-      Return False
-    End If
-    Return True
-  End Function
 
   Public Overrides Function GetEntryFilterData(ByVal oDP As CNSDPBase, ByVal oIndicators As CIndicatorLibBase, ByRef afLongIndicator() As Single, ByRef afShortIndicator() As Single, ByRef bSeperateArrays As Boolean) As Boolean
     Dim afHigh() As Single = oDP.ArrHigh()
