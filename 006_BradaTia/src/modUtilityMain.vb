@@ -15,7 +15,10 @@ Public Module modUtilityMain
     ''' The open profile, or Nothing before one is opened.
     ''' </summary>
     Public goProfile As CProfile
-    Public goTradePeriodMgr As ITradePeriodMgr
+    ''' <summary>
+    ''' The trading sessions of every periodicity and symbol.
+    ''' </summary>
+    Public goTradePeriodMgr As ITradePeriodMgr = New CTradePeriodMgr
     Public goBrokerManager As ObroVia.IBrokerManager
     Public goAlertManager As ObroVia.IAlertManager
     Public goMainWindow As ObroVia.IWindowInfo
