@@ -19,7 +19,7 @@ Public Class LanguageTests
     ''' <summary>A price series of the given bars (open = close), as the script host hands it over in SymbolData.</summary>
     Private Shared Function Series(ByVal nPeriodicity As enuPeriodicity, ByVal adDate() As Date, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single) As CDP
         Dim oDP As New CDP
-        oDP.Initialize("ABC", "US", "NYSE", enuSymbolType.enuSymbolTypeStock, 0.01, nPeriodicity, 1, New ClockTradePeriod(nPeriodicity, 1), Nothing, Nothing, Nothing)
+        oDP.Initialize("ABC", "US", "NYSE", enuSymbolType.enuSymbolTypeStock, 0.01, nPeriodicity, 1, BradaTia.goTradePeriodMgr.GetReference("ABC", "US", "NYSE", nPeriodicity, 1, enuNSTimeZone.NSTIMEZONE_EXCHANGE, Nothing), Nothing, Nothing, Nothing)
         oDP.InitialSize = adDate.Length
         For n As Integer = 0 To adDate.Length - 1
             oDP.AddBar(adDate(n), n, afClose(n), afHigh(n), afLow(n), afClose(n), 1000, 0, False)

@@ -4,210 +4,13 @@ Imports OTVotingEngine2009
 Imports OTIndi2009
 Imports OTRTStocksStrategy2009
 
-''' <summary>
-''' A trade period that trades around the clock: a bar of nCompression minutes ends on the next
-''' multiple of nCompression minutes, a daily or weekly bar is dated by its day, and the TBO counts
-''' bars from 1 January 2000.
-''' </summary>
-Friend Class ClockTradePeriod
-    Implements INSTradePeriodPC
-
-    Private ReadOnly mnPeriodicity As enuPeriodicity
-    Private ReadOnly mnCompression As Short
-    Private Shared ReadOnly mdEpoch As New Date(2000, 1, 1)
-
-    Public Sub New(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short)
-        mnPeriodicity = nPeriodicity
-        mnCompression = nCompression
-    End Sub
-
-    Public Function MakeTradeDate(ByVal dDate As Date) As Date Implements INSTradePeriodPC.MakeTradeDate
-        If mnPeriodicity <> enuPeriodicity.Intraday Then Return dDate.Date
-        Dim nMinutes As Long = CLng(Math.Ceiling((dDate - mdEpoch).TotalMinutes / mnCompression)) * mnCompression
-        Return mdEpoch.AddMinutes(nMinutes)
-    End Function
-
-    Public Function ConvertDateToTBO(ByVal dDate As Date) As Integer Implements INSTradePeriodPC.ConvertDateToTBO
-        If mnPeriodicity = enuPeriodicity.Intraday Then Return CInt((dDate - mdEpoch).TotalMinutes / mnCompression)
-        If mnPeriodicity = enuPeriodicity.Weekly Then Return CInt(Math.Floor((dDate - mdEpoch).TotalDays / 7))
-        Return CInt((dDate.Date - mdEpoch).TotalDays)
-    End Function
-
-    Public Function ValidateDate(ByVal dDate As Date, ByRef dValidDate As Date, ByRef lTBO As Integer) As Boolean Implements INSTradePeriodPC.ValidateDate
-        dValidDate = MakeTradeDate(dDate)
-        lTBO = ConvertDateToTBO(dValidDate)
-        Return True
-    End Function
-
-    Public Function AdjustDailyDate(ByVal dDate As Date, ByVal bLocalTime As Boolean, ByRef dAdjustDate As Date) As Boolean Implements INSTradePeriodPC.AdjustDailyDate
-        dAdjustDate = dDate.Date
-        Return True
-    End Function
-
-    Public ReadOnly Property AllSessions() As Boolean Implements INSTradePeriodPC.AllSessions
-        Get
-            Return True
-        End Get
-    End Property
-
-    Public Function InSession(ByVal dDate As Date) As Boolean Implements INSTradePeriodPC.InSession
-        Return True
-    End Function
-
-    Public ReadOnly Property Periodicity() As enuPeriodicity Implements INSTradePeriodPC.Periodicity
-        Get
-            Return mnPeriodicity
-        End Get
-    End Property
-
-    Public ReadOnly Property Compression() As Short Implements INSTradePeriodPC.Compression
-        Get
-            Return mnCompression
-        End Get
-    End Property
-
-    Public ReadOnly Property TickSize() As Double Implements INSTradePeriodPC.TickSize
-        Get
-            Return 0.01
-        End Get
-    End Property
-
-    Public Sub SetDP(ByVal oDP As CNSDPBase) Implements INSTradePeriodPC.SetDP
-    End Sub
-
-    Public ReadOnly Property Country() As String Implements INSTradePeriodPC.Country
-        Get
-            Return "US"
-        End Get
-    End Property
-
-    Public ReadOnly Property Symbol() As String Implements INSTradePeriodPC.Symbol
-        Get
-            Return ""
-        End Get
-    End Property
-
-    Public ReadOnly Property Exchange() As String Implements INSTradePeriodPC.Exchange
-        Get
-            Return ""
-        End Get
-    End Property
-
-    Public ReadOnly Property PriceModifier() As Double Implements INSTradePeriodPC.PriceModifier
-        Get
-            Return 1
-        End Get
-    End Property
-
-    Public ReadOnly Property NumSessions() As Short Implements INSTradePeriodPC.NumSessions
-        Get
-            Return 1
-        End Get
-    End Property
-
-    Public ReadOnly Property NumDailySessions() As Short Implements INSTradePeriodPC.NumDailySessions
-        Get
-            Return 1
-        End Get
-    End Property
-
-    Default Public ReadOnly Property SessionOpen(ByVal dWeekDate As Date, ByVal nSession As Short) As Date Implements INSTradePeriodPC.SessionOpen
-        Get
-            Return dWeekDate.Date
-        End Get
-    End Property
-
-    Public ReadOnly Property SessionClose(ByVal dWeekDate As Date, ByVal nSession As Short) As Date Implements INSTradePeriodPC.SessionClose
-        Get
-            Return dWeekDate.Date.AddDays(1)
-        End Get
-    End Property
-
-    Public ReadOnly Property SessionNumber(ByVal dDate As Date) As Short Implements INSTradePeriodPC.SessionNumber
-        Get
-            Return 0
-        End Get
-    End Property
-
-    Public ReadOnly Property NumBarsPerYear() As Integer Implements INSTradePeriodPC.NumBarsPerYear
-        Get
-            Return 365
-        End Get
-    End Property
-
-    Public ReadOnly Property TimeZone() As enuNSTimeZone Implements INSTradePeriodPC.TimeZone
-        Get
-            Return Nothing
-        End Get
-    End Property
-
-    Public Function ConvertTBOToDate(ByVal lTBO As Integer) As Date Implements INSTradePeriodPC.ConvertTBOToDate
-        If mnPeriodicity = enuPeriodicity.Intraday Then Return mdEpoch.AddMinutes(CDbl(lTBO) * mnCompression)
-        Return mdEpoch.AddDays(lTBO)
-    End Function
-
-    Public Function DateBarsAfter(ByVal dDate As Date, ByVal lNumBars As Integer) As Date Implements INSTradePeriodPC.DateBarsAfter
-        Return ConvertTBOToDate(ConvertDateToTBO(dDate) + lNumBars)
-    End Function
-
-    Public Function PrevTradeDate(ByVal dDate As Date) As Date Implements INSTradePeriodPC.PrevTradeDate
-        Return DateBarsAfter(dDate, -1)
-    End Function
-
-    Public Function NextTradeDate(ByVal dDate As Date) As Date Implements INSTradePeriodPC.NextTradeDate
-        Return DateBarsAfter(dDate, 1)
-    End Function
-
-    Public Function NumTradeBarsBetween(ByVal dDate1 As Date, ByVal dDate2 As Date) As Integer Implements INSTradePeriodPC.NumTradeBarsBetween
-        Return ConvertDateToTBO(dDate2) - ConvertDateToTBO(dDate1)
-    End Function
-
-    Public Function MakeOpenDate(ByVal dDate As Date) As Date Implements INSTradePeriodPC.MakeOpenDate
-        Return dDate
-    End Function
-
-    Public Function MakeCloseDate(ByVal dDate As Date) As Date Implements INSTradePeriodPC.MakeCloseDate
-        Return dDate
-    End Function
-
-    Public Function DateTZLocalToExchange(ByVal dDate As Date, ByVal bUseDST As Boolean) As Date Implements INSTradePeriodPC.DateTZLocalToExchange
-        Return dDate
-    End Function
-
-    Public Function DateTZExchangeToLocal(ByVal dDate As Date, ByVal bUseDST As Boolean) As Date Implements INSTradePeriodPC.DateTZExchangeToLocal
-        Return dDate
-    End Function
-
-    Public Function IsDuringDST(ByVal dDate As Date) As Boolean Implements INSTradePeriodPC.IsDuringDST
-        Return False
-    End Function
-
-    Public Function IsValidDate(ByVal dDate As Date) As Boolean Implements INSTradePeriodPC.IsValidDate
-        Return True
-    End Function
-
-    Public Function IsHoliday(ByVal dDate As Date) As Boolean Implements INSTradePeriodPC.IsHoliday
-        Return False
-    End Function
-
-    Public Sub GetDateBounds(ByRef pdMinDate As Date, ByRef pdMaxDate As Date) Implements INSTradePeriodPC.GetDateBounds
-        pdMinDate = Date.MinValue
-        pdMaxDate = Date.MaxValue
-    End Sub
-
-    Public Function AdjustDateDST(ByVal dDate As Date, ByVal bReverse As Boolean) As Date Implements INSTradePeriodPC.AdjustDateDST
-        Return dDate
-    End Function
-
-End Class
-
 Public Class PriceSeriesTests
 
     Private Shared ReadOnly mdDay0 As New Date(2009, 3, 2)
 
     Private Shared Function NewDP(ByVal nPeriodicity As enuPeriodicity, Optional ByVal nCompression As Short = 1, Optional ByVal sSymbol As String = "ABC") As CDP
         Dim oDP As New CDP
-        oDP.Initialize(sSymbol, "US", "NYSE", enuSymbolType.enuSymbolTypeStock, 0.01, nPeriodicity, nCompression, New ClockTradePeriod(nPeriodicity, nCompression), Nothing, Nothing, Nothing)
+        oDP.Initialize(sSymbol, "US", "NYSE", enuSymbolType.enuSymbolTypeStock, 0.01, nPeriodicity, nCompression, BradaTia.goTradePeriodMgr.GetReference(sSymbol, "US", "NYSE", nPeriodicity, nCompression, enuNSTimeZone.NSTIMEZONE_EXCHANGE, Nothing), Nothing, Nothing, Nothing)
         Return oDP
     End Function
 
@@ -243,15 +46,18 @@ Public Class PriceSeriesTests
     Public Sub TicksBecomeBarsOfTheCompression()
         Dim oDP As CDP = NewDP(enuPeriodicity.Intraday, 5)
         Dim dStart As Date = mdDay0.AddHours(10)
-        Dim adTimes() As Date = {dStart.AddMinutes(1), dStart.AddMinutes(3), dStart.AddMinutes(4), dStart.AddMinutes(6), dStart.AddMinutes(9)}
-        Dim afPrices() As Single = {100, 102, 99, 101, 103}
-        Dim afVolume() As Single = {10, 20, 30, 40, 50}
+        ' The last tick, at 16:02, is after the session's close and is dropped.
+        Dim adTimes() As Date = {dStart.AddMinutes(1), dStart.AddMinutes(3), dStart.AddMinutes(4), dStart.AddMinutes(6), dStart.AddMinutes(9), dStart.AddMinutes(362)}
+        Dim afPrices() As Single = {100, 102, 99, 101, 103, 104}
+        Dim afVolume() As Single = {10, 20, 30, 40, 50, 60}
 
-        Assert.Equal(2, oDP.ProcessTicks(adTimes, afPrices, afVolume, 5))
+        Assert.Equal(2, oDP.ProcessTicks(adTimes, afPrices, afVolume, 6))
 
+        ' Bars are dated by their opening time: 5-minute bars from the 9:30 open start at 10:00
+        ' and 10:05.
         Assert.Equal(2, oDP.NumRec)
-        Assert.Equal(dStart.AddMinutes(5), oDP.Date(0))
-        Assert.Equal(dStart.AddMinutes(10), oDP.Date(1))
+        Assert.Equal(dStart, oDP.Date(0))
+        Assert.Equal(dStart.AddMinutes(5), oDP.Date(1))
         Assert.Equal(New Single() {100, 102, 99, 99, 60}, New Single() {oDP.Open(0), oDP.High(0), oDP.Low(0), oDP.Close(0), oDP.Volume(0)})
         Assert.Equal(New Single() {101, 103, 101, 103, 90}, New Single() {oDP.Open(1), oDP.High(1), oDP.Low(1), oDP.Close(1), oDP.Volume(1)})
     End Sub
@@ -280,9 +86,10 @@ Public Class PriceSeriesTests
         ' Operator 2 is A - B.
         Dim oSpread As IOTDP = CDP.CreateSpreadDP(oDP1, oDP2, "AAA-BBB", enuSymbolType.Spread, enuPeriodicity.Weekly, 2, 1, 1, Nothing)
 
+        ' The spread's weeks are dated by the open of their Monday, 9:30.
         Assert.Equal(5, oSpread.NumRec)
-        Assert.Equal(mdDay0.AddDays(7), oSpread.Date(0))
-        Assert.Equal(mdDay0.AddDays(35), oSpread.Date(4))
+        Assert.Equal(mdDay0.AddDays(7).AddMinutes(570), oSpread.Date(0))
+        Assert.Equal(mdDay0.AddDays(35).AddMinutes(570), oSpread.Date(4))
         ' Week 1: A closes 112, B closes 100.
         Assert.Equal(12.0F, oSpread.Close(0))
         Assert.Equal(600.0F, oSpread.Volume(0))
