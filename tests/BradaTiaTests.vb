@@ -5,6 +5,7 @@ Imports System.IO
 Imports Xunit
 Imports ObroVia
 Imports BradaTia
+Imports OTVotingEngine2009
 
 Public Class BradaTiaTests
 
@@ -109,7 +110,7 @@ Public Class BradaTiaTests
 
     <Fact>
     Public Sub OptimizationIntervalsSplitTheRecordsIntoBackAndForwardTest()
-        Dim oDaily As TestSeries = DailySeries()
+        Dim oDaily As CDP = DailySeries()
         Dim tSettings As TypeAnalyzeSettings
         Dim nBegBT, nLenBT, nBegFT, nLenFT As Integer
 
@@ -132,8 +133,8 @@ Public Class BradaTiaTests
 
     <Fact>
     Public Sub ConvertRecordMapsBarsBetweenDailyAndWeekly()
-        Dim oDaily As TestSeries = DailySeries()
-        Dim oWeekly As New TestSeries(enuPeriodicity.enuPeriodWeekly, {#3/2/2009#, #3/9/2009#})
+        Dim oDaily As CDP = DailySeries()
+        Dim oWeekly As CDP = Series(enuPeriodicity.enuPeriodWeekly, {#3/2/2009#, #3/9/2009#})
 
         ' Wednesday 4 March lies in the first week; Friday 13 March in the second.
         Assert.Equal(0, CStrategyBlockUtils.ConvertRecord(oDaily, oWeekly, 2, False, False))
@@ -170,13 +171,27 @@ Public Class BradaTiaTests
     ''' <summary>
     ''' The ten weekdays from Monday 2 March 2009.
     ''' </summary>
-    Private Shared Function DailySeries() As TestSeries
+    Private Shared Function DailySeries() As CDP
         Dim adDates As New List(Of Date)
         For nDay As Integer = 2 To 13
             Dim dDate As New Date(2009, 3, nDay)
             If dDate.DayOfWeek <> DayOfWeek.Saturday AndAlso dDate.DayOfWeek <> DayOfWeek.Sunday Then adDates.Add(dDate)
         Next
-        Return New TestSeries(enuPeriodicity.enuPeriodDaily, adDates.ToArray())
+        Return Series(enuPeriodicity.enuPeriodDaily, adDates.ToArray())
+    End Function
+
+    ''' <summary>
+    ''' The program's price series with a bar at each day's session open (9:30), as its trade period dates them.
+    ''' </summary>
+    Private Shared Function Series(ByVal nPeriodicity As enuPeriodicity, ByVal adDays() As Date) As CDP
+        Dim oTradePeriod As INSTradePeriodPC = goTradePeriodMgr.GetReference("TEST", "US", "", nPeriodicity, 1, enuNSTimeZone.NSTIMEZONE_EXCHANGE, Nothing)
+        Dim oDP As New CDP
+        oDP.Initialize("TEST", "US", "", enuSymbolType.enuSymbolTypeStock, 0.01, nPeriodicity, 1, oTradePeriod, Nothing, Nothing, Nothing)
+        oDP.InitialSize = adDays.Length
+        For Each dDay As Date In adDays
+            oDP.AddBar(dDay.AddHours(9.5), oTradePeriod.ConvertDateToTBO(dDay.AddHours(9.5)), 1, 1, 1, 1, 0, 0, False)
+        Next
+        Return oDP
     End Function
 
 End Class
