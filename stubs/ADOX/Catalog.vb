@@ -59,13 +59,7 @@ Public Class Tables
 
     Default Public ReadOnly Property Item(ByVal vIndex As Object) As Table
         Get
-            If TypeOf vIndex Is String Then
-                For Each oTable As Table In moList
-                    If String.Equals(oTable.Name, CStr(vIndex), StringComparison.OrdinalIgnoreCase) Then Return oTable
-                Next
-                Throw New ArgumentException("Item cannot be found in the collection: " & CStr(vIndex))
-            End If
-            Return moList(CInt(vIndex))
+            Return DAO.FindItem(moList, vIndex, Function(oTable) oTable.Name)
         End Get
     End Property
 

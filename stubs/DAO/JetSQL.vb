@@ -56,6 +56,18 @@ Public Module JetSQL
     End Function
 
     ''' <summary>
+    ''' The item at an index, or the first one of that name (without regard to case), as a DAO or ADOX
+    ''' collection finds it; an unknown name is an ArgumentException.
+    ''' </summary>
+    Public Function FindItem(Of T)(ByVal colItems As List(Of T), ByVal vIndex As Object, ByVal fnName As Func(Of T, String)) As T
+        If Not TypeOf vIndex Is String Then Return colItems(CInt(vIndex))
+        For Each oItem As T In colItems
+            If String.Equals(fnName(oItem), CStr(vIndex), StringComparison.OrdinalIgnoreCase) Then Return oItem
+        Next
+        Throw New ArgumentException("Item not found in this collection: " & CStr(vIndex))
+    End Function
+
+    ''' <summary>
     ''' A command over oConn for the translated sSQL, with the named values bound.
     ''' </summary>
     Public Function CreateCommand(ByVal oConn As SqliteConnection, ByVal sSQL As String, Optional ByVal colValues As IDictionary(Of String, Object) = Nothing) As SqliteCommand

@@ -32,13 +32,7 @@ Public Class QueryDefs
 
     Default Public ReadOnly Property Item(ByVal vIndex As Object) As QueryDef
         Get
-            If TypeOf vIndex Is String Then
-                For Each oQD As QueryDef In moList
-                    If String.Equals(oQD.Name, CStr(vIndex), StringComparison.OrdinalIgnoreCase) Then Return oQD
-                Next
-                Throw New ArgumentException("Item not found in this collection: " & CStr(vIndex))
-            End If
-            Return moList(CInt(vIndex))
+            Return FindItem(moList, vIndex, Function(oQD) oQD.Name)
         End Get
     End Property
 

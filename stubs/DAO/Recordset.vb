@@ -83,13 +83,7 @@ Public Class Fields
 
     Default Public ReadOnly Property Item(ByVal vIndex As Object) As Field
         Get
-            If TypeOf vIndex Is String Then
-                For Each oField As Field In moFields
-                    If String.Equals(oField.Name, CStr(vIndex), StringComparison.OrdinalIgnoreCase) Then Return oField
-                Next
-                Throw New ArgumentException("Item not found in this collection: " & CStr(vIndex))
-            End If
-            Return moFields(CInt(vIndex))
+            Return FindItem(moFields, vIndex, Function(oField) oField.Name)
         End Get
     End Property
 
