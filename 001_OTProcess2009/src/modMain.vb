@@ -40,7 +40,7 @@ Public Module modMain
 
     'NOTE: READ THIS!!
     'See comments in DataServer class.
-    Friend goSecurity As CSecurity
+    Friend goSecurity As New CSecurity
 
 
     'Dates

@@ -16,7 +16,7 @@ Friend Module modMain
 
     '   ************************* OBROVIA REQUIRED *********************************
     Friend goReportingEngineLib As CReportingEngineLib
-    Friend goSecurity As CSecurity
+    Friend goSecurity As New CSecurity
     '************************* OBROVIA REQUIRED *********************************
 
 End Module

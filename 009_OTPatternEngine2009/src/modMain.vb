@@ -6,7 +6,7 @@ Public Module modMain
     Public goPatternMgr As CPatternManager
     Public goPatternTool As CPatternTool
     
-    Friend goSecurity As CSecurity
+    Friend goSecurity As New CSecurity
     ''' <summary>
     ''' Keys stay sorted, and Add rejects a duplicate key. The list is Nothing until assigned.
     ''' </summary>

@@ -81,7 +81,7 @@ Module modMain
     Friend gfrmTBRemote As frmTBRemote
 
     Friend goPersist As CPersistToolBar
-    Friend goSecurity As CSecurity
+    Friend goSecurity As New CSecurity
 
     Public goToolBars As CToolBars
 

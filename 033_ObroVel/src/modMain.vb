@@ -72,7 +72,7 @@ Public Module modMain
     Friend moTranslation As CVendorsUtils
     Friend mnTranslation As Integer
     Friend gctlOmniScans As ctlOmniScans
-    Friend goSecurity As CSecurity
+    Friend goSecurity As New CSecurity
     Friend gsNirvanaINI As String
 
 End Module
