@@ -49,6 +49,13 @@ Public Class CSecurity
         Return mbRegistered
     End Function
 
+    ''' <summary>
+    ''' Whether a profile of this type and mode may be opened.
+    ''' </summary>
+    Public Function AuthorizedProfile(ByVal nProfileType As ObroVia.enuProfileType, ByVal nProfileMode As ObroVia.enuProfileMode) As Boolean
+        Return mbRegistered
+    End Function
+
     Public Function AuthorizedEditFlowchart() As Boolean
         Return mbRegistered
     End Function

@@ -22,5 +22,10 @@ Public Module modUtilityMain
     Public goBrokerManager As ObroVia.IBrokerManager
     Public goAlertManager As ObroVia.IAlertManager
     Public goMainWindow As ObroVia.IWindowInfo
+    ''' <summary>
+    ''' The program's process callback; goDataServer is the same object, asked for the realtime data.
+    ''' </summary>
+    Public goOTProcessCallback As CProcessCallback
+    Public goDataServer As CProcessCallback
 
 End Module

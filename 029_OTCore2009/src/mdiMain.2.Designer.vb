@@ -1067,38 +1067,11 @@ Partial Class mdiMain
         '
         Me.OtherIcons22.ImageStream = CType(resources.GetObject("OtherIcons22.ImageStream"), System.Windows.Forms.ImageListStreamer)
         Me.OtherIcons22.TransparentColor = System.Drawing.Color.Transparent
-        Me.OtherIcons22.Images.SetKeyName(0, "")
-        Me.OtherIcons22.Images.SetKeyName(1, "")
-        Me.OtherIcons22.Images.SetKeyName(2, "")
-        Me.OtherIcons22.Images.SetKeyName(3, "")
-        Me.OtherIcons22.Images.SetKeyName(4, "")
-        Me.OtherIcons22.Images.SetKeyName(5, "")
-        Me.OtherIcons22.Images.SetKeyName(6, "")
-        Me.OtherIcons22.Images.SetKeyName(7, "")
-        Me.OtherIcons22.Images.SetKeyName(8, "")
         '
         'ToolIcons
         '
         Me.ToolIcons.ImageStream = CType(resources.GetObject("ToolIcons.ImageStream"), System.Windows.Forms.ImageListStreamer)
         Me.ToolIcons.TransparentColor = System.Drawing.Color.Transparent
-        Me.ToolIcons.Images.SetKeyName(0, "")
-        Me.ToolIcons.Images.SetKeyName(1, "")
-        Me.ToolIcons.Images.SetKeyName(2, "")
-        Me.ToolIcons.Images.SetKeyName(3, "")
-        Me.ToolIcons.Images.SetKeyName(4, "")
-        Me.ToolIcons.Images.SetKeyName(5, "")
-        Me.ToolIcons.Images.SetKeyName(6, "")
-        Me.ToolIcons.Images.SetKeyName(7, "")
-        Me.ToolIcons.Images.SetKeyName(8, "")
-        Me.ToolIcons.Images.SetKeyName(9, "")
-        Me.ToolIcons.Images.SetKeyName(10, "")
-        Me.ToolIcons.Images.SetKeyName(11, "")
-        Me.ToolIcons.Images.SetKeyName(12, "")
-        Me.ToolIcons.Images.SetKeyName(13, "")
-        Me.ToolIcons.Images.SetKeyName(14, "")
-        Me.ToolIcons.Images.SetKeyName(15, "")
-        Me.ToolIcons.Images.SetKeyName(16, "")
-        Me.ToolIcons.Images.SetKeyName(17, "")
         '
         'mnuHelpProductInfo
         '
@@ -1305,9 +1278,6 @@ Partial Class mdiMain
         '
         Me.LocalFiles.ImageStream = CType(resources.GetObject("LocalFiles.ImageStream"), System.Windows.Forms.ImageListStreamer)
         Me.LocalFiles.TransparentColor = System.Drawing.Color.Transparent
-        Me.LocalFiles.Images.SetKeyName(0, "")
-        Me.LocalFiles.Images.SetKeyName(1, "")
-        Me.LocalFiles.Images.SetKeyName(2, "")
         '
         'tmrTestVisibleDelay
         '

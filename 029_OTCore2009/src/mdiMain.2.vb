@@ -9,8 +9,6 @@ Imports OTProcess2009.modMain
 Imports BradaTia
 Imports OTVBA2009.modVBAMain
 
-<ComClass("DC98EBE4-E8A7-4C0A-A1F6-574D2C87E156", "A3575734-7962-4696-BBCC-241772701490")>
-<Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
 Partial Public Class mdiMain
     Inherits Form
     Implements IOTProcessStatus

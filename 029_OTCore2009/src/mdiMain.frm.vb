@@ -1,6 +1,6 @@
 Imports System.Runtime.InteropServices
 
-<Microsoft.VisualBasic.ComClass("DC98EBE4-E8A7-4C0A-A1F6-574D2C87E156", "A3575734-7962-4696-BBCC-241772701490")> <Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> Partial Public Class mdiMain
+Partial Public Class mdiMain
     Inherits System.Windows.Forms.Form
     Implements ObroVia.IOTProcessStatus
 

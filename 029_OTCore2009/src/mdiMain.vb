@@ -1,6 +1,5 @@
 Imports ObroVia
 
-<ComClass("DC98EBE4-E8A7-4C0A-A1F6-574D2C87E156", "A3575734-7962-4696-BBCC-241772701490")> _
 Partial Public Class mdiMain
     Implements IOTProcessStatus
 
@@ -13,6 +12,7 @@ Partial Public Class mdiMain
 
     Public Sub New()
         InitializeComponent()
+        BuildMainMenu()
         ' Wired after InitializeComponent, so events raised during form setup skip these handlers.
         AddHandler Me.FormClosing, AddressOf mdiMain_FormClosing
         AddHandler Me.Move, AddressOf mdiMain_Move
