@@ -138,7 +138,77 @@ Public Class CProcessCallback
 
 #End Region
 
+#Region " Tools "
+
+    ''' <summary>
+    ''' Copies the settings of the prior version ([Settings] PriorVersionPath, else the OT2008 folder
+    ''' beside the program's): each setting of its OT.otd that this version lacks, and each of its
+    ''' profiles that this version lacks. Returns how many were copied.
+    ''' </summary>
+    Public Function ImportPriorSettings(ByVal bSilent As Boolean) As Integer
+        Dim sPrior As String = goGlobals.goIni.LoadData("Settings", "PriorVersionPath", Path.GetDirectoryName(AppPath()) & "\OT2008")
+        Dim sPriorIni As String = sPrior & "\OT.otd"
+        Dim nCopied As Integer
+
+        If Not File.Exists(sPriorIni.Replace("\"c, Path.DirectorySeparatorChar)) Then
+            Tell(bSilent, TL("No settings of a prior version were found in %1.", sPrior))
+            Return 0
+        End If
+        Dim oDB As DAO.Database = New DAO.DBEngine().OpenDatabase(sPriorIni)
+        Dim oRS As DAO.Recordset = oDB.OpenRecordset("SELECT [Section], [Item] FROM [INI]")
+        Using oPriorIni As New CIni(sPriorIni, "INI")
+            While Not oRS.EOF
+                If goGlobals.goIni.LoadData(oRS.Fields("Section").Value, oRS.Fields("Item").Value, Nothing) Is Nothing Then
+                    goGlobals.goIni.SaveData(oRS.Fields("Section").Value, oRS.Fields("Item").Value, oPriorIni.LoadData(oRS.Fields("Section").Value, oRS.Fields("Item").Value, Nothing))
+                    nCopied += 1
+                End If
+                oRS.MoveNext()
+            End While
+        End Using
+        oRS.Close()
+        oDB.Close()
+
+        Dim sProfiles As String = (sPrior & "\Profiles").Replace("\"c, Path.DirectorySeparatorChar)
+        If Directory.Exists(sProfiles) Then
+            Dim sTarget As String = (AppPath() & "\Profiles").Replace("\"c, Path.DirectorySeparatorChar)
+            Directory.CreateDirectory(sTarget)
+            For Each sFile As String In Directory.GetFiles(sProfiles, "*.otp")
+                If Not File.Exists(Path.Combine(sTarget, Path.GetFileName(sFile))) Then
+                    File.Copy(sFile, Path.Combine(sTarget, Path.GetFileName(sFile)))
+                    nCopied += 1
+                End If
+            Next
+        End If
+        Tell(bSilent, TL("%1 settings were imported from %2.", nCopied, sPrior))
+        Return nCopied
+    End Function
+
+    ''' <summary>
+    ''' Tools > Repair Database: the repair window.
+    ''' </summary>
+    Public Sub ShowRepairForm()
+        Using oForm As New frmRepairDB
+            oForm.ShowDialog()
+        End Using
+    End Sub
+
+    Private Shared Sub Tell(ByVal bSilent As Boolean, ByVal sMessage As String)
+        ObroVia.modOTError.Log(sMessage)
+        If Not bSilent AndAlso Not ObroVia.modMain.gbAutoTesting Then MsgBox(sMessage, MsgBoxStyle.Information, AppName())
+    End Sub
+
+#End Region
+
 #Region " Registration "
+
+    ''' <summary>
+    ''' Help > Registration: the registration window (the program's state; a code entered is checked).
+    ''' </summary>
+    Public Sub ShowRegistration()
+        Using oForm As New frmRegistration(moSecurity, Edition(True))
+            oForm.ShowDialog()
+        End Using
+    End Sub
 
     ''' <summary>
     ''' The edition the licence allows: "Unregistered" while no registration is held.

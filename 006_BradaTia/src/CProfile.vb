@@ -57,6 +57,19 @@ Public Class CProfile
     End Property
 
     ''' <summary>
+    ''' Writes the profile's settings to its database (created when it isn't there).
+    ''' </summary>
+    Public Sub Save()
+        Using oIni As New CIni(ProfileDatabase, "INI")
+            oIni.SaveData(PROFILE_SECTION, "Description", Description)
+            oIni.SaveData(PROFILE_SECTION, "Mode", ProfileMode)
+            oIni.SaveData(PROFILE_SECTION, "Type", ProfileType)
+            oIni.SaveData(PROFILE_SECTION, "FixedMarketDate", FixedMarketDate)
+            oIni.SaveData(PROFILE_SECTION, "MarketDate", MarketDate)
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' The profile holds nothing open; its settings stay readable.
     ''' </summary>
     Public Sub Dispose() Implements IDisposable.Dispose

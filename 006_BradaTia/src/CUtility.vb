@@ -14,7 +14,7 @@ Public Class CUtility
     ''' </summary>
     Public Shared Sub JumpToWeb(ByVal sCustomerNumber As String, ByVal sIniPath As String, ByVal sSection As String, ByVal sKey As String, ByVal sParameters As String)
         Dim sURL As String = ReadIniString(sIniPath, sSection, sKey)
-        If sURL.Length > 0 Then Process.Start(ObroVia.TL(sURL, sCustomerNumber, sParameters))
+        If sURL.Length > 0 Then HHCtrl.ShellExecute(0, "open", ObroVia.TL(sURL, sCustomerNumber, sParameters), "", "", 1)
     End Sub
 
     ''' <summary>

@@ -26,6 +26,57 @@ Public Class DBEngine
         Return New Database(sName, JetSQL.OpenConnection(sName, True))
     End Function
 
+    ''' <summary>
+    ''' Writes a new database sDstName with the tables, rows and indexes of sSrcName, as Jet's compact
+    ''' and repair does: a table whose rows can't be read is written empty. sDstName must not exist.
+    ''' </summary>
+    Public Sub CompactDatabase(ByVal sSrcName As String, ByVal sDstName As String, Optional ByVal sDstLocale As Object = Nothing, Optional ByVal nOptions As Object = Nothing)
+        Dim colSchema As New List(Of String())
+
+        If IO.File.Exists(sDstName.Replace("\"c, IO.Path.DirectorySeparatorChar)) Then Throw New InvalidOperationException("Database already exists: " & sDstName)
+        Using oSrc As SqliteConnection = JetSQL.OpenConnection(sSrcName, False), oDst As SqliteConnection = JetSQL.OpenConnection(sDstName, True)
+            ' Tables first, then their indexes.
+            Using oCmd As New SqliteCommand("SELECT type, name, sql FROM sqlite_master WHERE sql IS NOT NULL AND name NOT LIKE 'sqlite_%' ORDER BY type = 'index'", oSrc)
+                Using oReader As SqliteDataReader = oCmd.ExecuteReader()
+                    While oReader.Read()
+                        colSchema.Add(New String() {oReader.GetString(0), oReader.GetString(1), oReader.GetString(2)})
+                    End While
+                End Using
+            End Using
+            For Each asItem As String() In colSchema
+                Using oCmd As New SqliteCommand(asItem(2), oDst)
+                    oCmd.ExecuteNonQuery()
+                End Using
+                If asItem(0) = "table" Then CopyRows(oSrc, oDst, asItem(1))
+            Next
+        End Using
+    End Sub
+
+    Private Shared Sub CopyRows(ByVal oSrc As SqliteConnection, ByVal oDst As SqliteConnection, ByVal sTable As String)
+        Using oTrans As SqliteTransaction = oDst.BeginTransaction()
+            Try
+                Using oRead As New SqliteCommand("SELECT * FROM [" & sTable & "]", oSrc), oReader As SqliteDataReader = oRead.ExecuteReader()
+                    Dim asNames(oReader.FieldCount - 1) As String
+                    For nField As Integer = 0 To oReader.FieldCount - 1
+                        asNames(nField) = "@p" & nField
+                    Next
+                    Using oWrite As New SqliteCommand("INSERT INTO [" & sTable & "] VALUES (" & String.Join(", ", asNames) & ")", oDst, oTrans)
+                        While oReader.Read()
+                            oWrite.Parameters.Clear()
+                            For nField As Integer = 0 To oReader.FieldCount - 1
+                                oWrite.Parameters.AddWithValue(asNames(nField), oReader.GetValue(nField))
+                            Next
+                            oWrite.ExecuteNonQuery()
+                        End While
+                    End Using
+                End Using
+                oTrans.Commit()
+            Catch ex As SqliteException
+                oTrans.Rollback()
+            End Try
+        End Using
+    End Sub
+
 End Class
 
 Public NotInheritable Class LanguageConstants

@@ -165,6 +165,30 @@ Public Class TableDefs
         End Get
     End Property
 
+    Default Public ReadOnly Property Item(ByVal nIndex As Integer) As TableDef
+        Get
+            Return Item(Names()(nIndex))
+        End Get
+    End Property
+
+    Public ReadOnly Property Count() As Integer
+        Get
+            Return Names().Count
+        End Get
+    End Property
+
+    Private Function Names() As List(Of String)
+        Dim colNames As New List(Of String)
+        Using oCmd As SqliteCommand = JetSQL.CreateCommand(moDB.moConn, "SELECT name FROM sqlite_master WHERE type = 'table' AND name NOT LIKE 'sqlite_%' ORDER BY rowid")
+            Using oReader As SqliteDataReader = oCmd.ExecuteReader()
+                While oReader.Read()
+                    colNames.Add(oReader.GetString(0))
+                End While
+            End Using
+        End Using
+        Return colNames
+    End Function
+
 End Class
 
 Public Class TableDef
