@@ -177,4 +177,113 @@ Public Class MainWindowTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub WindowItemsArrangeTheChildWindowsAndCloseAllClosesThem()
+        Dim aoChild(2) As Form
+        For n As Integer = 0 To 2
+            aoChild(n) = New Form With {.MdiParent = moMain, .Text = "Child " & n}
+            aoChild(n).Show()
+        Next
+        Application.DoEvents()
+        Assert.True(moMain.mnuWindowEnabled)
+
+        moMain.mnuWindowCascade.PerformClick()
+        Assert.True(aoChild(1).Left > aoChild(0).Left AndAlso aoChild(1).Top > aoChild(0).Top)
+        moMain.mnuWindowTileHorizontal.PerformClick()
+        Assert.True(aoChild.All(Function(o) o.Left = aoChild(0).Left AndAlso o.Width = aoChild(0).Width))
+        Assert.Equal(3, aoChild.Select(Function(o) o.Top).Distinct().Count())
+        moMain.mnuWindowTileVertical.PerformClick()
+        Assert.True(aoChild.All(Function(o) o.Top = aoChild(0).Top AndAlso o.Height = aoChild(0).Height))
+        Assert.Equal(3, aoChild.Select(Function(o) o.Left).Distinct().Count())
+
+        moMain.mnuWindowArrangeAutomatically.PerformClick()
+        Assert.True(moMain.TileLock)
+        Assert.True(moMain.mnuWindowArrangeAutomatically.Checked)
+        Dim nWidth As Integer = aoChild(0).Width
+        moMain.Width -= 90
+        Application.DoEvents()
+        Assert.InRange(aoChild(0).Width, nWidth - 40, nWidth - 20)
+
+        Item(3, "Close All").PerformClick()
+        Assert.Empty(moMain.MdiChildren)
+    End Sub
+
+    <Fact>
+    Public Sub HelpItemsReachTheHelpStandInWithTheirFileAndCommand()
+        Dim asCase() As Object = {
+            "Contents", "\OmniTrader_Help.chm", HHCtrl.HH_DISPLAY_TOC, "",
+            "Index", "\OmniTrader_Help.chm", HHCtrl.HH_DISPLAY_INDEX, "",
+            "Search", "\OmniTrader_Help.chm", HHCtrl.HH_DISPLAY_SEARCH, "",
+            "Systems", "\Systems.chm", HHCtrl.HH_DISPLAY_TOC, "",
+            "OmniScan", "\Manuals\OmniScan_Help.chm", HHCtrl.HH_DISPLAY_TOC, "",
+            "What's New", "\OmniTrader_Help.chm", HHCtrl.HH_DISPLAY_TOPIC, "HELP1Whats_New_in_this_release.htm",
+            "Quick Start", "\Manuals\QuickStart.pdf", 0, ""}
+        For n As Integer = 0 To asCase.Length - 1 Step 4
+            Item(5, asCase(n)).PerformClick()
+            Assert.Equal(AppPath() & asCase(n + 1), HHCtrl.LastFile)
+            Assert.Equal(asCase(n + 2), HHCtrl.LastCommand)
+            Assert.Equal(asCase(n + 3), HHCtrl.LastTopic)
+            Assert.Contains("could not be shown", HHCtrl.LastMessage)
+        Next
+
+        moMain.mnuHelpOnlineForum.PerformClick()
+        Assert.Equal("https://www.example.com/forum?customer=0", HHCtrl.LastFile)
+        moMain.mnuHelpOnlineTechSupport.PerformClick()
+        Assert.Equal("https://www.example.com/support?customer=0", HHCtrl.LastFile)
+    End Sub
+
+    <Fact>
+    Public Sub AboutShowsTheEditionAndRegistrationRefusesACode()
+        Dim sEdition As String = Nothing, sMessage As String = Nothing
+
+        Dim colShown As List(Of Form) = ClickThrough(moMain.mnuHelpAbout, Sub(oRegistration) Exit Sub, Sub(oAbout) sEdition = oAbout.Controls.Cast(Of Control)().Last(Function(o) TypeOf o Is Label).Text)
+        Assert.IsType(Of frmRegistration)(colShown(0))
+        Assert.IsType(Of frmAbout)(colShown(1))
+        Assert.EndsWith("(Unregistered)", sEdition)
+
+        ClickThrough(moMain.mnuHelpRegistration, Sub(oForm)
+                                                     Find(Of TextBox)(oForm, "txtCode").Text = "1234-5678-9ABC"
+                                                     Find(Of Button)(oForm, "cmdRegister").PerformClick()
+                                                     sMessage = Find(Of Label)(oForm, "lblMessage").Text
+                                                 End Sub)
+        Assert.Equal("The registration code '1234-5678-9ABC' is not valid.", sMessage)
+        Assert.False(OTCore2009.modMain.goSecurity.AuthorizedRT())
+        Assert.Equal(0, OTCore2009.modMain.goSecurity.CustomerNumber)
+    End Sub
+
+    <Fact>
+    Public Sub NewProfileRefusesAForbiddenNameAndOpenOpensTheOneSaved()
+        Dim sSaved As String = Path.Combine(AppPath(), "Profiles", "NewProfile.otp")
+        Dim nListed As Integer = -1
+        Try
+            Dim colShown As List(Of Form) = ClickThrough(moMain.mnuFileNew, Sub(oForm)
+                                                                                Find(Of TextBox)(oForm, "txtProfileName").Text = "Bad/Name"
+                                                                                Press(oForm, "cmdOK")
+                                                                            End Sub)
+            Assert.Equal(2, colShown.Count)
+            Assert.Null(goProfile)
+
+            ClickThrough(moMain.mnuFileNew, Sub(oForm)
+                                                Find(Of TextBox)(oForm, "txtProfileName").Text = "NewProfile"
+                                                Press(oForm, "cmdOK")
+                                            End Sub)
+            Assert.True(File.Exists(sSaved))
+            Assert.Equal("NewProfile", goProfile.Name)
+            Assert.Equal(enuProfileMode.enuEOD, goProfile.ProfileMode)
+
+            goProfile = Nothing
+            ClickThrough(moMain.mnuFileOpen, Sub(oForm)
+                                                 Dim oList As ComboBox = Find(Of ComboBox)(oForm, "cmbProfiles")
+                                                 nListed = oList.Items.Count
+                                                 oList.Text = "NewProfile"
+                                                 Press(oForm, "cmdOpen")
+                                             End Sub)
+            Assert.Equal(0, nListed)
+            Assert.Equal("NewProfile", goProfile.Name)
+            Assert.True(moMain.mnuStrategyFinderVisible)
+        Finally
+            File.Delete(sSaved)
+        End Try
+    End Sub
+
 End Class

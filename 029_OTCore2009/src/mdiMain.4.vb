@@ -66,6 +66,13 @@ Partial Public Class mdiMain
         If WindowState <> FormWindowState.Minimized Then Tile(mnTileMode, False, True)
     End Sub
 
+    ''' <summary>
+    ''' The Window menu (disabled by the designer) serves while child windows are open.
+    ''' </summary>
+    Private Sub mdiMain_MdiChildActivate(ByVal sender As Object, ByVal e As EventArgs) Handles Me.MdiChildActivate
+        mnuWindows.Enabled = MdiChildren.Length > 0
+    End Sub
+
     Public Sub Busy() Implements INSMouse.Busy
         moBusy.Busy()
     End Sub
