@@ -44,4 +44,11 @@ Public Interface IOTDownload
 
     Function VendorSymbol(ByVal sOTSymbol As String, ByVal sOTExchange As String, ByVal nSymbolType As enuSymbolType) As String
 
+    ''' <summary>
+    ''' What the download last did or failed with; empty when it finished.
+    ''' </summary>
+    ReadOnly Property StatusMessage() As String
+
+    ReadOnly Property PercentDone() As Short
+
 End Interface

@@ -14,7 +14,7 @@ Public Class CEODNSData
     Implements ObroVia.IOTDownload
     Implements ObroVia.IOTProcessV2
 
-    Public ReadOnly Property Connected() As Boolean
+    Public ReadOnly Property Connected() As Boolean Implements ObroVia.IOTDownload.Connected
         Get
             Dim sNativeInfo As String = String.Empty
             Try
@@ -25,7 +25,7 @@ Public Class CEODNSData
         End Get
     End Property
 
-    Public ReadOnly Property VendorName() As String
+    Public ReadOnly Property VendorName() As String Implements ObroVia.IOTDownload.VendorName
         Get
             Dim sNativeInfo As String = String.Empty
             Try
@@ -36,7 +36,7 @@ Public Class CEODNSData
         End Get
     End Property
 
-    Public ReadOnly Property QuotesSeperate() As Boolean
+    Public ReadOnly Property QuotesSeperate() As Boolean Implements ObroVia.IOTDownload.QuotesSeperate
         Get
             Dim sNativeInfo As String = String.Empty
             Try
@@ -104,7 +104,7 @@ Public Class CEODNSData
         End Try
     End Sub
 
-    Public Function GetHistory(ByVal sSymbol As String, ByVal sExchange As String, ByVal nType As ObroVia.enuSymbolType, ByVal dStartDate As Date, ByVal dEndDate As Date, ByRef nNumRecs As Short, ByRef adDate() As Date, ByRef afOpen() As Single, ByRef afHigh() As Single, ByRef afLow() As Single, ByRef afClose() As Single, ByRef afVolume() As Single, ByRef afOpenInt() As Single) As Boolean
+    Public Function GetHistory(ByVal sSymbol As String, ByVal sExchange As String, ByVal nType As ObroVia.enuSymbolType, ByVal dStartDate As Date, ByVal dEndDate As Date, ByRef nNumRecs As Short, ByRef adDate() As Date, ByRef afOpen() As Single, ByRef afHigh() As Single, ByRef afLow() As Single, ByRef afClose() As Single, ByRef afVolume() As Single, ByRef afOpenInt() As Single) As Boolean Implements ObroVia.IOTDownload.GetHistory
         Dim sVendorSym As String
         Dim i As Integer
         ' Copied once and passed ByRef, so all retries share the one timeout. A retry gets only
@@ -141,7 +141,7 @@ Public Class CEODNSData
         End Try
     End Function
 
-    Public Function GetQuote(ByVal nNumSymbols As Short, ByRef asSymbols() As String, ByRef asExchange() As String, ByRef anSymbolType() As ObroVia.enuSymbolType, ByVal dQuoteDate As Date, ByRef abSuccess() As Boolean, ByRef afOpen() As Single, ByRef afHigh() As Single, ByRef afLow() As Single, ByRef afClose() As Single, ByRef afVolume() As Single, ByRef afOpenInt() As Single) As Boolean
+    Public Function GetQuote(ByVal nNumSymbols As Short, ByRef asSymbols() As String, ByRef asExchange() As String, ByRef anSymbolType() As ObroVia.enuSymbolType, ByVal dQuoteDate As Date, ByRef abSuccess() As Boolean, ByRef afOpen() As Single, ByRef afHigh() As Single, ByRef afLow() As Single, ByRef afClose() As Single, ByRef afVolume() As Single, ByRef afOpenInt() As Single) As Boolean Implements ObroVia.IOTDownload.GetQuote
         Dim i As Integer
         Dim asVendorSym() As String
         Dim nTimeout As TimeSpan = mnTimeout
@@ -684,8 +684,8 @@ Public Class CEODNSData
     Private msStatusMessage As String
     Private mbConnected As Boolean
     Private mbProcessPending As Boolean
-    Private moGateConn As CGatewayConn
-    Private moDistrConn As CDistributionConn
+    Private moGateConn As New CGatewayConn
+    Private moDistrConn As New CDistributionConn
     Private moLoginResult As CGatewayConn.CLoginResult
 
     Private mbGenerateRunTimeErrors As Boolean

@@ -1,0 +1,124 @@
+Imports System.IO
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Threading
+Imports Xunit
+Imports ObroVia
+
+''' <summary>
+''' The end-of-day download (033 CEODNSData through the OmniData stand-in server), the vendor symbol
+''' table (013) and the data store (004).
+''' </summary>
+Public Class ObroVelTests
+
+    Private Const BARS As String = "Symbol,Date,Open,High,Low,Close,Volume" & vbLf &
+        "MSFT,2009-03-02,16.1,16.3,15.9,16.0,1000" & vbLf & "MSFT,2009-03-03,16.0,16.5,15.8,16.4,1200" & vbLf &
+        "MSFT,2009-03-04,16.4,17.0,16.2,16.9,1500" & vbLf & "IBM,2009-03-03,88.5,90.0,88.0,89.5,700" & vbLf
+
+    ''' <summary>
+    ''' Points the feed's GatewaySrv setting at a loopback port of this machine.
+    ''' </summary>
+    Private Shared Sub SetGateway(ByVal nPort As Integer)
+        modMain.gbAutoTesting = True
+        Directory.CreateDirectory(Path.Combine(BradaTia.AppPath(), "Database"))
+        File.WriteAllText(Path.Combine(BradaTia.AppPath(), "Database", "Nirvana.ini"), "[OmniData]" & vbCrLf & "GatewaySrv=localhost:" & nPort & vbCrLf)
+    End Sub
+
+    Private Shared Function StartServer() As OmniDataServer.COmniDataServer
+        Dim sFolder As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+        Directory.CreateDirectory(sFolder)
+        File.WriteAllText(Path.Combine(sFolder, "users.txt"), "ann,secret" & vbLf)
+        File.WriteAllText(Path.Combine(sFolder, "bars.csv"), BARS)
+        Dim oServer As New OmniDataServer.COmniDataServer("localhost", 0, Path.Combine(sFolder, "users.txt"), Path.Combine(sFolder, "bars.csv"))
+        oServer.Start()
+        SetGateway(oServer.Port)
+        Return oServer
+    End Function
+
+    <Fact>
+    Public Sub DownloadsHistoryAndQuotesThroughGatewayAndDistributionServer()
+        Dim oServer As OmniDataServer.COmniDataServer = StartServer()
+        Try
+            Dim oFeed As New ObroVel.CEODNSData()
+            oFeed.Initialize("ann", "secret", 10, 1, 1)
+            Assert.True(oFeed.Connect())
+            Assert.Equal("localhost", oFeed.DistributionAddress)
+
+            Dim nNumRecs As Short, adDate() As Date = Nothing, afOpen() As Single = Nothing, afHigh() As Single = Nothing
+            Dim afLow() As Single = Nothing, afClose() As Single = Nothing, afVolume() As Single = Nothing, afOpenInt() As Single = Nothing
+            Assert.True(oFeed.GetHistory("MSFT", "", enuSymbolType.enuSymbolTypeStock, #3/3/2009#, #3/4/2009#, nNumRecs, adDate, afOpen, afHigh, afLow, afClose, afVolume, afOpenInt))
+            Assert.Equal(2, nNumRecs)
+            Assert.Equal({#3/3/2009#, #3/4/2009#}, adDate)
+            Assert.Equal({16.4!, 16.9!}, afClose)
+            Assert.Equal({1200.0!, 1500.0!}, afVolume)
+            Assert.True(oFeed.GetHistory("IBM", "", enuSymbolType.enuSymbolTypeStock, #3/1/2009#, #3/31/2009#, nNumRecs, adDate, afOpen, afHigh, afLow, afClose, afVolume, afOpenInt))
+            Assert.Equal(1, nNumRecs)
+            Assert.Equal(88.5!, afOpen(0))
+
+            Dim abSuccess() As Boolean = Nothing
+            Assert.True(oFeed.GetQuote(3, {"IBM", "MSFT", "XYZ"}, {"", "", ""}, {enuSymbolType.enuSymbolTypeStock, enuSymbolType.enuSymbolTypeStock, enuSymbolType.enuSymbolTypeStock}, #3/3/2009#, abSuccess, afOpen, afHigh, afLow, afClose, afVolume, afOpenInt))
+            Assert.Equal({True, True, False}, abSuccess)
+            Assert.Equal(89.5!, afClose(0))
+            Assert.Equal(16.5!, afHigh(1))
+            oFeed.Disconnect()
+            Assert.False(oFeed.Connected)
+        Finally
+            oServer.Stop()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub WrongPasswordIsRefusedWithTheGatewaysMessage()
+        Dim oServer As OmniDataServer.COmniDataServer = StartServer()
+        Try
+            Dim oFeed As New ObroVel.CEODNSData()
+            oFeed.Initialize("ann", "guess", 10, 1, 1)
+            Assert.False(oFeed.Connect())
+            Assert.False(oFeed.Connected)
+            Assert.Equal("localhost: Logon into Gateway server failed: Invalid user name or password.", oFeed.StatusMessage)
+        Finally
+            oServer.Stop()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub CancelStopsALoginTheServerDoesNotAnswer()
+        Dim oSilent As New TcpListener(IPAddress.Loopback, 0)
+        oSilent.Start()
+        Try
+            SetGateway(DirectCast(oSilent.LocalEndpoint, IPEndPoint).Port)
+            Dim oFeed As New ObroVel.CEODNSData()
+            oFeed.Initialize("ann", "secret", 30, 1, 1)
+            Dim oCancel As New Thread(Sub()
+                                          Thread.Sleep(500)
+                                          oFeed.Cancel()
+                                      End Sub)
+            Dim oWatch As Stopwatch = Stopwatch.StartNew()
+            oCancel.Start()
+            Assert.False(oFeed.Connect())
+            Assert.True(oWatch.Elapsed.TotalSeconds < 10)
+            Assert.Equal("Canceled by the user.", oFeed.StatusMessage)
+        Finally
+            oSilent.Stop()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub VendorSymbolTranslatesToTheVendorAndBack()
+        Dim oUtils As OTVendorUtils2009.CVendorsUtils = OTVendorUtils2009.CVendorsUtils.GetInstance()
+        oUtils.InitDatabase(BradaTia.AppPath() & "\Dlls\Vendors.otd")
+        Assert.Equal("SPX.X", oUtils.VendorSymbol(-1, "NSData", "$SPX", "US", "", enuSymbolType.enuSymbolTypeIndex))
+        Assert.Equal("$SPX", oUtils.GalvevanSymbol(-1, "NSData", "SPX.X", "US", "", enuSymbolType.enuSymbolTypeIndex))
+        Assert.Equal("MSFT", oUtils.VendorSymbol(-1, "NSData", "MSFT", "US", "", enuSymbolType.enuSymbolTypeStock))
+    End Sub
+
+    <Fact>
+    Public Sub DataStoreOpensAndCloses()
+        Dim oLib As New OTDataStoreAPI2009.CDataStoreLib()
+        oLib.Initialize()
+        Assert.NotNull(OTDataStoreAPI2009.goDataStore)
+        oLib.Terminate()
+        Assert.Null(OTDataStoreAPI2009.goDataStore)
+    End Sub
+
+End Class
