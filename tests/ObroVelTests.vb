@@ -6,8 +6,8 @@ Imports Xunit
 Imports ObroVia
 
 ''' <summary>
-''' The end-of-day download (033 CEODNSData through the OmniData stand-in server), the vendor symbol
-''' table (013) and the data store (004).
+''' The end-of-day download (033 CEODNSData through the OmniData stand-in server), the screening rules
+''' of the criteria library (033), the vendor symbol table (013) and the data store (004).
 ''' </summary>
 Public Class ObroVelTests
 
@@ -101,6 +101,57 @@ Public Class ObroVelTests
         Finally
             oSilent.Stop()
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' A new rule made in the fundamental rule editor and saved with OK; the library drops leftovers of
+    ''' an earlier run first.
+    ''' </summary>
+    Private Shared Function NewRuleEditor(ByVal sName As String) As ObroVel.frmFundamentalRuleEditor
+        modMain.gbAutoTesting = True
+        ObroVel.CCriteriaRuleLibrary.GetInstance().DeleteRule(sName)
+        Dim oForm As New ObroVel.frmFundamentalRuleEditor()
+        oForm.Initialize(New ObroVel.CCriteriaRule(""), False)
+        oForm.Show()
+        oForm.txtName.Text = sName
+        Return oForm
+    End Function
+
+    <Fact>
+    Public Sub RangeAndFormulaRulesAreSavedToTheLibraryAndReadBack()
+        Using oForm As ObroVel.frmFundamentalRuleEditor = NewRuleEditor("LowPE")
+            oForm.ctlRange.FieldShortName = "PE"
+            oForm.ctlRange.UpperValue = 20
+            oForm.ctlRange.LowerValue = 5.5D
+            oForm.cmdOK.PerformClick()
+            Assert.Equal(DialogResult.OK, oForm.DialogResult)
+        End Using
+        Using oForm As ObroVel.frmFundamentalRuleEditor = NewRuleEditor("GoodEarnings")
+            oForm.optFormula.Checked = True
+            oForm.txtFormula.Text = "[EPS] > 1 AND [DivYield] > 2"
+            oForm.cmdOK.PerformClick()
+        End Using
+
+        ObroVel.CCriteriaRuleLibrary.GetInstance().Dispose()
+        Dim oLibrary As ObroVel.CCriteriaRuleLibrary = ObroVel.CCriteriaRuleLibrary.GetInstance()
+        Dim oRange As ObroVel.CCriteriaRule = oLibrary.GetRuleByName("LowPE")
+        Assert.Equal(ObroVel.enuCriteriaRuleType.enuFundamentalRangeBoth, oRange.CriteriaRuleType)
+        Assert.Equal("[PE] >= 5.5 AND [PE] <= 20 AND [PE] IS NOT NULL", oRange.SQLText)
+        Assert.Equal("<CriteriaRule name=""LowPE"" type=""3"" count=""0"" desc="""" symbol="""" field=""PE"" fieldDisplay=""P/E Ratio"" usePercent=""0"" upperValue=""20"" lowerValue=""5.5"">P/E Ratio from 5.5 to 20</CriteriaRule>", oRange.Script)
+        Dim oFormula As ObroVel.CCriteriaRule = oLibrary.GetRuleByName("GoodEarnings")
+        Assert.Equal(ObroVel.enuCriteriaRuleType.enuFundamentalFormula, oFormula.CriteriaRuleType)
+        Assert.Equal("[EPS] > 1 AND [DivYield] > 2", oFormula.SQLText)
+        Assert.True(OTVBA2009.CNamedFormulaMgr.GetInstance().NameExists("GoodEarnings"))
+    End Sub
+
+    <Fact>
+    Public Sub RuleWithoutNameIsRefused()
+        Using oForm As ObroVel.frmFundamentalRuleEditor = NewRuleEditor("")
+            Dim nRules As Integer = ObroVel.CCriteriaRuleLibrary.GetInstance().Count
+            oForm.cmdOK.PerformClick()
+            Assert.True(oForm.Visible)
+            Assert.Equal(nRules, ObroVel.CCriteriaRuleLibrary.GetInstance().Count)
+        End Using
     End Sub
 
     <Fact>

@@ -9,7 +9,7 @@ Imports ObroVia.modOTError
 ''' One screening rule. Its type decides what is written out and whether its filter is fixed text or
 ''' built from percentiles.
 ''' </summary>
-<ComClass("23A069FA-AED2-4F65-BBE1-AECED8BF9C38", "9E192F4D-D80B-4E65-BCEB-D2E96DB247A2", "30746D84-E5DC-4302-BC5C-B80153E24219")> Public Class CCriteriaRule
+<ComClass("23A069FA-AED2-4F65-BBE1-AECED8BF9C38", "9E192F4D-D80B-4E65-BCEB-D2E96DB247A2", "30746D84-E5DC-4302-BC5C-B80153E24219")> Partial Public Class CCriteriaRule
 	'local variable(s) to hold property value(s)
 	Private msName As String 'local copy
 	Private msRuleText As String 'local copy

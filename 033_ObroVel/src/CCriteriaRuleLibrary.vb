@@ -104,6 +104,7 @@ Public Class CCriteriaRuleLibrary
         Try
             If moCriteriaLibrary Is Nothing Then
                 moCriteriaLibrary = New CCriteriaRuleLibrary
+                LoadCriteriaLibrary(DBCriteriaLibrary)
             End If
             Return moCriteriaLibrary
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sNativeStack)
@@ -480,7 +481,7 @@ Public Class CCriteriaRuleLibrary
         Dim sNewName As String
         Dim sNativeStack As String = String.Empty
         Try
-            Dim oDBReader As OleDbDataReader
+            Dim oDBReader As System.Data.Common.DbDataReader
             Dim oCriteriaRule As CCriteriaRule
             Dim oNamedFormula As CNamedFormula
             Dim iCount As Integer

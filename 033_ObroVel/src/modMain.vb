@@ -65,7 +65,7 @@ Public Module modMain
     ''' <summary>
     ''' These shared managers are Nothing until created, so callers must not assume they exist.
     ''' </summary>
-    Public goSymbolListManager As CSymbolListManager
+    Public goSymbolListManager As New CSymbolListManager
     Public goGroupsManager As CCustomGroupManager
     Public gsComputerId As String = ""
     Friend gbAdminMsgSaved As Boolean
