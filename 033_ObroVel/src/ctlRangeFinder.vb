@@ -26,6 +26,7 @@ Public Class ctlRangeFinder
 
     Public Sub New()
         DoubleBuffered = True
+        BorderStyle = BorderStyle.FixedSingle
     End Sub
 
     Public ReadOnly Property MinValue() As Double

@@ -29,6 +29,7 @@ Public Class frmFundamentalRuleEditor
         optRange.SetBounds(8, 62, 120, 22)
         optFormula.SetBounds(140, 62, 120, 22)
         ctlRange.SetBounds(8, 88, 400, 200)
+        ctlRange.ShowInstantRuleUpdate = False
         grpFormula.SetBounds(8, 88, 400, 200)
         cmdOK.SetBounds(250, 300, 75, 24)
         cmdCancel.SetBounds(333, 300, 75, 24)
