@@ -82,6 +82,14 @@ Public Class ObroVelTests
     End Sub
 
     <Fact>
+    Public Sub DownloadBeforeInitializeFailsWithItsCode()
+        Dim oFeed As New ObroVel.CEODNSData()
+        Dim nNumRecs As Short, adDate() As Date = Nothing, afValues() As Single = Nothing
+        Dim ex As ObroVel.CNSException = Assert.Throws(Of ObroVel.CNSException)(Function() oFeed.GetHistory("MSFT", "", enuSymbolType.enuSymbolTypeStock, #3/3/2009#, #3/4/2009#, nNumRecs, adDate, afValues, afValues, afValues, afValues, afValues, afValues))
+        Assert.Equal(ObroVel.enuNSError.enuNotInitialized, ex.ErrorCode)
+    End Sub
+
+    <Fact>
     Public Sub CancelStopsALoginTheServerDoesNotAnswer()
         Dim oSilent As New TcpListener(IPAddress.Loopback, 0)
         oSilent.Start()

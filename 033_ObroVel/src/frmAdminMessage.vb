@@ -2,7 +2,7 @@
 ''' Shows the administrator's message that the gateway sends with a login.
 ''' </summary>
 Public Class frmAdminMessage
-    Inherits Form
+    Inherits ObroVia.frmBase
 
     Private ReadOnly txtMessage As New TextBox
     Private ReadOnly cmdOK As New Button
@@ -12,7 +12,6 @@ Public Class frmAdminMessage
         txtMessage.ReadOnly = True
         txtMessage.ScrollBars = ScrollBars.Vertical
         txtMessage.Dock = DockStyle.Fill
-        cmdOK.Text = TL("OK")
         cmdOK.Dock = DockStyle.Bottom
         cmdOK.DialogResult = DialogResult.OK
         Controls.Add(txtMessage)
@@ -20,6 +19,10 @@ Public Class frmAdminMessage
         AcceptButton = cmdOK
         StartPosition = FormStartPosition.CenterScreen
         Size = New Size(420, 300)
+    End Sub
+
+    Protected Overrides Sub TranslateForm()
+        cmdOK.Text = TL("OK")
     End Sub
 
     Public Sub DisplayMessage(ByVal sTitle As String, ByVal sText As String)
