@@ -153,7 +153,7 @@ Public Class CBinaryData
             Dim nKind As Byte = oReader.ReadByte()
             Dim bArray As Boolean = (nKind And &H80) <> 0
             Dim nCount As Integer = If(bArray, oReader.ReadInt32(), 1)
-            Dim oValues As Array = Array.CreateInstance(TypeOfKind(CType(nKind And &H7F, enuKind)), nCount)
+            Dim oValues As Array = Array.CreateInstance(maTypes(nKind And &H7F), nCount)
             For nValue As Integer = 0 To nCount - 1
                 Select Case CType(nKind And &H7F, enuKind)
                     Case enuKind.enuByte : oValues.SetValue(oReader.ReadByte(), nValue)
@@ -180,14 +180,13 @@ Public Class CBinaryData
         Return abData
     End Function
 
+    ''' <summary>
+    ''' The type of each kind of value, by its number.
+    ''' </summary>
     Private Shared ReadOnly maTypes() As System.Type = {Nothing, GetType(Byte), GetType(Short), GetType(Integer), GetType(Single), GetType(Date), GetType(String)}
 
     Private Shared Function KindOf(ByVal oType As System.Type) As enuKind
         Return CType(Array.IndexOf(maTypes, oType), enuKind)
-    End Function
-
-    Private Shared Function TypeOfKind(ByVal nKind As enuKind) As System.Type
-        Return maTypes(nKind)
     End Function
 
 End Class

@@ -36,10 +36,12 @@ Public Class CConnection
 
     Public Sub Connect()
         moClient = New TcpClient(moEndPoint.AddressFamily)
-        If Not moClient.ConnectAsync(moEndPoint.Address, moEndPoint.Port).Wait(TimeSpan.FromSeconds(ConnectTimeout)) Then
+        Dim oConnecting As IAsyncResult = moClient.BeginConnect(moEndPoint.Address, moEndPoint.Port, Nothing, Nothing)
+        If Not oConnecting.AsyncWaitHandle.WaitOne(TimeSpan.FromSeconds(ConnectTimeout)) Then
             moClient.Close()
             Throw New CNSException(enuNSError.enuTimeout, String.Format("Timeout: no answer from {0}.", moEndPoint))
         End If
+        moClient.EndConnect(oConnecting)
         moClient.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.KeepAlive, KeepAlive)
         moStream = moClient.GetStream()
         mbClosed = False
