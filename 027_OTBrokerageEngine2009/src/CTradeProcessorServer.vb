@@ -242,7 +242,7 @@ Friend Class CTradeProcessorServer
 
             If goBrokerManager.DefaultBroker.OpenPositionCollection.ContainsPosition(sAccountName, oOrder.Symbol, _
                         oOrder.Country, oOrder.Exchange, oOrder.SymbolType) Then
-                Dim oPosition As IPosition = goBrokerManager.DefaultBroker.OpenPositionCollection.get_Position(sAccountName, oOrder.Symbol, _
+                Dim oPosition As IPosition = goBrokerManager.DefaultBroker.OpenPositionCollection.Position(sAccountName, oOrder.Symbol, _
                         oOrder.Country, oOrder.Exchange, oOrder.SymbolType)
                 bHasPosition = (oPosition.AggregateQuantity <> 0 OrElse Not oPosition.CloseableQuantity = 0 OrElse Not oPosition.PendingBuyQuantity = 0 OrElse oPosition.PendingSellQuantity <> 0)
             End If
@@ -260,7 +260,7 @@ Friend Class CTradeProcessorServer
             If goBrokerManager.DefaultBroker.OpenOrderCollection.ContainsOrderEx(sAccountName, oOrder.Symbol, _
                        oOrder.Country, oOrder.Exchange, oOrder.SymbolType) Then
 
-                aOrders = goBrokerManager.DefaultBroker.OpenOrderCollection.get_OrdersEx(sAccountName, oOrder.Symbol, _
+                aOrders = goBrokerManager.DefaultBroker.OpenOrderCollection.OrdersEx(sAccountName, oOrder.Symbol, _
                         oOrder.Country, oOrder.Exchange, oOrder.SymbolType)
                 If aOrders IsNot Nothing AndAlso aOrders.Length > 0 Then
                     For Each oExistingOrder In aOrders

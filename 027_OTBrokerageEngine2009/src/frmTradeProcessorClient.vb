@@ -168,15 +168,15 @@ Friend Class frmTradeProcessorClient
         If Not mbEliteTrader Then
 
             If Not IsNumeric(Me.txtPort.Text) Then
-                MsgBox(TL("Port needs to be a numeric value."), MsgBoxStyle.Exclamation, TL("Invalid Port Number"))
+                If Not gbAutoTesting Then MsgBox(TL("Port needs to be a numeric value."), MsgBoxStyle.Exclamation, TL("Invalid Port Number"))
                 Return False
             ElseIf CInt(Me.txtPort.Text) < 0 Then
-                MsgBox(TL("Port needs to be a positive number."), MsgBoxStyle.Exclamation, TL("Invalid Port Number"))
+                If Not gbAutoTesting Then MsgBox(TL("Port needs to be a positive number."), MsgBoxStyle.Exclamation, TL("Invalid Port Number"))
                 Return False
             End If
 
             If Not IsNumeric(Me.txtSendTimeout.Text) Then
-                MsgBox(TL("Timeout needs to be a numeric value."), MsgBoxStyle.Exclamation, TL("Invalid Timeout"))
+                If Not gbAutoTesting Then MsgBox(TL("Timeout needs to be a numeric value."), MsgBoxStyle.Exclamation, TL("Invalid Timeout"))
                 Return False
             End If
 

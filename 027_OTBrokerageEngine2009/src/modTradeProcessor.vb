@@ -42,7 +42,7 @@ Friend Class CTradeProcessorClient
     End Sub
 
 
-    Friend Property SendTrades(ByVal sBroker As String, ByVal sAccountName As String, ByVal bEliteTrader As Boolean) As Boolean
+    Default Friend Property SendTrades(ByVal sBroker As String, ByVal sAccountName As String, ByVal bEliteTrader As Boolean) As Boolean
         Get
             ' EliteTrader accounts get their own broker key and their own INI section,
             ' "TradeProcessor_EliteTrader_<broker>", separate from the plain broker's flags.
