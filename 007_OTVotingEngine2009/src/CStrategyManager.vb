@@ -1,0 +1,153 @@
+Option Strict Off
+Option Explicit On
+
+Imports System.IO
+Imports ObroVia
+Imports BradaTia
+
+''' <summary>
+''' The strategy manager (the program's goVote): the strategies of the Strategies folder, their
+''' blocks' settings, the time frames they run in, and the flowchart editor. A strategy file keeps
+''' its time frames in section "Strategy" of its INI table (AllTimeFrames, TimeFrames).
+''' </summary>
+Public Class CStrategyManager
+
+    Private Const STRATEGY_SECTION As String = "Strategy"
+    Private mcolTimeFrames As New SortedList
+
+    ''' <summary>
+    ''' The time frames strategies are analysed in: daily, weekly and monthly bars, and for a
+    ''' profile that isn't end-of-day also 1, 5, 15 and 60 minute bars.
+    ''' </summary>
+    Public Sub New()
+        Dim bIntraday As Boolean = goProfile IsNot Nothing AndAlso Not goProfile.IsEODProfile
+        If bIntraday Then
+            For Each nMinutes As Short In New Short() {1, 5, 15, 60}
+                AddTimeFrame(enuPeriodicity.enuPeriodMinutes, nMinutes)
+            Next
+        End If
+        AddTimeFrame(enuPeriodicity.enuPeriodDaily, 1)
+        AddTimeFrame(enuPeriodicity.enuPeriodWeekly, 1)
+        AddTimeFrame(enuPeriodicity.enuPeriodMonthly, 1)
+    End Sub
+
+    Private Sub AddTimeFrame(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short)
+        Dim oPeriod As New CPeriod(nPeriodicity, nCompression)
+        oPeriod.Analyze = True
+        mcolTimeFrames.Add(oPeriod, oPeriod)
+    End Sub
+
+    Public Shared Function StrategiesPath() As String
+        Return AppPath() & "\Strategies\"
+    End Function
+
+    ''' <summary>
+    ''' The names of the strategy files of the Strategies folder, sorted.
+    ''' </summary>
+    Public Function GetStrategyNames(ByRef asStrategies() As String) As Integer
+        Dim sFolder As String = StrategiesPath().Replace("\"c, Path.DirectorySeparatorChar)
+        Dim colNames As New List(Of String)
+        If Directory.Exists(sFolder) Then
+            For Each sFile As String In Directory.GetFiles(sFolder, "*.ots")
+                colNames.Add(Path.GetFileNameWithoutExtension(sFile))
+            Next
+        End If
+        colNames.Sort(StringComparer.OrdinalIgnoreCase)
+        asStrategies = colNames.ToArray()
+        Return asStrategies.Length
+    End Function
+
+    ''' <summary>
+    ''' Asks for the name of a new strategy, offering the first free one after sName ("Name 2",
+    ''' "Name 3"...). False when the user cancels or gives a name that is taken.
+    ''' </summary>
+    Public Shared Function GetNewPath(ByVal sName As String, ByVal sGroup As String, ByRef sNewPath As String, ByRef sNewName As String) As Boolean
+        Dim nCount As Integer = 2
+        Dim sFree As String = sName
+        Do While File.Exists((StrategiesPath() & sFree & ".ots").Replace("\"c, Path.DirectorySeparatorChar))
+            sFree = sName & " " & nCount
+            nCount += 1
+        Loop
+        If Not gbAutoTesting Then
+            sFree = Trim(InputBox(TL("Name of the new strategy:"), TL("Save Strategy As"), sFree))
+            If Len(sFree) = 0 Then Return False
+            If File.Exists((StrategiesPath() & sFree & ".ots").Replace("\"c, Path.DirectorySeparatorChar)) Then
+                MsgBox(TL("The strategy %1 already exists.", sFree), MsgBoxStyle.Exclamation)
+                Return False
+            End If
+        End If
+        sNewName = sFree
+        sNewPath = StrategiesPath() & sFree & ".ots"
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' The tree of strategy sName; an empty tree when there is no such strategy.
+    ''' </summary>
+    Public Function GetTree(ByVal sName As String) As CVotingTree
+        Return CVotingTree.Load(StrategiesPath() & sName & ".ots", ProfilePath(), "")
+    End Function
+
+    ''' <summary>
+    ''' Saves oTree as strategy sName.
+    ''' </summary>
+    Public Sub SaveTree(ByVal sName As String, ByVal oTree As CVotingTree)
+        Directory.CreateDirectory(StrategiesPath().Replace("\"c, Path.DirectorySeparatorChar))
+        oTree.Save(StrategiesPath() & sName & ".ots")
+    End Sub
+
+    ''' <summary>
+    ''' Fills colList with every strategy's settings: colList(strategy)(block ID)(setting) = value.
+    ''' </summary>
+    Public Sub GetParameterList(ByVal colList As SortedList)
+        Dim asStrategies() As String
+        GetStrategyNames(asStrategies)
+        For Each sStrategy As String In asStrategies
+            Dim colBlocks As New SortedList(New CaseInsensitiveComparer)
+            For Each oBlock As CStrategyBlockBase In GetTree(sStrategy).GetStrategies().Values
+                If TypeOf oBlock Is CBlockBase Then colBlocks.Add(oBlock.UniqueID, CType(oBlock, CBlockBase).GetParameters())
+            Next
+            colList(sStrategy) = colBlocks
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Sets and saves the settings colList names, in the shape GetParameterList gives.
+    ''' </summary>
+    Public Sub SetParameters(ByVal colList As SortedList)
+        For Each sStrategy As String In colList.Keys
+            Dim sPath As String = StrategiesPath() & sStrategy & ".ots"
+            Dim colBlocks As SortedList = colList(sStrategy)
+            For Each oBlock As CStrategyBlockBase In GetTree(sStrategy).GetStrategies().Values
+                If colBlocks.Contains(oBlock.UniqueID) AndAlso TypeOf oBlock Is CBlockBase Then
+                    CType(oBlock, CBlockBase).SetParameters(colBlocks(oBlock.UniqueID))
+                    oBlock.SaveSettings(sPath, False)
+                End If
+            Next
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' The time frames, as parallel arrays of periodicity and compression.
+    ''' </summary>
+    Public Sub PCArrays(ByRef apc() As enuPeriodicity, ByRef aiCompressions() As Short)
+        ReDim apc(mcolTimeFrames.Count - 1)
+        ReDim aiCompressions(mcolTimeFrames.Count - 1)
+        Dim i As Integer
+        For Each oPeriod As CPeriod In mcolTimeFrames.Values
+            apc(i) = oPeriod.Periodicity
+            aiCompressions(i) = oPeriod.Compression
+            i += 1
+        Next
+    End Sub
+
+    Public Function Period(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) As CPeriod
+        Return mcolTimeFrames(New CPeriod(nPeriodicity, nCompression))
+    End Function
+
+    Private Function ProfilePath() As String
+        If goProfile Is Nothing Then Return ""
+        Return goProfile.ProfileDatabase
+    End Function
+
+End Class
