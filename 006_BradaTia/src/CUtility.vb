@@ -20,7 +20,7 @@ Public Class CUtility
     ''' <summary>
     ''' The value of sKey in [sSection] of a Windows INI file, or "".
     ''' </summary>
-    Private Shared Function ReadIniString(ByVal sIniPath As String, ByVal sSection As String, ByVal sKey As String) As String
+    Public Shared Function ReadIniString(ByVal sIniPath As String, ByVal sSection As String, ByVal sKey As String) As String
         Dim sFile As String = sIniPath.Replace("\"c, Path.DirectorySeparatorChar)
         Dim bInSection As Boolean
 

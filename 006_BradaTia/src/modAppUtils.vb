@@ -21,4 +21,11 @@ Public Module modAppUtils
         Return If(oEntry Is Nothing, "OT2009", oEntry.GetName().Name)
     End Function
 
+    ''' <summary>
+    ''' The product's name as the program reports it to its services: its executable's name.
+    ''' </summary>
+    Public Function GetProductName() As String
+        Return AppName()
+    End Function
+
 End Module

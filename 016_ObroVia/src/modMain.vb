@@ -21,4 +21,9 @@ Public Module modMain
     ''' </summary>
     Public gnInternetTimeOut As Integer
 
+    ''' <summary>
+    ''' The running process's status text and its message pump, for code that waits.
+    ''' </summary>
+    Public goProcess As New CProcessStatus
+
 End Module

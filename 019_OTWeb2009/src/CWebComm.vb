@@ -1,4 +1,5 @@
-Imports ObroVia.IOrder
+Imports enuOrderAction = ObroVia.IOrder.enuOrderAction
+Imports enuOrderType = ObroVia.IOrder.enuOrderType
 Imports System.Collections.Specialized
 Imports System.Windows.Forms
 Imports ObroVia
@@ -26,6 +27,14 @@ Public Class CWebComm
     Private mbCheckedMessages As Boolean
 
     Private Const OT_SITE_KEY As String = "YOUR_SITE_KEY"
+
+    ''' <summary>
+    ''' The service's address is the OTWebService entry of [WebServices] in Database\OTWeb.ini.
+    ''' </summary>
+    Public Sub New()
+        moOTWebService = New OTWebService.OTWebService
+        moOTWebService.Url = CUtility.ReadIniString(AppPath() & "\Database\OTWeb.ini", "WebServices", "OTWebService")
+    End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
 
