@@ -9,6 +9,7 @@ Imports System.Runtime.Remoting.Proxies
 Imports Xunit
 Imports ObroVia
 Imports OTWeb2009
+Imports QualeZa
 
 ''' <summary>
 ''' The program's web services against their stand-ins under stubs/, each started here on a free
@@ -21,13 +22,17 @@ Public Class WebServicesTests
     Private ReadOnly msData As String = Path.Combine(Path.GetTempPath(), "otweb" & Guid.NewGuid().ToString("N"))
     Private moServer As HttpListener
     Private moWebComm As CWebComm
+    Private moFolioView As frmFolioView
+    Private moFocusList As CFake
 
     Public Sub New()
-        modMain.gbAutoTesting = True
+        ObroVia.modMain.gbAutoTesting = True
+        If ObroVia.modMain.goMouse Is Nothing Then ObroVia.modMain.goMouse = New BradaTia.CBusy
         Directory.CreateDirectory(msData)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        If moFolioView IsNot Nothing Then moFolioView.Close()
         If moWebComm IsNot Nothing Then moWebComm.Dispose()
         If moServer IsNot Nothing Then moServer.Close()
         Directory.Delete(msData, True)
@@ -133,7 +138,8 @@ Public Class WebServicesTests
     <Fact>
     Public Sub NewMessagesAreShownOnce()
         Dim oWebComm As CWebComm = StartWebComm("messages.txt", "17" & vbTab & "2" & vbLf & "17" & vbTab & "2" & vbLf & "17" & vbTab & "3" & vbLf & "99" & vbTab & "1")
-        Dim oSignalWatch As New CFakeSignalWatch
+        ' The main program's window stands at 200,100 and is 800x600.
+        Dim oSignalWatch As New CFake(GetType(IOTSignalWatch), Function(o) New Object() {Nothing, New CWindow()})
         Dim oWatch As IOTSignalWatch = oSignalWatch.GetTransparentProxy()
         Dim sIni As String = Path.Combine(msData, "ot.otd")
 
@@ -142,7 +148,7 @@ Public Class WebServicesTests
 
         Dim oNotify As frmMessageNotify = Application.OpenForms.OfType(Of frmMessageNotify)().Single()
         Try
-            Assert.Equal(1, oSignalWatch.mnCalls)
+            Assert.Equal(1, oSignalWatch.Calls.Count)
             Assert.Equal(New Point(1000 - oNotify.Width, 700 - oNotify.Height), oNotify.Location)
             Dim sCounts As String = oNotify.Controls.OfType(Of Label)().First(Function(o) Not TypeOf o Is LinkLabel).Text
             Assert.Contains("Subscriptions: 2", sCounts)
@@ -161,8 +167,8 @@ Public Class WebServicesTests
         moWebComm = New CWebComm()
         Try
             Dim oWatch As Stopwatch = Stopwatch.StartNew()
-            ' The check lets the user in when the service can't be reached, after its 5 seconds.
-            Assert.True(moWebComm.DoSubscriptionCheck("ann", "pw1", "KEY"))
+            ' No login date comes back once its 5 seconds have passed.
+            Assert.Equal(Date.MinValue, moWebComm.LoginUser("Feed", "ann", "RT", "OT2009", "14.3", "1", "Linux", "PC1", "s1", "h1", "c1", ""))
             Assert.InRange(oWatch.Elapsed.TotalSeconds, 4.5, 15)
         Finally
             oSilent.Stop()
@@ -170,21 +176,130 @@ Public Class WebServicesTests
     End Sub
 
     ''' <summary>
-    ''' The main program as CWebComm sees it: its main window stands at 200,100 and is 800x600.
+    ''' The FOLIOfn service's stand-in on a user (ann, pw1) whose account A1 holds $6000 cash and folio F1
+    ''' (Growth) of IBM and MSFT, $1000 each; the account window opened as the program opens it,
+    ''' and the login tried with sPassword.
     ''' </summary>
-    Private Class CFakeSignalWatch
-        Inherits RealProxy
-        Public mnCalls As Integer
+    Private Function LogIn(ByVal sPassword As String) As frmFolioView
+        File.WriteAllText(Path.Combine(msData, "folio.xml"), "<folioData xmlns=""http://foliofn.com/ws""><user loginId=""ann"" password=""pw1"">" & _
+            "<account accountNumber=""A1"" accountName=""Ann""><cash>6000</cash><folios><folioNumber>F1</folioNumber></folios></account></user>" & _
+            "<folio><folioName>Growth</folioName><folioNumber>F1</folioNumber><accountNumber>A1</accountNumber><holdings>" & _
+            "<holding symbol=""IBM"" companyName=""IBM Corp"" quantity=""10"" costBasis=""900"" price=""100"" weight=""50"" />" & _
+            "<holding symbol=""MSFT"" companyName=""Microsoft"" quantity=""20"" costBasis=""1200"" price=""50"" weight=""50"" /></holdings></folio></folioData>")
+        Dim nPort As Integer = FreePort()
+        moServer = FolioServer.modServer.Start(nPort, Path.Combine(msData, "folio.xml"))
+        SetServiceAddress("FolioService", nPort)
+        Dim oPositions As DAO.Database = New DAO.DBEngine().OpenDatabase(BradaTia.modAppUtils.AppPath() & "\Brokerage\Brokerage.otd")
+        oPositions.Execute("DELETE FROM [FolioPositions]")
+        oPositions.Close()
+        Dim sIni As String = Path.Combine(msData, "ot.otd")
+        Dim oIni As New BradaTia.CIni(sIni, "FolioFN")
+        oIni.SaveData("FolioFN Options", "ConnectionTimeout", 3)
+        oIni.Dispose()
 
-        Public Sub New()
-            MyBase.New(GetType(IOTSignalWatch))
+        moFocusList = New CFake(GetType(INSBrokerComm), Function(o) New Object() {Nothing})
+        Dim oSymbol As CFake = Nothing
+        oSymbol = New CFake(GetType(INSSymbol), Function(o) New Object() {If(o.MethodName = "GetSymbol", oSymbol.GetTransparentProxy(), _
+            If(o.MethodName = "get_SymbolType", CObj(enuSymbolType.enuSymbolTypeStock), If(o.MethodName = "get_Country", "US", If(o.MethodName.StartsWith("get_") OrElse o.MethodName = "GetString", "", Nothing))))})
+        Call New CFOLIOfnLib().ShowFolioManager(moFocusList.GetTransparentProxy(), oSymbol.GetTransparentProxy(), sIni)
+        moFolioView = Application.OpenForms.OfType(Of frmFolioView)().Single()
+        moFolioView.txtUserID.Text = "ann"
+        moFolioView.txtPassword.Text = sPassword
+        moFolioView.cmdLogin.PerformClick()
+        Return moFolioView
+    End Function
+
+    Private Shared Function Shown(ByVal oGrid As DataGridView, ByVal sColumn As String) As String
+        Return String.Join(",", oGrid.Rows.Cast(Of DataGridViewRow)().Select(Function(o) CType(o.DataBoundItem, DataRowView).Item(sColumn)))
+    End Function
+
+    ''' <summary>
+    ''' The service's folio orders as its data file now holds them.
+    ''' </summary>
+    Private Function ServiceOrders() As List(Of WSFOLIOfn.folioOrderStatus)
+        Using oFile As New FileStream(Path.Combine(msData, "folio.xml"), FileMode.Open)
+            Return CType(New Xml.Serialization.XmlSerializer(GetType(FolioServer.CFolioData)).Deserialize(oFile), FolioServer.CFolioData).Orders
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub FolioLoginWithAWrongPasswordIsRefused()
+        Dim oView As frmFolioView = LogIn("wrong")
+        Assert.Contains("Login Failure", oView.lblStatus.Text)
+        Assert.Null(oView.grdAccounts.DataSource)
+    End Sub
+
+    <Fact>
+    Public Sub FolioViewShowsAccountsFoliosAndHoldings()
+        Dim oView As frmFolioView = LogIn("pw1")
+        Assert.Equal("A1", Shown(oView.grdAccounts, "Account Number"))
+        Assert.Equal("8000", Shown(oView.grdAccounts, "Total Value"))
+        Assert.Equal("Growth", Shown(oView.grdFolios, "Folio Name"))
+        Assert.Equal("IBM,MSFT", Shown(oView.grdHoldings, "Symbol"))
+        Assert.Equal("12.5,12.5", Shown(oView.grdHoldings, "Current %"))
+        Assert.Contains("SetPositionInFL(IBM,", moFocusList.Calls(0))
+    End Sub
+
+    <Fact>
+    Public Sub FolioBuyPlacesAnOrderForItsTarget()
+        Dim oView As frmFolioView = LogIn("pw1")
+        oView.txtSymbol.Text = "AAPL"
+        oView.txtTarget.Text = "10"
+        oView.cmdBuy.PerformClick()
+
+        ' 10 % of the account's $8000.
+        Dim oOrder As WSFOLIOfn.instrumentOrderStatus = ServiceOrders().Single().instrumentOrders.Single()
+        Assert.Equal("AAPL", oOrder.symbol)
+        Assert.Equal(WSFOLIOfn.orderIntention.BUY_TO_OPEN, oOrder.intention)
+        Assert.Equal(800D, oOrder.amount)
+        Assert.Equal("AAPL", Shown(oView.grdOrders, "Symbol"))
+        Assert.Equal("Pending", Shown(oView.grdOrders, "Status"))
+    End Sub
+
+    <Fact>
+    Public Sub FolioRebalanceSellsDownToTheNewTarget()
+        Dim oView As frmFolioView = LogIn("pw1")
+        CType(oView.grdHoldings, DataGridView).Rows(0).Cells("Target %").Value = 10.0F
+        oView.cmdRebalance.PerformClick()
+
+        ' IBM's $1000 down to 10 % of $8000; MSFT stays at its 12.5 %.
+        Dim oOrder As WSFOLIOfn.instrumentOrderStatus = ServiceOrders().Single().instrumentOrders.Single()
+        Assert.Equal("IBM", oOrder.symbol)
+        Assert.Equal(WSFOLIOfn.orderIntention.SELL_TO_CLOSE, oOrder.intention)
+        Assert.Equal(200D, oOrder.amount)
+    End Sub
+
+    <Fact>
+    Public Sub FolioCancelCancelsThePendingOrder()
+        Dim oView As frmFolioView = LogIn("pw1")
+        oView.txtSymbol.Text = "AAPL"
+        oView.cmdBuy.PerformClick()
+        Assert.Equal("AAPL", Shown(oView.grdOrders, "Symbol"))
+
+        oView.cmdCancelOrders.PerformClick()
+        Assert.Equal(WSFOLIOfn.orderStateType.CANCELED, ServiceOrders().Single().orderState.Value)
+        Assert.Equal("", Shown(oView.grdOrders, "Symbol"))
+    End Sub
+
+    ''' <summary>
+    ''' What the program hands the library (an interface of ObroVia): each call is noted, and answered
+    ''' by fnAnswer with the result and the ByRef values.
+    ''' </summary>
+    Private Class CFake
+        Inherits RealProxy
+        Public ReadOnly Calls As New List(Of String)
+        Private ReadOnly mfnAnswer As Func(Of IMethodCallMessage, Object())
+
+        Public Sub New(ByVal oType As Type, ByVal fnAnswer As Func(Of IMethodCallMessage, Object()))
+            MyBase.New(oType)
+            mfnAnswer = fnAnswer
         End Sub
 
         Public Overrides Function Invoke(ByVal oMsg As IMessage) As IMessage
             Dim oCall As IMethodCallMessage = oMsg
-            If oCall.MethodName <> "MainWindowDetails" Then Throw New NotSupportedException(oCall.MethodName)
-            mnCalls += 1
-            Return New ReturnMessage(Nothing, New Object() {New CWindow()}, 1, oCall.LogicalCallContext, oCall)
+            Calls.Add(oCall.MethodName & "(" & String.Join(",", oCall.Args) & ")")
+            Dim avAnswer() As Object = mfnAnswer(oCall)
+            Return New ReturnMessage(avAnswer(0), avAnswer.Skip(1).ToArray(), avAnswer.Length - 1, oCall.LogicalCallContext, oCall)
         End Function
     End Class
 

@@ -33,7 +33,8 @@ Public Class CWebComm
     ''' </summary>
     Public Sub New()
         moOTWebService = New OTWebService.OTWebService
-        moOTWebService.Url = CUtility.ReadIniString(AppPath() & "\Database\OTWeb.ini", "WebServices", "OTWebService")
+        Dim sURL As String = CUtility.ReadIniString(AppPath() & "\Database\OTWeb.ini", "WebServices", "OTWebService")
+        If sURL <> "" Then moOTWebService.Url = sURL
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

@@ -1172,7 +1172,7 @@ Friend Class CFOLIOfn
 		Dim oSymbol As INSSymbol
 
 		'Create symbol object
-		oSymbol = goSymbol.GetSymbol(sSymbol)
+		oSymbol = goSymbol.GetSymbol(sSymbol, "US", "", enuSymbolType.enuSymbolTypeStock)
 
 		'Check if the target holding exists
 		bHoldingExists = HoldingExists(sAccountNumber, sFolioNumber, sSymbol)
@@ -1715,7 +1715,7 @@ Friend Class CFOLIOfn
 		Dim oSymbol As INSSymbol
 
 		'Grab a new symbol object
-		oSymbol = goSymbol.GetSymbol(sSymbol)
+		oSymbol = goSymbol.GetSymbol(sSymbol, "US", "", enuSymbolType.enuSymbolTypeStock)
 
 		'Remove any duplicates
 		RemoveSavedPosition(sAccountNumber, sFolioNumber, sSymbol)

@@ -4,6 +4,8 @@ Option Explicit On
 Imports ObroVia
 Imports BradaTia.clsUtility
 
+<Assembly: System.Runtime.CompilerServices.InternalsVisibleTo("Tests")>
+
 Friend Module modMain
 
     Friend Const INI_TABLE_NAME As String = "FolioFN"
@@ -37,6 +39,8 @@ Friend Module modMain
     Friend goSymbol As INSSymbol
 
     Friend gsINIPath As String
+
+    Friend goDBEngine As New DAO.DBEngine
 
     Friend Sub SetNewParentForm(ByVal nChildHandle As Integer, ByVal nParentHandle As Integer)
 

@@ -37,33 +37,13 @@ Public Module modServer
     ''' Starts answering on http://127.0.0.1:nPort/ with the data of sFolder; Stop the listener to end.
     ''' </summary>
     Public Function Start(ByVal nPort As Integer, ByVal sFolder As String) As HttpListener
-        Dim oListener As New HttpListener
         msFolder = sFolder
-        oListener.Prefixes.Add("http://127.0.0.1:" & nPort & "/")
-        oListener.Start()
-        Dim oThread As New Threading.Thread(Sub() Listen(oListener))
-        oThread.IsBackground = True
-        oThread.Start()
-        Return oListener
+        Return StartListener(nPort, AddressOf Answer)
     End Function
 
-    Private Sub Listen(ByVal oListener As HttpListener)
-        Do While oListener.IsListening
-            Dim oContext As HttpListenerContext
-            Try
-                oContext = oListener.GetContext()
-            Catch ex As Exception
-                Return
-            End Try
-            Threading.ThreadPool.QueueUserWorkItem(Sub() Answer(oContext))
-        Loop
-    End Sub
-
-    Private Sub Answer(ByVal oContext As HttpListenerContext)
-        Dim oRequest As New XmlDocument
+    Private Function Answer(ByVal oRequest As XmlDocument, ByVal oResponse As HttpListenerResponse) As String
         Dim sResponse As String
         Try
-            oRequest.Load(oContext.Request.InputStream)
             Dim oCall As XmlElement = oRequest.GetElementsByTagName("Body", SOAP_NAMESPACE)(0).FirstChild
             Dim oArgs As New Dictionary(Of String, XmlElement)
             For Each oArg As XmlElement In oCall.ChildNodes.OfType(Of XmlElement)()
@@ -72,16 +52,14 @@ Public Module modServer
             SyncLock moLock
                 sResponse = "<" & oCall.LocalName & "Response xmlns=""" & SERVICE_NAMESPACE & """>" & Execute(oCall.LocalName, oArgs) & "</" & oCall.LocalName & "Response>"
             End SyncLock
-            oContext.Response.StatusCode = 200
+            oResponse.StatusCode = 200
         Catch ex As Exception
             sResponse = "<soap:Fault><faultcode>soap:Server</faultcode><faultstring>" & System.Security.SecurityElement.Escape(ex.Message) & "</faultstring></soap:Fault>"
-            oContext.Response.StatusCode = 500
+            oResponse.StatusCode = 500
         End Try
-        Dim abBody() As Byte = Text.Encoding.UTF8.GetBytes("<?xml version=""1.0"" encoding=""utf-8""?><soap:Envelope xmlns:soap=""" & SOAP_NAMESPACE & """><soap:Body>" & sResponse & "</soap:Body></soap:Envelope>")
-        oContext.Response.ContentType = "text/xml; charset=utf-8"
-        oContext.Response.OutputStream.Write(abBody, 0, abBody.Length)
-        oContext.Response.Close()
-    End Sub
+        oResponse.ContentType = "text/xml; charset=utf-8"
+        Return "<?xml version=""1.0"" encoding=""utf-8""?><soap:Envelope xmlns:soap=""" & SOAP_NAMESPACE & """><soap:Body>" & sResponse & "</soap:Body></soap:Envelope>"
+    End Function
 
     ''' <summary>
     ''' Carries out one call and gives the response's elements: the result, then the ByRef values.

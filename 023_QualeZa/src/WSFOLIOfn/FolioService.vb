@@ -59,7 +59,8 @@ Namespace WSFOLIOfn
             ' to this endpoint would change the envelope namespace and content type the service
             ' receives.
             Me.SoapVersion = System.Web.Services.Protocols.SoapProtocolVersion.Soap12
-            Me.Url = "https://eap.foliofn.com:8443/ws/FolioService.wsdl"
+            Dim sUrl As String = BradaTia.CUtility.ReadIniString(BradaTia.modAppUtils.AppPath() & "\Database\OTWeb.ini", "WebServices", "FolioService")
+            If sUrl <> "" Then Me.Url = sUrl
             ' The check reads Me.Url, so it goes through the shadowed setter above. At this point
             ' the base address is still unset and the setter changes nothing.
             If (Me.IsLocalFileSystemWebService(Me.Url) = true) Then
