@@ -189,7 +189,12 @@ Public Class WebServicesTests
         Dim nPort As Integer = FreePort()
         moServer = FolioServer.modServer.Start(nPort, Path.Combine(msData, "folio.xml"))
         SetServiceAddress("FolioService", nPort)
-        Dim oPositions As DAO.Database = New DAO.DBEngine().OpenDatabase(BradaTia.modAppUtils.AppPath() & "\Brokerage\Brokerage.otd")
+        ' The brokerage database as shipped, with no saved positions (other tests make the file anew).
+        Dim sPositions As String = BradaTia.modAppUtils.AppPath() & "\Brokerage\Brokerage.otd"
+        Call New BradaTia.CIni(sPositions, "INI").Dispose()
+        Dim oPositions As DAO.Database = New DAO.DBEngine().OpenDatabase(sPositions)
+        oPositions.Execute("CREATE TABLE IF NOT EXISTS [FolioPositions] ([Symbol] TEXT(50) NOT NULL, [Country] TEXT(10), [Exchange] TEXT(20), [SymbolType] INTEGER, [AccountNumber] TEXT(50) NOT NULL, " & _
+            "[FolioNumber] TEXT(50) NOT NULL, [Position] INTEGER, [TargetPercentage] REAL, [TargetPercentageSaved] REAL, [PurchaseDate] DATETIME)")
         oPositions.Execute("DELETE FROM [FolioPositions]")
         oPositions.Close()
         Dim sIni As String = Path.Combine(msData, "ot.otd")

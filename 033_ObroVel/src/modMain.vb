@@ -65,14 +65,14 @@ Public Module modMain
     ''' <summary>
     ''' These shared managers are Nothing until created, so callers must not assume they exist.
     ''' </summary>
-    Public goSymbolListManager As CSymbolListManager
+    Public goSymbolListManager As New CSymbolListManager
     Public goGroupsManager As CCustomGroupManager
     Public gsComputerId As String = ""
     Friend gbAdminMsgSaved As Boolean
     Friend moTranslation As CVendorsUtils
     Friend mnTranslation As Integer
     Friend gctlOmniScans As ctlOmniScans
-    Friend goSecurity As CSecurity
+    Friend goSecurity As New CSecurity
     Friend gsNirvanaINI As String
 
 End Module
