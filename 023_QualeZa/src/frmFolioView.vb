@@ -20,7 +20,7 @@ Public Class frmFolioView
   Friend WithEvents cmdLogin As New Button With {.Text = "Log In"}
   Friend WithEvents cmdBuy As New Button With {.Text = "Buy"}
   Friend WithEvents cmdRebalance As New Button With {.Text = "Rebalance"}
-  Friend WithEvents cmdCancelOrders As New Button With {.Text = "Cancel Orders"}
+  Friend WithEvents cmdCancelOrders As New Button With {.Text = "Cancel Orders", .AutoSize = True}
   Friend WithEvents grdAccounts As New C1TrueDBGrid
   Friend WithEvents grdFolios As New C1TrueDBGrid
   Friend WithEvents grdHoldings As New C1TrueDBGrid
@@ -29,7 +29,7 @@ Public Class frmFolioView
   Private moFolios, moHoldings, moOrders As DataView
 
   Public Sub New()
-    Dim oTop As New FlowLayoutPanel With {.Dock = DockStyle.Top, .Height = 32}
+    Dim oTop As New FlowLayoutPanel With {.Dock = DockStyle.Top, .AutoSize = True}
     Dim oGrids As New TableLayoutPanel With {.Dock = DockStyle.Fill, .ColumnCount = 2, .RowCount = 2}
 
     Text = TL("FOLIOfn Accounts")
