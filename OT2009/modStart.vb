@@ -12,9 +12,15 @@ Public Module modStart
     Public Const INI_DB As String = "\OT.otd"
     Public Const INI_TABLE As String = "INI"
 
+    ''' <summary>
+    ''' The data store, initialized at the start and terminated when the program closes.
+    ''' </summary>
+    Private moDataStore As OTDataStoreAPI2009.CDataStoreLib
+
     Public Sub Main()
         Application.EnableVisualStyles()
         Application.Run(Startup())
+        Shutdown()
     End Sub
 
     ''' <summary>
@@ -31,14 +37,35 @@ Public Module modStart
         If goTradePeriodMgr Is Nothing Then goTradePeriodMgr = New CTradePeriodMgr
 
         OTCore2009.modMain.goSecurity = New CSecurity
+        OTTradePlanEngine2009.modTradePlanEngine.goSecurity = OTCore2009.modMain.goSecurity
 
         goOTProcessCallback = New CProcessCallback(OTCore2009.modMain.goSecurity)
         goDataServer = goOTProcessCallback
+
+        OTVotingEngine2009.modMain.goVote = New OTVotingEngine2009.CStrategyManager
+        ObroVel.modMain.goIndiLib = New OTIndi2009.CIndicatorLib
+
+        moDataStore = New OTDataStoreAPI2009.CDataStoreLib
+        moDataStore.Initialize()
+
+        Dim oBrokerManager As New OTBrokerageEngine2009.CBrokerManager
+        goBrokerManager = oBrokerManager
+        oBrokerManager.Initialize(Nothing, ObroVel.modMain.goDPMgr, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, OTCore2009.modMain.goSecurity.CustomerNumber)
 
         oMain = New OTCore2009.mdiMain
         oMain.sbStatusVisible = True
         ObroVia.modMain.goMouse = oMain
         Return oMain
     End Function
+
+    ''' <summary>
+    ''' What the program closes after its main window: the brokers and the data store.
+    ''' </summary>
+    Public Sub Shutdown()
+        If goBrokerManager IsNot Nothing Then goBrokerManager.Shutdown()
+        goBrokerManager = Nothing
+        If moDataStore IsNot Nothing Then moDataStore.Terminate()
+        moDataStore = Nothing
+    End Sub
 
 End Module

@@ -25,6 +25,7 @@ Public Class MainWindowTests
     Public Sub Dispose() Implements IDisposable.Dispose
         moMain.Close()
         moMain.Dispose()
+        OT2009.modStart.Shutdown()
         goProfile = Nothing
     End Sub
 
