@@ -287,4 +287,52 @@ Public Class MainWindowTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub ChartTemplateKeepsItsColoursAndPlotsAndConvertsAnOldOne()
+        Dim sDir As String = NewFolder()
+        Dim sPath As String = Path.Combine(sDir, "Chart.ott")
+        Try
+            Using oTemplate As New CChartTemplate(sPath)
+                Dim colPlots As New CPlotTemplateCollectionCore
+                oTemplate.CustomColor("Background") = Color.Navy
+                oTemplate.ColorScheme = enuChartColorScheme.Custom
+                colPlots.Add(enuPCDChartZone.PriceChart, enuPlotType.enuPlotTypeIndicator, Nothing, "OTIndi2009.CWILLR", 0)
+                colPlots.Add(enuPCDChartZone.Custom1, enuPlotType.enuPlotTypeIndicator, Nothing, "OTIndi2009.CWILLR", 1)
+                oTemplate.SetPlots(colPlots)
+                oTemplate.ColorChart.Add(enuPCDChartZone.Custom1, "Plot1").AddArea(0).AddRule("Close > Open", "Current", Color.Green, "Above")
+                oTemplate.Save()
+            End Using
+
+            Using oTemplate As New CChartTemplate(sPath)
+                Dim colPlots As New CPlotTemplateCollectionCore
+                oTemplate.Load()
+                Assert.Equal(Color.Navy.ToArgb(), oTemplate.ChartColor("Background").ToArgb())
+                oTemplate.GetPlots(colPlots)
+                Assert.Equal(2, colPlots.Count)
+                Assert.Equal(enuPCDChartZone.Custom1, colPlots(1).PlotArea)
+                Assert.IsType(Of OTIndi2009.CWILLR)(colPlots(0).Plottable)
+                Dim oArea As CColorPane.CPaneArea = oTemplate.ColorChart(0)(0)
+                Assert.Equal("Close > Open", oArea.Rule(0))
+                Assert.Equal("Current", oArea.Symbol(0))
+                Assert.Equal(Color.Green.ToArgb(), oArea.Color(0).ToArgb())
+                Assert.False(oTemplate.Dirty)
+            End Using
+
+            Using oOld As New CIni(sPath, "INI")
+                oOld.SaveData("Template", "Version", 1)
+                oOld.SaveData("Plot_0", "ProgID", "OTIndi2008.CWILLR")
+                oOld.SaveData("Plot_1", "ProgID", "NSGMMA2008.CGMMA")
+            End Using
+            Using oTemplate As New CChartTemplate(sPath)
+                Dim colPlots As New CPlotTemplateCollectionCore
+                oTemplate.Load()
+                oTemplate.GetPlots(colPlots)
+                Assert.Equal(New String() {"OTGMMA2009.CGMMA", "OTIndi2009.CWILLR"}, colPlots.Values.Cast(Of CPlotTemplate)().Select(Function(o) o.ProgID).OrderBy(Function(s) s).ToArray())
+                Assert.True(oTemplate.Dirty)
+            End Using
+        Finally
+            Directory.Delete(sDir, True)
+        End Try
+    End Sub
+
 End Class
