@@ -58,4 +58,62 @@ Public Class StrategyEngineTests
         Assert.Equal("Systems", oMgr.GetTree("Alpha").maoTree(0).maoTree(0).moBlock.UniqueID)
     End Sub
 
+    Private Shared Function OpenForm(Of T As Form)() As T
+        For Each frm As Form In Application.OpenForms
+            If TypeOf frm Is T Then Return CType(frm, T)
+        Next
+        Return Nothing
+    End Function
+
+    Private Shared Function FlowChartBlocks(ByVal frm As frmStrategyMain) As List(Of String)
+        Dim asNames As New List(Of String)
+        For Each oControl As Control In frm.pnlFlowChart.Controls
+            If TypeOf oControl Is ctlBlock Then asNames.Add(oControl.Name)
+        Next
+        asNames.Sort()
+        Return asNames
+    End Function
+
+    <Fact>
+    Public Sub FlowchartEditorPicksSettingsAndRefusesEditsWithoutLicence()
+        SaveStrategy("Alpha")
+        Directory.CreateDirectory(AppPath() & "\Profiles")
+        Dim sPath As String = AppPath() & "\Strategies\Alpha.ots"
+        Dim asPicked() As String = Nothing
+        Dim delAddParam As CStrategyBlockBase.DelegateAddStrategyFinderParameter =
+            Sub(asParam, nType, bDisplay, fMin, fMax, fIncrement) asPicked = asParam
+
+        ' The Strategy Finder's Add parameter: the editor shows the saved tree.
+        Assert.True(OTVotingEngine2009.modMain.goVote.EditSettingsEx("Test", sPath, delAddParam))
+        Dim frm As frmStrategyMain = OpenForm(Of frmStrategyMain)()
+        Try
+            Assert.Equal(New String() {"Orders", "Systems", "Vote"}, FlowChartBlocks(frm).ToArray())
+            Dim oTree As CVotingTree = Nothing, sNewPath As String = Nothing
+            frm.GetValues(oTree, sNewPath)
+            Assert.Equal("Vote", oTree.maoTree(0).moBlock.UniqueID)
+            Assert.Equal(sPath, sNewPath)
+
+            ' Double-clicking a block shows its settings; picking one hands it to the finder.
+            Dim oBlock As Control = frm.pnlFlowChart.Controls("Orders")
+            GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(oBlock, New Object() {EventArgs.Empty})
+            Dim frmSettings As frmBlockSettings = OpenForm(Of frmBlockSettings)()
+            frmSettings.PickSetting("StopLossPct")
+            frmSettings.Close()
+            Assert.Equal(New String() {"", "Orders", "StopLossPct"}, asPicked)
+        Finally
+            frm.Close()
+        End Try
+
+        ' Editing the flowchart needs AuthorizedEditFlowchart: unregistered, adding and deleting are refused.
+        OTVotingEngine2009.modMain.goVote.EditSettingsEx("Test", sPath, Nothing)
+        frm = OpenForm(Of frmStrategyMain)()
+        Try
+            frm.TestAddingBlock("OTVotingEngine2009.CBlockFilter")
+            frm.TestDeletingBlock("Vote")
+            Assert.Equal(New String() {"Orders", "Systems", "Vote"}, FlowChartBlocks(frm).ToArray())
+        Finally
+            frm.Close()
+        End Try
+    End Sub
+
 End Class

@@ -147,7 +147,7 @@ Public MustInherit Class CBlockBase
                                    ByVal oDP As CNSDPBase, ByVal oResult As CVotingResultBase, ByVal oSignals As CVotingSignalsBase, ByVal oSymbol As INSSymbol, _
                                    ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short, ByVal lRec As Integer, ByVal sStrategyPath As String)
         Dim nFirst As enuSignals, nSecond As enuSignals
-        'TODO frmStrategyMain.GetBlockSignal(oDP, oSignals, lRec, nFirst, nSecond)
+        frmStrategyMain.GetBlockSignal(oDP, oSignals, lRec, nFirst, nSecond)
         If Not gbAutoTesting Then
             MsgBox(TL("%1 on %2: %3", Name(), Format(oDP.Date(lRec), "Long Date"), nFirst.ToString()), MsgBoxStyle.Information, Name())
         End If

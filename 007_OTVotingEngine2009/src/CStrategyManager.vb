@@ -145,6 +145,54 @@ Public Class CStrategyManager
         Return mcolTimeFrames(New CPeriod(nPeriodicity, nCompression))
     End Function
 
+    ''' <summary>
+    ''' Opens the flowchart editor on the strategy file sStrategyPath. With delAddParam set it picks
+    ''' settings for the Strategy Finder (each one picked is handed to delAddParam); without, it
+    ''' edits the strategy, which is saved (under the name Save As gave) when closed with OK.
+    ''' </summary>
+    Public Function EditSettingsEx(ByVal sProfileName As String, ByVal sStrategyPath As String, ByVal delAddParam As CStrategyBlockBase.DelegateAddStrategyFinderParameter) As Boolean
+        Dim oProfile As New CProfile
+        oProfile.Name = sProfileName
+        Dim sName As String = Path.GetFileNameWithoutExtension(sStrategyPath.Replace("\"c, Path.DirectorySeparatorChar))
+        Dim oTree As CVotingTree = CVotingTree.Load(sStrategyPath, oProfile.ProfileDatabase, "")
+        Dim colEnabled As New SortedList
+        Dim bAllTimeFrames As Boolean
+        Using oIni As New CIni(sStrategyPath, "INI")
+            bAllTimeFrames = CBool(oIni.LoadData(STRATEGY_SECTION, "AllTimeFrames", True))
+            For Each sTimeFrame As String In CStr(oIni.LoadData(STRATEGY_SECTION, "TimeFrames", "")).Split(";"c)
+                For Each oPeriod As CPeriod In mcolTimeFrames.Values
+                    If oPeriod.Description = sTimeFrame Then colEnabled.Add(oPeriod, oPeriod)
+                Next
+            Next
+        End Using
+
+        Dim frm As New frmStrategyMain
+        frm.InitEditMode(sStrategyPath, oProfile.ProfileDatabase, "", oTree, sProfileName, sName, mcolTimeFrames, colEnabled, bAllTimeFrames, TL("Strategy: %1", sName), delAddParam)
+        AddHandler frm.FormClosed, Sub(sender As Object, e As FormClosedEventArgs)
+                                       If frm.DialogResult = DialogResult.OK AndAlso delAddParam Is Nothing Then SaveEdit(frm, colEnabled)
+                                   End Sub
+        If gbAutoTesting Then
+            frm.Show()
+            Return True
+        End If
+        Return frm.ShowDialog() = DialogResult.OK
+    End Function
+
+    Private Sub SaveEdit(ByVal frm As frmStrategyMain, ByVal colEnabled As SortedList)
+        Dim oTree As CVotingTree = Nothing
+        Dim sPath As String = Nothing
+        frm.GetValues(oTree, sPath)
+        oTree.Save(sPath)
+        Using oIni As New CIni(sPath, "INI")
+            Dim asTimeFrames As New List(Of String)
+            For Each oPeriod As CPeriod In colEnabled.Values
+                asTimeFrames.Add(oPeriod.Description)
+            Next
+            oIni.SaveData(STRATEGY_SECTION, "AllTimeFrames", frm.AllTimeframes)
+            oIni.SaveData(STRATEGY_SECTION, "TimeFrames", String.Join(";", asTimeFrames.ToArray()))
+        End Using
+    End Sub
+
     Private Function ProfilePath() As String
         If goProfile Is Nothing Then Return ""
         Return goProfile.ProfileDatabase

@@ -24,22 +24,22 @@ Partial Class frmStrategyMain
     Friend WithEvents lblctlBlockFulcrum As System.Windows.Forms.Label
     Private Const ORIG_LINE_SPACING_X As Integer = 15
     Private Const ORIG_LINE_SPACING_Y As Integer = 10
-    Private Property ctlBlockSystemTesting As ctlBlockLabel
-    Private Property ctlBlockARM2R2 As ctlBlockLabel
-    Private Property ctlBlockARM2R3 As ctlBlockLabel
-    Private Property ctlBlockConfirmation As ctlBlockLabel
-    Private Property ctlBlockVoting As ctlBlockLabel
-    Private Property ctlBlockFilters As ctlBlockLabel
-    Private Property ctlBlockGASignals As ctlBlockLabel
-    Private Property ctlBlockPerformance As ctlBlockLabel
-    Private Property ctlBlockOrders As ctlBlockLabel
-    Private Property ctlBlockScoring As ctlBlockLabel
-    Private Property ctlBlockTradePlans As ctlBlockLabel
-    Private Property ctlBlockFulcrum As ctlBlockLabel
-    Private Property ctlBlockNSP31 As ctlBlockLabel
-    Private Property ctlBlockNSP33 As ctlBlockLabel
-    Private Property ctlBlockNSP35 As ctlBlockLabel
-    Private Property ctlBlockConsensus As ctlBlockLabel
+    Private Property ctlBlockSystemTesting As New ctlBlockLabel
+    Private Property ctlBlockARM2R2 As New ctlBlockLabel
+    Private Property ctlBlockARM2R3 As New ctlBlockLabel
+    Private Property ctlBlockConfirmation As New ctlBlockLabel
+    Private Property ctlBlockVoting As New ctlBlockLabel
+    Private Property ctlBlockFilters As New ctlBlockLabel
+    Private Property ctlBlockGASignals As New ctlBlockLabel
+    Private Property ctlBlockPerformance As New ctlBlockLabel
+    Private Property ctlBlockOrders As New ctlBlockLabel
+    Private Property ctlBlockScoring As New ctlBlockLabel
+    Private Property ctlBlockTradePlans As New ctlBlockLabel
+    Private Property ctlBlockFulcrum As New ctlBlockLabel
+    Private Property ctlBlockNSP31 As New ctlBlockLabel
+    Private Property ctlBlockNSP33 As New ctlBlockLabel
+    Private Property ctlBlockNSP35 As New ctlBlockLabel
+    Private Property ctlBlockConsensus As New ctlBlockLabel
 
     'Required by the Windows Form Designer
     Private components As System.ComponentModel.IContainer

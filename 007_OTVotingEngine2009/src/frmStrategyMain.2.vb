@@ -59,7 +59,7 @@ Friend Partial Class frmStrategyMain : Inherits ObroVia.frmBase
 
 #End Region		'	Member declarations
 
-	Private Sub pnlFlowChart_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
+	Private Sub pnlFlowChart_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles pnlFlowChart.Paint
         Dim sSource As String = String.Empty
         Dim lLeft As Integer, lTop As Integer, lWidth As Integer
         Dim ctlBlock As ctlBlock
@@ -108,7 +108,7 @@ Friend Partial Class frmStrategyMain : Inherits ObroVia.frmBase
     End Sub
 
 
-	Private Sub frmStrategyMain_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+	Private Sub frmStrategyMain_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
         Dim sSource As String = String.Empty
         Try
 			If goSecurity.AuthorizedEditFlowchart = False Or mbEditMode = False Then Exit Sub
@@ -616,7 +616,7 @@ Friend Partial Class frmStrategyMain : Inherits ObroVia.frmBase
 		Return oResult
 	End Function
 
-    Private Sub cmdProbeNext_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cmdProbeNext_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdProbeNext.Click
         Dim sSource As String = String.Empty
         Try
 			If mnRec + 1 < moDP.NumRec Then

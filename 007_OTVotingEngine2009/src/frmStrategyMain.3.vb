@@ -55,7 +55,7 @@ Partial Friend Class frmStrategyMain
         End Try
     End Sub
 
-    Private Sub tdbTimeFrames_BeforeColUpdate(sender As Object, e As C1.Win.C1TrueDBGrid.BeforeColUpdateEventArgs)
+    Private Sub tdbTimeFrames_BeforeColUpdate(sender As Object, e As C1.Win.C1TrueDBGrid.BeforeColUpdateEventArgs) Handles tdbTimeframes.BeforeColUpdate
         Dim sNativeStack As String
         Dim sFldName As String
 

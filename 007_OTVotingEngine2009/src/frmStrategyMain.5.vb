@@ -13,64 +13,13 @@ Imports System.Drawing
 Partial Friend Class frmStrategyMain
     Inherits ObroVia.frmBase
 
-    Friend WithEvents ContextMenuSDK As System.Windows.Forms.ContextMenu
-    Friend WithEvents cmdCancel As System.Windows.Forms.Button
-    Friend WithEvents fraBlocks As System.Windows.Forms.GroupBox
-    Friend WithEvents cmdReports As System.Windows.Forms.Button
-    Friend WithEvents fraTimeFrames As System.Windows.Forms.GroupBox
-    Friend WithEvents optTimeFrameCustom As System.Windows.Forms.RadioButton
-    Friend WithEvents tdbTimeframes As C1.Win.C1TrueDBGrid.C1TrueDBGrid
-    Friend WithEvents pnlFlowChart As System.Windows.Forms.Panel
-    Friend WithEvents optTimeframeAll As System.Windows.Forms.RadioButton
-    Friend WithEvents cmdSaveAs As System.Windows.Forms.Button
-    Friend WithEvents lblAdvisorVoting As System.Windows.Forms.Label
-    Friend WithEvents cmdProbeNext As System.Windows.Forms.Button
-    Friend WithEvents cmdProbeBack As System.Windows.Forms.Button
 
-    Dim moTree As CVotingTree
     Dim moTreeOriginal As CVotingTree
-    Dim mcolStrategies As SortedList
-    Dim mcolAllTimeFrames As SortedList
-    Dim mcolEnabledTimeFrames As SortedList
-    Dim mbAllTimeFrames As Boolean
-    Dim mdtTimeFrames As DataTable
     Dim mdSettingsDate As Date
-    Dim mbEditMode As Boolean
 
-    Dim moDP As CNSDPBase
-    Dim moSymbol As INSSymbol
-    Dim mnRec As Integer
 
-    Private WithEvents ctlBlockSystemTesting As ctlBlockLabel
-    Private WithEvents ctlBlockARM2R2 As ctlBlockLabel
-    Private WithEvents ctlBlockARM2R3 As ctlBlockLabel
-    Private WithEvents ctlBlockConfirmation As ctlBlockLabel
-    Private WithEvents ctlBlockVoting As ctlBlockLabel
-    Private WithEvents ctlBlockFilters As ctlBlockLabel
-    Private WithEvents ctlBlockGASignals As ctlBlockLabel
-    Private WithEvents ctlBlockPerformance As ctlBlockLabel
-    Private WithEvents ctlBlockOrders As ctlBlockLabel
-    Private WithEvents ctlBlockScoring As ctlBlockLabel
-    Private WithEvents ctlBlockTradePlans As ctlBlockLabel
-    Private WithEvents ctlBlockFulcrum As ctlBlockLabel
-    Private WithEvents ctlBlockNSP31 As ctlBlockLabel
-    Private WithEvents ctlBlockNSP33 As ctlBlockLabel
-    Private WithEvents ctlBlockNSP35 As ctlBlockLabel
-    Private WithEvents ctlBlockConsensus As ctlBlockLabel
 
-    Dim moSignals As CVotingSignalsBase
-    Dim moResult As CVotingResultBase
-    Dim mdelAddParam As CStrategyBlockBase.DelegateAddStrategyFinderParameter
-    Dim msStrategyPath As String
-    Dim msProfilePath As String
-    Dim msResultsPath As String
 
-    Dim msAddProgID As String
-    Dim msBlockID As String
-    Dim msLastParentBlockID As String
-    Dim msLastChildBlockID As String
-    Dim msStartParentBlockID As String
-    Dim msStartChildBlockID As String
 #If VOTINGENGINE = 1 Then
     ''' <summary>
     ''' Shows the flowchart read-only, with each block's votes for bar nRec of oDP. Edit mode is

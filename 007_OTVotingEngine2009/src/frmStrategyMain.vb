@@ -137,7 +137,7 @@ Partial Friend Class frmStrategyMain
         ToolTip1.SetToolTip(optTimeFrameCustom, TL("Enable this strategy for specified timeframes only."))
 
     End Sub
-    Private Sub frmStrategyMain_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub frmStrategyMain_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
         Dim strError As String = String.Empty
 
         Try
@@ -163,7 +163,7 @@ Partial Friend Class frmStrategyMain
         End Try
     End Sub
 
-    Private Sub frmStrategyMain_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub frmStrategyMain_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Click
         Dim strError As String = String.Empty
 
         Try
@@ -180,7 +180,7 @@ Partial Friend Class frmStrategyMain
     'Purpose : Deselects all blocks when anywhere else is clicked'
     'Inputs  : Click event '
     'Outputs : N/A
-    Private Sub pnlFlowChart_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub pnlFlowChart_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles pnlFlowChart.Click
         Dim strError As String = String.Empty
 
         Try
@@ -197,7 +197,7 @@ Partial Friend Class frmStrategyMain
     'Purpose : Deselects all blocks when anywhere else is clicked
     'Inputs  : Click event
     'Outputs : N/A
-    Private Sub fraBlocks_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub fraBlocks_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles fraBlocks.Click
         Dim strError As String = String.Empty
 
         Try
@@ -215,7 +215,7 @@ Partial Friend Class frmStrategyMain
     ' This also covers the closing of its child forms.
     'Inputs  : e.Cancel indicates that the user pressed escape or clicked the X on the form. 
     'Outputs : e.Cancel is set to true when the user wants to continue working in the form. 
-    Private Sub frmStrategyMain_Closing(ByVal eventSender As Object, ByVal eventArgs As CancelEventArgs)
+    Private Sub frmStrategyMain_Closing(ByVal eventSender As Object, ByVal eventArgs As CancelEventArgs) Handles MyBase.Closing
         Dim blnChanged As Boolean = True
         Dim strError As String = String.Empty
         Dim blnDirty As Boolean
@@ -289,7 +289,7 @@ Partial Friend Class frmStrategyMain
 
     'Purpose : Unset all values when the form has been closed.
     'Outputs : N/A
-    Private Sub frmStrategyMain_Closed(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs)
+    Private Sub frmStrategyMain_Closed(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Closed
         Dim strError As String = String.Empty
 
         Try
@@ -303,7 +303,7 @@ Partial Friend Class frmStrategyMain
     'Purpose : Accepts the changes and closes the form. Saving is handled when the form closes.
     'Inputs  : N/A
     'Outputs : N/A
-    Private Sub cmdOK_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub cmdOK_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdOK.Click
         Dim strError As String = String.Empty
 
         Try
@@ -321,7 +321,7 @@ Partial Friend Class frmStrategyMain
     '          handler asks the user whether to save any changes.
     'Inputs  : N/A
     'Outputs : N/A
-    Private Sub cmdCancel_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub cmdCancel_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdCancel.Click
         Dim strError As String = String.Empty
 
         Try
@@ -339,7 +339,7 @@ Partial Friend Class frmStrategyMain
     End Sub
 
     'Purpose : Prompt for a new strategy name and save this form's strategy as a copy. 
-    Private Sub cmdSaveAs_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub cmdSaveAs_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdSaveAs.Click
         Dim strError As String = String.Empty
         Dim nResult As MsgBoxResult
         Dim strStrategyPath As String
@@ -381,7 +381,7 @@ Partial Friend Class frmStrategyMain
     'Inputs  : 
     '  eventSender - Option button which is clicked
     'Outputs : N/A
-    Private Sub optTimeframeAll_CheckedChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub optTimeframeAll_CheckedChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles optTimeframeAll.CheckedChanged
         Dim strError As String = String.Empty
 
         Try
@@ -405,7 +405,7 @@ Partial Friend Class frmStrategyMain
     End Sub
 
     'Purpose: Zoom In on the blocks .
-    Private Sub cmdZoomIn_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub cmdZoomIn_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdZoomIn.Click
         Dim strError As String = String.Empty
         Try
 
@@ -464,7 +464,7 @@ Partial Friend Class frmStrategyMain
     End Sub
 
     'Purpose: Zoom Out the blocks .
-    Private Sub cmdZoomOut_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub cmdZoomOut_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdZoomOut.Click
         ' This is about 1/1.1, so a zoom out followed by a zoom in returns the sizes to within
         ' rounding of where they started.
         Const ZOOM_OUT_RATIO As Single = 0.9090909F
@@ -524,7 +524,8 @@ Partial Friend Class frmStrategyMain
     End Sub
 
     'Purpose : Shows the reports for the current strategy 
-    Private Sub cmdReports_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+#If REPORTSETUP Then ' The report setup (008 RalviVio.frmReportSetup) isn't written yet: define REPORTSETUP=1 when it is.
+    Private Sub cmdReports_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdReports.Click
         Dim strError As String = String.Empty
         Dim sAnalyzeSettings As TypeAnalyzeSettings
 
@@ -561,6 +562,7 @@ Partial Friend Class frmStrategyMain
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strError, True)
         End Try
     End Sub
+#End If
 
     'Purpose : Displays a context menu for the strategy flow chart
     'Inputs  : Form-related information and the mouse location
@@ -569,7 +571,7 @@ Partial Friend Class frmStrategyMain
 
 #Region "Event Handlers"
 
-    Private Sub pnlFlowChart_MouseUp(ByVal eventSender As Object, ByVal eventArgs As MouseEventArgs)
+    Private Sub pnlFlowChart_MouseUp(ByVal eventSender As Object, ByVal eventArgs As MouseEventArgs) Handles pnlFlowChart.MouseUp
         Dim strError As String = String.Empty
 
         Try
