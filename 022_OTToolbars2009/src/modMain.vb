@@ -166,7 +166,10 @@ Module modMain
             If System.IO.File.Exists(strPath & "_NsImg" & nImgCounter & ".png") Then
                 System.IO.File.Delete(strPath & "_NsImg" & nImgCounter & ".png")
             End If
-            oImage.Save(strPath & "_NsImg" & nImgCounter & ".png", System.Drawing.Imaging.ImageFormat.Png)
+            ' Through a FileStream: Image.Save(path) hands the path to GDI+ as it is, where Mono maps no "\".
+            Using oFile As New System.IO.FileStream(strPath & "_NsImg" & nImgCounter & ".png", System.IO.FileMode.Create)
+                oImage.Save(oFile, System.Drawing.Imaging.ImageFormat.Png)
+            End Using
             Return strPath & "_NsImg" & nImgCounter & ".png"
 
         Catch oEx As Exception When ObroVia.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, strAppName)
