@@ -3,6 +3,9 @@ Imports System.Reflection
 Imports Xunit
 Imports BradaTia
 Imports OTToolbars2009
+Imports ObroVia
+Imports OTVotingEngine2009
+Imports RalviVio
 
 ''' <summary>
 ''' The toolbars (022, through CToolBars as the main window's Toolbar item reaches them) and the symbol
@@ -13,6 +16,7 @@ Public Class ToolbarReportTests
     Public Sub New()
         ObroVia.modMain.gbAutoTesting = True
         goGlobals.goIni = New CIni()
+        ObroVia.modMain.goMouse = New CBusy
     End Sub
 
     Private Shared Sub RaiseMouse(ByVal sEvent As String, ByVal oCtrl As Control, ByVal nX As Integer, ByVal nY As Integer)
@@ -93,6 +97,85 @@ Public Class ToolbarReportTests
         oTBs.Terminate()
         Using oImage As Image = Image.FromFile(Directory.GetFiles(sFolder, "*.png")(0))
             Assert.Equal(New Size(50, 30), oImage.Size)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The strategy run the reporting engine is handed: on IBM's ten daily bars (open 10 + bar,
+    ''' close 10 + 1.5 bar), a long from bar 1 to 3, a short from 4 to 6, and a long from 7
+    ''' (posted at 16.5) to the last bar.
+    ''' </summary>
+    Private Shared Function RunStrategy(ByVal sStrategy As String, ByVal sSymbol As String, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short, ByRef oDP As CNSDPBase) As CSignalsExBase
+        Dim oTradePeriod As INSTradePeriodPC = goTradePeriodMgr.GetReference(sSymbol, "US", "", nPeriodicity, nCompression, enuNSTimeZone.NSTIMEZONE_EXCHANGE, Nothing)
+        Dim oSeries As New CDP
+        oSeries.Initialize(sSymbol, "US", "", enuSymbolType.enuSymbolTypeStock, 0.01, nPeriodicity, nCompression, oTradePeriod, Nothing, Nothing, Nothing)
+        Dim dDay As Date = #3/2/2009 9:30:00 AM#
+        For nBar As Integer = 0 To 9
+            oSeries.AddBar(dDay, oTradePeriod.ConvertDateToTBO(dDay), 10 + nBar, 12 + 2 * nBar, 9 + nBar, 10 + 1.5F * nBar, 0, 0, False)
+            dDay = dDay.AddDays(If(dDay.DayOfWeek = DayOfWeek.Friday, 3, 1))
+        Next
+        oDP = oSeries
+        Dim oSignals As New CSignals
+        If sSymbol <> "IBM" Then Return oSignals
+        oSignals.AddSignal(enuSignals.Buy, 1)
+        oSignals.AddSignal(enuSignals.enuSignalsExit, 3)
+        oSignals.AddSignal(enuSignals.Short, 4)
+        oSignals.AddSignal(enuSignals.enuSignalsExit, 6)
+        oSignals.AddSignal(enuSignals.Buy, 16.5F, 7)
+        oSignals.AddSignal(enuSignals.enuSignalsExit, 9)
+        Return oSignals
+    End Function
+
+    ''' <summary>
+    ''' The report set-up as the Report item opens it, over IBM and MSFT, with one strategy.
+    ''' </summary>
+    Private Shared Function NewReportSetup() As frmReportSetup
+        Dim oEngine As New CReportingEngineLib
+        oEngine.Initialize(New String() {"IBM", "MSFT"}, AddressOf RunStrategy)
+        NewReportSetup = New frmReportSetup
+        NewReportSetup.Initialize("", "Test", New String() {"Trend"}, New enuPeriodicity() {enuPeriodicity.enuPeriodDaily}, New Short() {1}, Nothing)
+        NewReportSetup.Show()
+    End Function
+
+    ''' <summary>
+    ''' The rows the symbol report opened by the set-up shows, the report closed.
+    ''' </summary>
+    Private Shared Function OpenedReport(ByRef asSymbols() As String) As DataTable
+        Dim frmReport As Form = Application.OpenForms.Cast(Of Form)().Last()
+        Dim oList As ListBox = CType(frmReport.Controls("lstSymbols"), ListBox)
+        asSymbols = oList.Items.Cast(Of String)().ToArray()
+        OpenedReport = CType(CType(frmReport.Controls("crvReport"), CrystalDecisions.Windows.Forms.CrystalReportViewer).ReportSource, DataTable)
+        frmReport.Close()
+    End Function
+
+    <Fact>
+    Public Sub ReportSetupRefusesAStartAfterTheEnd()
+        Using frmSetup As frmReportSetup = NewReportSetup()
+            Dim nForms As Integer = Application.OpenForms.Count
+            frmSetup.lstSymbols.SetItemChecked(1, True)
+            frmSetup.dtpStart.Value = #3/13/2009#
+            frmSetup.dtpEnd.Value = #3/2/2009#
+            frmSetup.cmdOK.PerformClick()
+            Assert.Equal(nForms, Application.OpenForms.Count)
+
+            frmSetup.dtpStart.Value = #3/2/2009#
+            frmSetup.cmdOK.PerformClick()
+            Dim asSymbols() As String = Nothing
+            Assert.Equal(0, OpenedReport(asSymbols).Rows.Count)
+            Assert.Equal(New String() {"MSFT"}, asSymbols)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ReportSumsTheSymbolsTrades()
+        Using frmSetup As frmReportSetup = NewReportSetup()
+            frmSetup.lstSymbols.SetItemChecked(0, True)
+            frmSetup.dtpStart.Value = #3/2/2009#
+            frmSetup.dtpEnd.Value = #3/13/2009#
+            frmSetup.cmdOK.PerformClick()
+            Dim oRow As DataRow = OpenedReport(Nothing).Rows(0)
+            ' +2 (12 to 14), -2 (short 15 to 17), +7 (16.5 to the last close, 23.5).
+            Assert.Equal(New Object() {"Trend", 7.0, 3, 2, -2.0, 2.0}, oRow.ItemArray)
         End Using
     End Sub
 
