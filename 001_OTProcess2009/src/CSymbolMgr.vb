@@ -12,9 +12,7 @@ Imports ObroVia.modConstants
 ''' filter accepts an error, it is logged and not rethrown, so callers get a default result (Nothing
 ''' or 0) instead of an exception.
 ''' </summary>
-<System.Runtime.InteropServices.Guid(CSymbolMgrClassID), _
- System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None), _
- Microsoft.VisualBasic.ComClass(CSymbolMgrClassID, CSymbolMgrInterfaceID)> _
+<Microsoft.VisualBasic.ComClass(CSymbolMgrClassID, CSymbolMgrInterfaceID)> _
 Public Class CSymbolMgr
 
     '**************************************************
