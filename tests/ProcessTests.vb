@@ -63,4 +63,66 @@ Public Class ProcessTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub SymbolSeriesComeFromTheDataFileThroughTheDataManager()
+        Dim sDir As String = TempDir()
+        Dim tSymbol As New tSymbol
+        Try
+            goGlobals.SymbolDir = sDir
+            ' Two symbols of the symbol list, and their data files as the program reads them.
+            Assert.NotNull(New CSymbol().GetConfirmSymbol("PTA", "US", "NYSE", enuSymbolType.enuSymbolTypeStock, tSymbol, True))
+            Assert.NotNull(New CSymbol().GetConfirmSymbol("PTB", "US", "NYSE", enuSymbolType.enuSymbolTypeStock, tSymbol, True))
+            Directory.CreateDirectory(sDir)
+            File.WriteAllLines(Path.Combine(sDir, "PTA.csv"), {"2009-03-02 00:00:00,10,11,9,10.5,100,0", "2009-03-03 00:00:00,10.5,12,10,11.5,200,0", "2009-03-04 00:00:00,11.5,13,11,12.5,300,0"})
+            File.WriteAllLines(Path.Combine(sDir, "PTB.csv"), {"2009-03-02 00:00:00,50,50,50,50,1,0", "2009-03-04 00:00:00,52,52,52,52,1,0"})
+
+            Dim oMgr As New CDPMgr
+            Dim oDP As CDP = oMgr.GetDPEx("PTA", "US", "NYSE", enuSymbolType.enuSymbolTypeStock, tSymbol, enuPeriodicity.Daily, 1, False)
+            Assert.Equal(3, oDP.NumRec)
+            Assert.Equal(New Single() {10.5, 11.5, 12.5}, oDP.ArrClose().Take(3).ToArray())
+            Assert.Equal(13.0F, oDP.High(2))
+            Assert.Same(oDP, oMgr.GetDPEx("PTA", "US", "NYSE", enuSymbolType.enuSymbolTypeStock, tSymbol, enuPeriodicity.Daily, 1, False))
+
+            ' The same symbol loaded again is one entry of goSymbolMgr.
+            Dim nCount As Integer = goSymbolMgr.Count
+            Dim oAgain As New CSymbol
+            oAgain.Initialize("PTA", "US", "NYSE", enuSymbolType.enuSymbolTypeStock)
+            Assert.Equal(nCount, goSymbolMgr.Count)
+
+            ' A script's GetClose reaches the manager through the series: the other symbol's closes
+            ' on the series' dates; an unknown symbol has no series and marks the script's failure.
+            OTLanguage2009._modMain.SymbolData = oDP
+            OTLanguage2009._modMain._SetVBAFailure(False)
+            Assert.Equal(New Single() {50, 50, 52}, OTLanguage2009._modMain.GetClose("PTB"))
+            Assert.False(OTLanguage2009._modMain._GetVBAFailure())
+            Assert.Null(oMgr.GetDPEx("NOSUCH", "US", "NYSE", enuSymbolType.enuSymbolTypeStock, tSymbol, enuPeriodicity.Daily, 1, False))
+            OTLanguage2009._modMain.GetClose("NOSUCH")
+            Assert.True(OTLanguage2009._modMain._GetVBAFailure())
+        Finally
+            goGlobals.SymbolDir = Nothing
+            Directory.Delete(sDir, True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ATickFromTheDataSourceLandsInTheCurrentBar()
+        Dim oFeed As New CRTData
+        Dim oRTData As New CRTData
+        oFeed.Initialize("PTA", "US", "NYSE", enuSymbolType.enuSymbolTypeStock)
+        oRTData.Initialize("PTA", "US", "NYSE", enuSymbolType.enuSymbolTypeStock)
+        oRTData.PCRecord(enuPeriodicity.Intraday, 5, 0)
+        oRTData.CreateEmptyDPs()
+        Dim oDP As CDP = oRTData.GetDP(enuPeriodicity.Intraday, 5)
+        Assert.Equal(0, oDP.NumRec)
+
+        oFeed.AddNotify(oRTData)
+        oFeed.AddTick(#3/2/2009 10:01:00 AM#, 100, 10, False)
+        oFeed.AddTick(#3/2/2009 10:03:00 AM#, 102, 20, True)
+
+        ' Both trades fall in the 10:00 bar of five minutes.
+        Assert.Equal(1, oDP.NumRec)
+        Assert.Equal(#3/2/2009 10:00:00 AM#, oDP.Date(0))
+        Assert.Equal(New Single() {100, 102, 100, 102, 30}, New Single() {oDP.Open(0), oDP.High(0), oDP.Low(0), oDP.Close(0), oDP.Volume(0)})
+    End Sub
+
 End Class

@@ -33,10 +33,15 @@ Public Module modMain
 
     Public goAnalyzeServer As CAnalyzeServer
     Public goOmniScans As ObroVel.COmniScans
-    Public goDataSymbolObject As CSymbol
+    Public goDataSymbolObject As New CSymbol
     Public goCOTData As CCOTData
     Public goSeasonality As CSeasonality
     Public goGraphicalObjects As CGraphicalObjects
+    ''' <summary>
+    ''' The work in hand that the program shows, and the open profile's world (the start sets it).
+    ''' </summary>
+    Public goProcess As New CProcessLib
+    Public goWorld As IWorld
 
     'NOTE: READ THIS!!
     'See comments in DataServer class.
