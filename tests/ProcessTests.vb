@@ -14,11 +14,14 @@ Public Class ProcessTests
         Return Path.Combine(Path.GetTempPath(), "ProcessTests_" & Guid.NewGuid().ToString("N"))
     End Function
 
-    Private Shared Function DailyDP(ByVal sSymbol As String, ByVal adDate() As Date, ByVal afClose() As Single) As CDP
+    ''' <summary>
+    ''' A daily series of the closes, each bar fRange above and below its close.
+    ''' </summary>
+    Private Shared Function DailyDP(ByVal sSymbol As String, ByVal adDate() As Date, ByVal afClose() As Single, Optional ByVal fRange As Single = 0) As CDP
         Dim oDP As New CDP
         oDP.Initialize(sSymbol, "US", "NYSE", enuSymbolType.enuSymbolTypeStock, 0.01, enuPeriodicity.Daily, 1, goTradePeriodMgr.GetReference(sSymbol, "US", "NYSE", enuPeriodicity.Daily, 1, enuNSTimeZone.NSTIMEZONE_EXCHANGE, Nothing), Nothing, Nothing, Nothing)
         For nBar As Integer = 0 To adDate.Length - 1
-            oDP.AddBar(adDate(nBar), nBar, afClose(nBar), afClose(nBar), afClose(nBar), afClose(nBar), 1000, 0, False)
+            oDP.AddBar(adDate(nBar), nBar, afClose(nBar), afClose(nBar) + fRange, afClose(nBar) - fRange, afClose(nBar), 1000, 0, False)
         Next
         Return oDP
     End Function
@@ -123,6 +126,40 @@ Public Class ProcessTests
         Assert.Equal(1, oDP.NumRec)
         Assert.Equal(#3/2/2009 10:00:00 AM#, oDP.Date(0))
         Assert.Equal(New Single() {100, 102, 100, 102, 30}, New Single() {oDP.Open(0), oDP.High(0), oDP.Low(0), oDP.Close(0), oDP.Volume(0)})
+    End Sub
+
+    <Fact>
+    Public Sub PatternManagerFindsAndRatesAGapBuiltByHand()
+        Dim oTool As New OTPatternEngine2009.CPatternTool
+        Try
+            oTool.LoadPatternManager(Nothing, Nothing)
+            Assert.True(oTool.IsManagerLoaded)
+
+            ' Overlapping bars but one: the fourth bar's low (11.2) is above the third bar's high (11).
+            Dim oDP As CDP = DailyDP("GAP", New Date() {#3/2/2009#, #3/3/2009#, #3/4/2009#, #3/5/2009#, #3/6/2009#}, New Single() {10, 10.2, 10.5, 12, 12.1}, 0.5)
+            oTool.AnalyzePatternForSymbol(Nothing, oDP, Nothing, enuPeriodicity.Daily, 1)
+
+            Dim atFound() As ObroVia.CPatternBase.TypePatternResult = OTPatternEngine2009.goPatternMgr.Results("GAP", enuPeriodicity.Daily, 1).Results
+            Assert.Single(atFound)
+            Assert.Equal("GAPUP", atFound(0).sPatternCode)
+            Assert.Equal(New Integer() {2, 3}, New Integer() {atFound(0).nStartRec, atFound(0).nEndRec})
+            Assert.Equal(enuSignalSign.enuLong, atFound(0).nDirection)
+            ' No earlier gap in the series: weak, by the automatic thresholds of its settings.
+            Assert.Equal(enuPatternPower.enuPatternWeak, atFound(0).nStrength)
+            Assert.Contains("Buy", OTPatternEngine2009.goPatternMgr.Describe("GAP", enuPeriodicity.Daily, 1)(0))
+
+            ' A two-bar pattern is short: with only long patterns looked for, none is found.
+            OTPatternEngine2009.goPatternMgr.Settings("ZennoDex.Gap").nPatternTerm = OTPatternEngine2009.CPatternPlotManager.enuPatternTerm.enuPatternTermLong
+            oTool.AnalyzePatternForSymbol(Nothing, oDP, Nothing, enuPeriodicity.Daily, 1)
+            Assert.Empty(OTPatternEngine2009.goPatternMgr.Results("GAP", enuPeriodicity.Daily, 1).Results)
+
+            ' Bars that all overlap hold no pattern.
+            OTPatternEngine2009.goPatternMgr.Settings("ZennoDex.Gap").nPatternTerm = OTPatternEngine2009.CPatternPlotManager.enuPatternTerm.enuPatternTermAll
+            oTool.AnalyzePatternForSymbol(Nothing, DailyDP("FLAT", New Date() {#3/2/2009#, #3/3/2009#, #3/4/2009#}, New Single() {10, 10.2, 10.4}, 0.5), Nothing, enuPeriodicity.Daily, 1)
+            Assert.Empty(OTPatternEngine2009.goPatternMgr.Describe("FLAT", enuPeriodicity.Daily, 1))
+        Finally
+            oTool.Dispose()
+        End Try
     End Sub
 
 End Class

@@ -1,0 +1,29 @@
+Option Strict Off
+Option Explicit On
+
+''' <summary>
+''' Base of what a chart template holds and plots (indicators, stops, patterns, trade plans): two
+''' plottables compare by their plot type, then by name without regard to case.
+''' </summary>
+Public MustInherit Class CPlottableBase
+    Implements INSPlottable
+    Implements IComparable
+
+    Public MustOverride ReadOnly Property Name() As String Implements INSPlottable.Name
+
+    Public MustOverride ReadOnly Property PlotType() As enuPlotType Implements INSPlottable.PlotType
+
+    Public Overridable Sub Dispose() Implements INSPlottable.Dispose
+    End Sub
+
+    ''' <summary>
+    ''' Nothing sorts before any plottable.
+    ''' </summary>
+    Public Function CompareTo(ByVal oObject As Object) As Integer Implements IComparable.CompareTo
+        Dim oOther As CPlottableBase = TryCast(oObject, CPlottableBase)
+        If oOther Is Nothing Then Return 1
+        If PlotType <> oOther.PlotType Then Return PlotType.CompareTo(oOther.PlotType)
+        Return String.Compare(Name, oOther.Name, StringComparison.OrdinalIgnoreCase)
+    End Function
+
+End Class
