@@ -162,4 +162,45 @@ Public Class ProcessTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub MissingBarsAreAskedOfTheDownloadPlugIn()
+        Dim sDir As String = TempDir()
+        Dim tSymbol As New tSymbol
+        Dim oIni As CIni = goGlobals.goIni
+        Directory.CreateDirectory(sDir)
+        File.WriteAllText(Path.Combine(sDir, "users.txt"), "ann,secret" & vbLf)
+        File.WriteAllText(Path.Combine(sDir, "bars.csv"), "Symbol,Date,Open,High,Low,Close,Volume" & vbLf & "DLA,2009-03-02,16.1,16.3,15.9,16.0,1000" & vbLf & _
+                          "DLA,2009-03-03,16.0,16.5,15.8,16.4,1200" & vbLf & "DLA,2009-03-04,16.4,17.0,16.2,16.9,1500" & vbLf)
+        Dim oServer As New OmniDataServer.COmniDataServer("localhost", 0, Path.Combine(sDir, "users.txt"), Path.Combine(sDir, "bars.csv"))
+        Try
+            oServer.Start()
+            ObroVia.modMain.gbAutoTesting = True
+            Directory.CreateDirectory(Path.Combine(AppPath(), "Database"))
+            File.WriteAllText(Path.Combine(AppPath(), "Database", "Nirvana.ini"), "[OmniData]" & vbCrLf & "GatewaySrv=localhost:" & oServer.Port & vbCrLf)
+            goGlobals.goIni = New CIni(sDir & "\OT.otd", "INI")
+            goGlobals.goIni.SaveData("Data", "User", "ann")
+            goGlobals.goIni.SaveData("Data", "Password", "secret")
+            goGlobals.SymbolDir = sDir
+            goGlobals.LabMarketDate = #3/5/2009#
+            goGlobals.LabModeBegin = True
+            goGlobals.OnDemand = True
+            Call New CSymbol().GetConfirmSymbol("DLA", "US", "NYSE", enuSymbolType.enuSymbolTypeStock, tSymbol, True)
+            File.WriteAllLines(Path.Combine(sDir, "DLA.csv"), {"2009-03-02 00:00:00,16.1,16.3,15.9,16,1000,0"})
+
+            ' The bars after the file's last one, up to the trade date before today (3/4), come from
+            ' the download plug-in and are added to the data file.
+            Dim oDP As CDP = New CDPMgr().GetDPEx("DLA", "US", "NYSE", enuSymbolType.enuSymbolTypeStock, tSymbol, enuPeriodicity.Daily, 1, False)
+            Assert.Equal(3, oDP.NumRec)
+            Assert.Equal(New Single() {16, 16.4, 16.9}, oDP.ArrClose().Take(3).ToArray())
+            Assert.Equal(3, File.ReadAllLines(Path.Combine(sDir, "DLA.csv")).Length)
+        Finally
+            oServer.Stop()
+            goGlobals.OnDemand = False
+            goGlobals.LabModeBegin = False
+            goGlobals.SymbolDir = Nothing
+            goGlobals.goIni = oIni
+            Directory.Delete(sDir, True)
+        End Try
+    End Sub
+
 End Class

@@ -205,12 +205,13 @@ Public Class CDPMgr
     End Function
 
     ''' <summary>
-    ''' Asks the download plug-in for the bars after the data file's last one, up to the last trade
-    ''' date before now, and adds them to the data file.
+    ''' Asks the download plug-in for the bars after the data file's last one, up to the last session
+    ''' closed by now, and adds them to the data file.
     ''' </summary>
     Private Sub DownloadMissingBars(ByVal oSymbol As CSymbol, ByVal oTradePeriod As INSTradePeriodPC)
-        Dim dEnd As Date = oTradePeriod.PrevTradeDate(goGlobals.OT_Now).Date
-        Dim dStart As Date = oSymbol.GetFieldDate("End")
+        Dim dNow As Date = goGlobals.OT_Now
+        Dim dEnd As Date = If(oTradePeriod.MakeCloseDate(dNow) > dNow, oTradePeriod.PrevTradeDate(dNow), oTradePeriod.MakeTradeDate(dNow)).Date
+        Dim dStart As Date = oSymbol.LastBarDate()
         Dim nNumRecs As Short
         Dim adDate() As Date = Nothing
         Dim afOpen() As Single = Nothing, afHigh() As Single = Nothing, afLow() As Single = Nothing, afClose() As Single = Nothing

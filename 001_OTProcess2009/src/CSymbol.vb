@@ -384,7 +384,7 @@ Public Class CSymbol
         Get
             Dim sPath As String = GetString("PathName")
             If sPath <> "" Then Return sPath
-            Return If(goGlobals.SymbolDir, AppPath() & "\Data") & "\" & msSymbol & ".csv"
+            Return If(String.IsNullOrEmpty(goGlobals.SymbolDir), AppPath() & "\Data", goGlobals.SymbolDir) & "\" & msSymbol & ".csv"
         End Get
     End Property
 
@@ -420,17 +420,25 @@ Public Class CSymbol
     End Function
 
     ''' <summary>
+    ''' The date of the data file's last bar; DATE_INVALID when it has none.
+    ''' </summary>
+    Public Function LastBarDate() As Date
+        Dim adDate() As Date = Nothing, afValues() As Single = Nothing
+        Dim nNumRec As Integer = LoadData(adDate, afValues, afValues, afValues, afValues, afValues, afValues)
+        Return If(nNumRec > 0, adDate(nNumRec - 1), DATE_INVALID)
+    End Function
+
+    ''' <summary>
     ''' Adds the bars after the file's last one to the data file and records, in the symbol's record,
     ''' its first and last dates, the last bar and when it was updated.
     ''' </summary>
     Public Sub SaveData(ByVal nNumRec As Integer, ByVal adDate() As Date, ByVal afOpen() As Single, ByVal afHigh() As Single, ByVal afLow() As Single, _
                         ByVal afClose() As Single, ByVal afVolume() As Single, ByVal afOpenInt() As Single)
         Dim sFile As String = PathName.Replace("\"c, IO.Path.DirectorySeparatorChar)
-        Dim dEnd As Date = GetFieldDate("End")
+        Dim dEnd As Date = LastBarDate()
         Dim oLines As New Text.StringBuilder
         Dim nLast As Integer = -1
 
-        If Not IO.File.Exists(sFile) Then dEnd = DATE_INVALID
         For nRec As Integer = 0 To nNumRec - 1
             If adDate(nRec) > dEnd Then
                 oLines.AppendLine(String.Join(",", adDate(nRec).ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture), _
