@@ -116,4 +116,40 @@ Public Class StrategyEngineTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub VoteProbeShowsEachBlocksVoteOnTheBar()
+        SaveStrategy("Alpha")
+        Directory.CreateDirectory(AppPath() & "\Profiles")
+        Dim oTradePeriod As INSTradePeriodPC = goTradePeriodMgr.GetReference("IBM", "US", "", enuPeriodicity.Daily, 1, enuNSTimeZone.NSTIMEZONE_EXCHANGE, Nothing)
+        Dim oDP As New CDP
+        oDP.Initialize("IBM", "US", "", enuSymbolType.enuSymbolTypeStock, 0.01, enuPeriodicity.Daily, 1, oTradePeriod, Nothing, Nothing, Nothing)
+        Dim dDay As Date = #3/2/2009 9:30:00 AM#
+        For nBar As Integer = 0 To 5
+            oDP.AddBar(dDay, oTradePeriod.ConvertDateToTBO(dDay), 10 + nBar, 11 + nBar, 9 + nBar, 10.5F + nBar, 1000, 0, False)
+            dDay = dDay.AddDays(1)
+        Next
+
+        ' The strategy's signals: the Systems block's system bought on bar 2, the vote sold on bar 2.
+        Dim oSignals As New CVotingSignals("Alpha")
+        Dim oSystems As New CVotingSignals("Systems"), oVote As New CVotingSignals("Vote")
+        oSystems.AddSystem(enuPeriodicity.Daily, 1, "MACD", True, False, 0, 1, New Integer() {enuSignals.enuSignalsLong}, New Integer() {2})
+        oVote.SetVoteLine(enuPeriodicity.Daily, 1, 2, New Integer() {enuSignals.enuSignalsLong, enuSignals.enuSignalsShort}, New Integer() {1, 2}, New Short() {1, 0}, New Short() {0, 1})
+        oSignals.AddChild(oSystems)
+        oSignals.AddChild(oVote)
+        oSignals.AddChild(New CVotingSignals("Orders"))
+
+        BradaTia.goProfile = New CProfile
+        BradaTia.goProfile.Name = "Test"
+        Dim frm As frmStrategyMain = OTVotingEngine2009.modMain.goVote.ShowVoteProbe("Alpha", oDP, oSignals, Nothing, Nothing, 2)
+        Try
+            Assert.Equal(enuSignals.BuySignal, CType(frm.pnlFlowChart.Controls("Systems"), ctlBlock).FirstSignal)
+            Assert.Equal(enuSignals.SellSignal, CType(frm.pnlFlowChart.Controls("Vote"), ctlBlock).FirstSignal)
+            Assert.Equal(enuSignals.NeutalSignal, CType(frm.pnlFlowChart.Controls("Orders"), ctlBlock).FirstSignal)
+            Assert.Equal("Advisor voting for " & Format(oDP.Date(2), "Long Date"), frm.lblAdvisorVoting.Text)
+        Finally
+            frm.Close()
+            BradaTia.goProfile = Nothing
+        End Try
+    End Sub
+
 End Class

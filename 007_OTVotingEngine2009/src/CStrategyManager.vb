@@ -193,6 +193,18 @@ Public Class CStrategyManager
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Opens the flowchart of strategy sName read-only, each block showing the vote it gave on bar
+    ''' nRec of oDP (the vote probe); Back and Next step through the bars.
+    ''' </summary>
+    Public Function ShowVoteProbe(ByVal sName As String, ByVal oDP As CNSDPBase, ByVal oSignals As CVotingSignalsBase, ByVal oSymbol As INSSymbol, ByVal oResult As CVotingResultBase, ByVal nRec As Integer) As Form
+        Dim frm As New frmStrategyMain
+        frm.InitVoteProbeMode(StrategiesPath() & sName & ".ots", ProfilePath(), "", GetTree(sName), IIf(goProfile Is Nothing, "", goProfile.Name), sName, _
+                              mcolTimeFrames, New SortedList, True, TL("Vote Probe: %1", sName), oDP, oSignals, oSymbol, oResult, nRec)
+        frm.Show()
+        Return frm
+    End Function
+
     Private Function ProfilePath() As String
         If goProfile Is Nothing Then Return ""
         Return goProfile.ProfileDatabase

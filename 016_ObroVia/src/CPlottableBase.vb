@@ -26,4 +26,15 @@ Public MustInherit Class CPlottableBase
         Return String.Compare(Name, oOther.Name, StringComparison.OrdinalIgnoreCase)
     End Function
 
+    ''' <summary>
+    ''' How one line of the Fulcrum plot is drawn: its name, colour (Win32), width and style.
+    ''' </summary>
+    <Serializable()> _
+    Public Structure TypeFulcrumPlotInfo
+        Public sName As String
+        Public nColor As Integer
+        Public nWidth As Short
+        Public nStyle As enuLineStyle
+    End Structure
+
 End Class
