@@ -6,7 +6,7 @@ Option Explicit On
 ''' latest price (001's CRTData).
 ''' </summary>
 <ComClass(CProfitDataClassId, CProfitDataInterfaceId)> _
-Public Class CProfitData
+Partial Public Class CProfitData
 
     ''' <summary>
     ''' The factor that takes the last saved close to the symbol's typical (latest) price; 1 when

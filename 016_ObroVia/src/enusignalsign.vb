@@ -8,4 +8,6 @@ Public Enum enuSignalSign
 	enuShort = -1
 	enuNone = 0
 	enuLong = 1
+	SigShort = enuShort
+	SigLong = enuLong
 End Enum
