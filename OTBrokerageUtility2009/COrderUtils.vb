@@ -146,7 +146,8 @@ Public Class COrderUtils
     End Function
 
     ''' <summary>
-    ''' The price an order fills at on a bar: market orders at the open; a limit at its price, or
+    ''' The price an order fills at on a bar: market orders at the open, market-on-close at the
+    ''' close it was placed at (fClosePrev); a limit at its price, or
     ''' at the open when the bar opens beyond it in the order's favour; a stop at its price, or at
     ''' the open when the bar gaps past it (bGapFill); a relative stop (bOrderRelStop) takes profit
     ''' like a limit at the stop price.
@@ -171,6 +172,7 @@ Public Class COrderUtils
             If bBuy Then Return IIf(fOpen > dStop, fOpen, dStop)
             Return IIf(fOpen < dStop, fOpen, dStop)
         End If
+        If nOrderType = IOrder.enuOrderType.MarketOnClose Then Return fClosePrev
         Return fOpen
     End Function
 

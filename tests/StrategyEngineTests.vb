@@ -152,4 +152,80 @@ Public Class StrategyEngineTests
         End Try
     End Sub
 
+    Private Shared Function DailyBars(ByVal afBars(,) As Single) As CDP
+        Dim oTradePeriod As INSTradePeriodPC = goTradePeriodMgr.GetReference("IBM", "US", "", enuPeriodicity.Daily, 1, enuNSTimeZone.NSTIMEZONE_EXCHANGE, Nothing)
+        Dim oDP As New CDP
+        oDP.Initialize("IBM", "US", "", enuSymbolType.enuSymbolTypeStock, 0.01, enuPeriodicity.Daily, 1, oTradePeriod, Nothing, Nothing, Nothing)
+        Dim dDay As Date = #3/2/2009 9:30:00 AM#
+        For nBar As Integer = 0 To afBars.GetUpperBound(0)
+            oDP.AddBar(dDay, oTradePeriod.ConvertDateToTBO(dDay), afBars(nBar, 0), afBars(nBar, 1), afBars(nBar, 2), afBars(nBar, 3), 1000, 0, False)
+            dDay = dDay.AddDays(If(dDay.DayOfWeek = DayOfWeek.Friday, 3, 1))
+        Next
+        oDP.ProfitData = New CProfitData
+        Return oDP
+    End Function
+
+    Private Shared Function Order(ByVal nAction As IOrder.enuOrderAction, ByVal nType As IOrder.enuOrderType, ByVal nNextStep As Integer) As CTradeCondition
+        Return New CTradeCondition With {.ConditionType = ITradeCondition.enuConditionType.Satisfy, .OrderAction = nAction, .OrderType = nType, .QuantityPercent = 100, .NextStep = nNextStep, .UseInitialOrderLevel = True}
+    End Function
+
+    <Fact>
+    Public Sub TradePlanGivesOrdersWithEntryTargetAndStop()
+        ' Buy at the close; then sell at a limit 10% above the entry, or at a stop 5% below it.
+        Dim oEntry As New CTradeStep, oExit As New CTradeStep
+        oEntry.AddCondition(Order(IOrder.enuOrderAction.Buy, IOrder.enuOrderType.MarketOnClose, 1))
+        Dim oTarget As CTradeCondition = Order(IOrder.enuOrderAction.Sell, IOrder.enuOrderType.Limit, 0)
+        oTarget.LimitOffset = 10 : oTarget.LimitOffsetUnit = IOrder.enuOffsetUnit.enuOffsetUnitPercent : oTarget.LimitOffsetDirection = IOrder.enuOffsetDirection.enuAboveEntry
+        Dim oStop As CTradeCondition = Order(IOrder.enuOrderAction.Sell, IOrder.enuOrderType.Complex_ATR, 0)
+        oStop.StopOffset = 5 : oStop.StopOffsetUnit = IOrder.enuOffsetUnit.enuOffsetUnitPercent : oStop.StopOffsetDirection = IOrder.enuOffsetDirection.enuBelowEntry
+        oExit.AddCondition(oTarget)
+        oExit.AddCondition(oStop)
+        Dim oPlan As New CTradePlan
+        oPlan.AddStep(oEntry)
+        oPlan.AddStep(oExit)
+        Dim oTemplate As New CTradePlanTemplate With {.TemplateName = "Target and stop", .LongPlan = oPlan}
+
+        ' Buy signals on bars 2 and 6: the first trade reaches its target, the second its stop.
+        Dim oDP As CDP = DailyBars(New Single(,) {{99, 100, 98, 99}, {99, 101, 98, 100}, {100, 101, 99, 100}, {101, 103, 100, 102}, {102, 105, 99, 104},
+                                                  {105, 112, 104, 110}, {110, 111, 108, 109}, {110, 111, 109, 110}, {109, 110, 103, 104}, {104, 105, 103, 104}})
+        Dim anSig(9) As Integer
+        anSig(2) = enuSignals.enuSignalsLong
+        anSig(6) = enuSignals.enuSignalsLong
+        Dim aoOrders() As COrderStrategy = Nothing
+        Dim anTBO() As Integer = Enumerable.Range(0, 10).ToArray()
+
+        Dim nOrders As Integer = New CTradePlanUtils().ApplyPlan(oDP, oDP, anTBO, oDP.ArrClose(), 252, New TypeTradeCommissions, Nothing, Nothing, anSig, Nothing, 2, aoOrders, 0, 9, False, False,
+                                                                 oTemplate, "TradePlans", "Alpha", ITradePlan.enuEntryType.UseLongPlan)
+
+        Assert.Equal(2, nOrders)
+        Assert.Equal({3, 5}, {aoOrders(0).nEntryRec, aoOrders(0).nExitRec})
+        Assert.Equal(100.0F, aoOrders(0).fEntryValue)
+        Assert.Equal(110.0F, aoOrders(0).fExitValue, 3)
+        Assert.Equal({7, 8}, {aoOrders(1).nEntryRec, aoOrders(1).nExitRec})
+        Assert.Equal(109.0F, aoOrders(1).fEntryValue)
+        Assert.Equal(103.55F, aoOrders(1).fExitValue, 3)
+    End Sub
+
+    <Fact>
+    Public Sub TradePlanTemplateCompilesToAScript()
+        Dim oRule As CTradeCondition = Order(IOrder.enuOrderAction.Buy, IOrder.enuOrderType.AtMarket, 0)
+        oRule.ConditionType = ITradeCondition.enuConditionType.Virtual
+        oRule.VirtualType = ITradeCondition.enuVirtualType.VBA
+        oRule.VBARule = "SymbolData.NumRec > 5"
+        Dim oStep As New CTradeStep
+        oStep.AddCondition(oRule)
+        Dim oPlan As New CTradePlan
+        oPlan.AddStep(oStep)
+        Dim oTemplate As New CTradePlanTemplate With {.TemplateName = "Rule", .LongPlan = oPlan}
+        Assert.True(oTemplate.CopyLongPlan(Nothing, Nothing))
+
+        Dim sError As String = Nothing
+        Assert.True(New CTradePlanUtils().CompileTemplate("Alpha", "TradePlans", oTemplate, sError), sError)
+
+        Dim oCompiler As OTVBA2009.CVBCompiler = OTVBA2009.CIDE.GetInstance().GetCompiler("_Alpha_TradePlans_LongPlan")
+        Assert.True(oCompiler.Compiled)
+        Assert.True(oCompiler.MethodExistsInAssembly("_mod_Alpha_TradePlans_LongPlan_0_0", "_Alpha_TradePlans_LongPlan_0_0", Nothing))
+        Assert.Equal(IOrder.enuOrderAction.Sell_Short, oTemplate.ShortPlan(0)(0).OrderAction)
+    End Sub
+
 End Class

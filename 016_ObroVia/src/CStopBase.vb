@@ -5,6 +5,7 @@ Option Explicit On
 ''' Base of the stops: its name, whether it is a stop loss, how its levels are worked out
 ''' (close or high/low, price unit, entry calculation) and its named parameters.
 ''' </summary>
+<Serializable()> _
 Public MustInherit Class CStopBase
 
     Protected masParameterNames() As String = New String() {}

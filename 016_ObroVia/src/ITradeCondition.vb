@@ -52,7 +52,7 @@ Public Interface ITradeCondition
     ''' This structure holds arrays, so copying it copies only the array references. asParamNames
     ''' and afParamValues are paired by index.
     ''' </summary>
-    Structure TypeStopInfo
+    <Serializable()> Structure TypeStopInfo
         Dim sName As String
         Dim nNumParams As Integer
         Dim asParamNames() As String
