@@ -8,7 +8,7 @@ Imports BradaTia
 Imports OTCore2009
 
 ''' <summary>
-''' The program's start and its main window, each menu's job reached by clicking its item.
+''' The program's start and its main window: each menu's job reached by clicking its item.
 ''' </summary>
 Public Class MainWindowTests
     Implements IDisposable
@@ -25,10 +25,60 @@ Public Class MainWindowTests
     Public Sub Dispose() Implements IDisposable.Dispose
         moMain.Close()
         moMain.Dispose()
+        OT2009.modStart.Shutdown()
+        goProfile = Nothing
     End Sub
 
     Private Shared Function Captions(ByVal oItems As Menu.MenuItemCollection) As String()
         Return oItems.Cast(Of MenuItem)().Select(Function(o) o.Text.Replace("&", "")).ToArray()
+    End Function
+
+    ''' <summary>
+    ''' The item sCaption of the main menu's top-level menu nMenu.
+    ''' </summary>
+    Private Function Item(ByVal nMenu As Integer, ByVal sCaption As String) As MenuItem
+        Return moMain.Menu.MenuItems(nMenu).MenuItems.Cast(Of MenuItem)().First(Function(o) o.Text.Replace("&", "") = sCaption)
+    End Function
+
+    ''' <summary>
+    ''' Clicks oItem. Each modal window that opens meanwhile is handed to the next of afnVisit (which
+    ''' may fill it in and press its buttons) and is closed once it has been visited.
+    ''' </summary>
+    Private Shared Function ClickThrough(ByVal oItem As MenuItem, ByVal ParamArray afnVisit() As Action(Of Form)) As List(Of Form)
+        Dim colVisited As New List(Of Form)
+        Dim oTimer As New Timer With {.Interval = 50}
+        AddHandler oTimer.Tick, Sub()
+                                    Dim oTop As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(o) o.Modal)
+                                    If oTop Is Nothing Then Exit Sub
+                                    If colVisited.Contains(oTop) Then
+                                        oTop.Close()
+                                    Else
+                                        colVisited.Add(oTop)
+                                        If colVisited.Count <= afnVisit.Length Then afnVisit(colVisited.Count - 1)(oTop)
+                                    End If
+                                End Sub
+        oTimer.Start()
+        oItem.PerformClick()
+        oTimer.Stop()
+        oTimer.Dispose()
+        Return colVisited
+    End Function
+
+    Private Shared Function Find(Of T As Control)(ByVal oForm As Form, ByVal sName As String) As T
+        Return DirectCast(oForm.Controls.Find(sName, True)(0), T)
+    End Function
+
+    ''' <summary>
+    ''' Presses the button sName of oForm once the visit is over.
+    ''' </summary>
+    Private Shared Sub Press(ByVal oForm As Form, ByVal sName As String)
+        oForm.BeginInvoke(New Action(Sub() Find(Of Button)(oForm, sName).PerformClick()))
+    End Sub
+
+    Private Shared Function NewFolder() As String
+        Dim sDir As String = Path.Combine(Path.GetTempPath(), "MainWindowTests_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(sDir)
+        Return sDir
     End Function
 
     <Fact>
@@ -42,6 +92,199 @@ Public Class MainWindowTests
         Assert.Contains("Exit", Captions(moMain.mnuFile.MenuItems))
         Assert.True(moMain.sbStatusVisible)
         Assert.Equal("Ready", moMain.sbMain.Text)
+    End Sub
+
+    <Fact>
+    Public Sub ModeItemsChangeTheModeAndTheMenuShowsIt()
+        moMain.mnuModeSimulation.PerformClick()
+        Assert.Equal(enuMode.eSim, goGlobals.Mode)
+        Assert.True(moMain.mnuModeSimulation.Checked)
+        Assert.False(moMain.mnuModeAuto.Checked)
+
+        moMain.mnuModeAuto.PerformClick()
+        Assert.Equal(enuMode.eAuto, goGlobals.Mode)
+        Assert.True(moMain.mnuModeAuto.Checked)
+    End Sub
+
+    <Fact>
+    Public Sub InitRealtimeStaysDisabledWithoutTheRealtimeLicence()
+        goProfile = New CProfile With {.ProfileMode = enuProfileMode.eRealtime}
+        moMain.mnuTools.PerformClick()
+        Assert.False(moMain.mnuToolsInitRealtime.Enabled)
+        Assert.False(goDataServer.RTInitialized)
+    End Sub
+
+    <Fact>
+    Public Sub ImportPriorSettingsCopiesWhatThisVersionLacks()
+        Dim sPrior As String = NewFolder()
+        Try
+            Using oIni As New CIni(sPrior & "\OT.otd", "INI")
+                oIni.SaveData("Chart", "BackColor", "Navy")
+                oIni.SaveData("Imported", "Layout", New Byte() {7, 8})
+            End Using
+            Directory.CreateDirectory(Path.Combine(sPrior, "Profiles"))
+            File.WriteAllText(Path.Combine(sPrior, "Profiles", "PriorProfile.otp"), "")
+            goGlobals.goIni.SaveData("Settings", "PriorVersionPath", sPrior)
+            goGlobals.goIni.SaveData("Chart", "BackColor", "White")
+
+            moMain.mnuToolsImportPriorSettings.PerformClick()
+
+            Assert.Equal("White", goGlobals.goIni.LoadData("Chart", "BackColor", ""))
+            Assert.Equal(New Byte() {7, 8}, goGlobals.goIni.LoadData("Imported", "Layout", Nothing))
+            Assert.True(File.Exists(Path.Combine(AppPath(), "Profiles", "PriorProfile.otp")))
+        Finally
+            File.Delete(Path.Combine(AppPath(), "Profiles", "PriorProfile.otp"))
+            Directory.Delete(sPrior, True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub RepairReportsTheDamagedTableAndKeepsTheOthers()
+        Dim sDir As String = NewFolder()
+        Dim sDB As String = Path.Combine(sDir, "Damaged.otd")
+        Dim nRootPage, nPageSize As Integer
+        Dim asResult() As String = Nothing
+        Try
+            Using oIni As New CIni(sDB, "INI")
+                oIni.SaveData("Chart", "BackColor", "Navy")
+            End Using
+            Dim oDB As DAO.Database = New DAO.DBEngine().OpenDatabase(sDB)
+            oDB.Execute("CREATE TABLE [Quotes] ([Symbol] TEXT(255), [Note] LONGTEXT)")
+            For n As Integer = 1 To 50
+                oDB.Execute("INSERT INTO [Quotes] VALUES ('S" & n & "', '" & New String("x"c, 400) & "')")
+            Next
+            nRootPage = oDB.OpenRecordset("SELECT rootpage FROM sqlite_master WHERE name = 'Quotes'").Fields(0).Value
+            nPageSize = oDB.OpenRecordset("PRAGMA page_size").Fields(0).Value
+            oDB.Close()
+            Using oFile As New FileStream(sDB, FileMode.Open)
+                oFile.Position = CLng(nRootPage - 1) * nPageSize
+                oFile.Write(Enumerable.Repeat(CByte(&HFF), nPageSize).ToArray(), 0, nPageSize)
+            End Using
+
+            ClickThrough(moMain.mnuToolsRepairDB, Sub(oForm)
+                                                     Find(Of TextBox)(oForm, "txtPath").Text = sDB
+                                                     Find(Of Button)(oForm, "cmdRepair").PerformClick()
+                                                     asResult = Find(Of ListBox)(oForm, "lstResult").Items.Cast(Of String)().ToArray()
+                                                 End Sub)
+
+            Assert.Contains(asResult, Function(s) s.StartsWith("INI: OK"))
+            Assert.Contains(asResult, Function(s) s.StartsWith("Quotes: damaged"))
+            Using oIni As New CIni(sDB, "INI")
+                Assert.Equal("Navy", oIni.LoadData("Chart", "BackColor", ""))
+            End Using
+            Assert.True(New DAO.DBEngine().OpenDatabase(sDB).OpenRecordset("SELECT * FROM [Quotes]").EOF)
+        Finally
+            Directory.Delete(sDir, True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub WindowItemsArrangeTheChildWindowsAndCloseAllClosesThem()
+        Dim aoChild(2) As Form
+        For n As Integer = 0 To 2
+            aoChild(n) = New Form With {.MdiParent = moMain, .Text = "Child " & n}
+            aoChild(n).Show()
+        Next
+        Application.DoEvents()
+        Assert.True(moMain.mnuWindowEnabled)
+
+        moMain.mnuWindowCascade.PerformClick()
+        Assert.True(aoChild(1).Left > aoChild(0).Left AndAlso aoChild(1).Top > aoChild(0).Top)
+        moMain.mnuWindowTileHorizontal.PerformClick()
+        Assert.True(aoChild.All(Function(o) o.Left = aoChild(0).Left AndAlso o.Width = aoChild(0).Width))
+        Assert.Equal(3, aoChild.Select(Function(o) o.Top).Distinct().Count())
+        moMain.mnuWindowTileVertical.PerformClick()
+        Assert.True(aoChild.All(Function(o) o.Top = aoChild(0).Top AndAlso o.Height = aoChild(0).Height))
+        Assert.Equal(3, aoChild.Select(Function(o) o.Left).Distinct().Count())
+
+        moMain.mnuWindowArrangeAutomatically.PerformClick()
+        Assert.True(moMain.TileLock)
+        Assert.True(moMain.mnuWindowArrangeAutomatically.Checked)
+        Dim nWidth As Integer = aoChild(0).Width
+        moMain.Width -= 90
+        Application.DoEvents()
+        Assert.InRange(aoChild(0).Width, nWidth - 40, nWidth - 20)
+
+        Item(3, "Close All").PerformClick()
+        Assert.Empty(moMain.MdiChildren)
+    End Sub
+
+    <Fact>
+    Public Sub HelpItemsReachTheHelpStandInWithTheirFileAndCommand()
+        Dim asCase() As Object = {
+            "Contents", "\OmniTrader_Help.chm", HHCtrl.HH_DISPLAY_TOC, "",
+            "Index", "\OmniTrader_Help.chm", HHCtrl.HH_DISPLAY_INDEX, "",
+            "Search", "\OmniTrader_Help.chm", HHCtrl.HH_DISPLAY_SEARCH, "",
+            "Systems", "\Systems.chm", HHCtrl.HH_DISPLAY_TOC, "",
+            "OmniScan", "\Manuals\OmniScan_Help.chm", HHCtrl.HH_DISPLAY_TOC, "",
+            "What's New", "\OmniTrader_Help.chm", HHCtrl.HH_DISPLAY_TOPIC, "HELP1Whats_New_in_this_release.htm",
+            "Quick Start", "\Manuals\QuickStart.pdf", 0, ""}
+        For n As Integer = 0 To asCase.Length - 1 Step 4
+            Item(5, asCase(n)).PerformClick()
+            Assert.Equal(AppPath() & asCase(n + 1), HHCtrl.LastFile)
+            Assert.Equal(asCase(n + 2), HHCtrl.LastCommand)
+            Assert.Equal(asCase(n + 3), HHCtrl.LastTopic)
+            Assert.Contains("could not be shown", HHCtrl.LastMessage)
+        Next
+
+        moMain.mnuHelpOnlineForum.PerformClick()
+        Assert.Equal("https://www.example.com/forum?customer=0", HHCtrl.LastFile)
+        moMain.mnuHelpOnlineTechSupport.PerformClick()
+        Assert.Equal("https://www.example.com/support?customer=0", HHCtrl.LastFile)
+    End Sub
+
+    <Fact>
+    Public Sub AboutShowsTheEditionAndRegistrationRefusesACode()
+        Dim sEdition As String = Nothing, sMessage As String = Nothing
+
+        Dim colShown As List(Of Form) = ClickThrough(moMain.mnuHelpAbout, Sub(oRegistration) Exit Sub, Sub(oAbout) sEdition = oAbout.Controls.Cast(Of Control)().Last(Function(o) TypeOf o Is Label).Text)
+        Assert.IsType(Of frmRegistration)(colShown(0))
+        Assert.IsType(Of frmAbout)(colShown(1))
+        Assert.EndsWith("(Unregistered)", sEdition)
+
+        ClickThrough(moMain.mnuHelpRegistration, Sub(oForm)
+                                                     Find(Of TextBox)(oForm, "txtCode").Text = "1234-5678-9ABC"
+                                                     Find(Of Button)(oForm, "cmdRegister").PerformClick()
+                                                     sMessage = Find(Of Label)(oForm, "lblMessage").Text
+                                                 End Sub)
+        Assert.Equal("The registration code '1234-5678-9ABC' is not valid.", sMessage)
+        Assert.False(OTCore2009.modMain.goSecurity.AuthorizedRT())
+        Assert.Equal(0, OTCore2009.modMain.goSecurity.CustomerNumber)
+    End Sub
+
+    <Fact>
+    Public Sub NewProfileRefusesAForbiddenNameAndOpenOpensTheOneSaved()
+        Dim sSaved As String = Path.Combine(AppPath(), "Profiles", "NewProfile.otp")
+        Dim nListed As Integer = -1
+        Try
+            Dim colShown As List(Of Form) = ClickThrough(moMain.mnuFileNew, Sub(oForm)
+                                                                                Find(Of TextBox)(oForm, "txtProfileName").Text = "Bad/Name"
+                                                                                Press(oForm, "cmdOK")
+                                                                            End Sub)
+            Assert.Equal(2, colShown.Count)
+            Assert.Null(goProfile)
+
+            ClickThrough(moMain.mnuFileNew, Sub(oForm)
+                                                Find(Of TextBox)(oForm, "txtProfileName").Text = "NewProfile"
+                                                Press(oForm, "cmdOK")
+                                            End Sub)
+            Assert.True(File.Exists(sSaved))
+            Assert.Equal("NewProfile", goProfile.Name)
+            Assert.Equal(enuProfileMode.enuEOD, goProfile.ProfileMode)
+
+            goProfile = Nothing
+            ClickThrough(moMain.mnuFileOpen, Sub(oForm)
+                                                 Dim oList As ComboBox = Find(Of ComboBox)(oForm, "cmbProfiles")
+                                                 nListed = oList.Items.Count
+                                                 oList.Text = "NewProfile"
+                                                 Press(oForm, "cmdOpen")
+                                             End Sub)
+            Assert.Equal(0, nListed)
+            Assert.Equal("NewProfile", goProfile.Name)
+            Assert.True(moMain.mnuStrategyFinderVisible)
+        Finally
+            File.Delete(sSaved)
+        End Try
     End Sub
 
 End Class
