@@ -101,7 +101,17 @@ Public Class ProcessTests
             Assert.Null(oMgr.GetDPEx("NOSUCH", "US", "NYSE", enuSymbolType.enuSymbolTypeStock, tSymbol, enuPeriodicity.Daily, 1, False))
             OTLanguage2009._modMain.GetClose("NOSUCH")
             Assert.True(OTLanguage2009._modMain._GetVBAFailure())
+
+            ' The symbol's real-time data loads its daily series through the program's process
+            ' callback, which asks the data manager.
+            Dim oRTData As IOTRTData = Nothing
+            goOTProcessCallback = New CProcessCallback(New CSecurity) With {.DPMgr = oMgr}
+            goDataServer = goOTProcessCallback
+            Assert.Equal(3, oMgr.GetDataReference("PTA", "US", "NYSE", enuSymbolType.enuSymbolTypeStock, tSymbol, enuPeriodicity.Daily, 1, False, oRTData).NumRec)
+            oMgr.FreeDataReference(oRTData)
         Finally
+            goOTProcessCallback = Nothing
+            goDataServer = Nothing
             goGlobals.SymbolDir = Nothing
             Directory.Delete(sDir, True)
         End Try

@@ -41,9 +41,7 @@ Public Class CDPMgr
             oSymbol = New CSymbol().GetConfirmSymbol(sSymbol, sCountry, sExchange, nSymbolType, tSymbolFound, False)
             If oSymbol Is Nothing Then Return Nothing
 
-            oDP = NewDP(oSymbol, nPeriodicity, nCompression)
-            If goGlobals.OnDemand Then DownloadMissingBars(oSymbol, oDP.TradePeriodPC)
-            LoadBars(oSymbol, oDP)
+            oDP = LoadDP(oSymbol, nPeriodicity, nCompression)
             mcolDPs(sKey) = oDP
             Return oDP
 
@@ -54,7 +52,8 @@ Public Class CDPMgr
     End Function
 
     ''' <summary>
-    ''' The symbol's real-time data (one CRTData a symbol, kept while it is referenced) and its series.
+    ''' The symbol's real-time data (one CRTData a symbol, kept while it is referenced) and its series,
+    ''' loaded first.
     ''' </summary>
     Public Function GetDataReference(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType, _
                                      ByRef tDPSymbol As tSymbol, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short, ByVal bUselDP As Boolean, _
@@ -69,6 +68,8 @@ Public Class CDPMgr
         End If
         oData.AddReference()
         oRTData = oData
+        oData.PCRecord(nPeriodicity, nCompression, 0)
+        oData.LoadData()
         Return oData.GetDP(nPeriodicity, nCompression)
     End Function
 
@@ -120,13 +121,13 @@ Public Class CDPMgr
     End Function
 
     ''' <summary>
-    ''' An empty series of the symbol, with its trade period, COT and seasonality data.
+    ''' A new series of the symbol with the bars of its data file (none for a symbol the list lacks).
     ''' </summary>
     Public Function CreateDP(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType, _
                              ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) As IOTDP Implements IOTDPMgr.CreateDP
         Dim oSymbol As New CSymbol
         oSymbol.Initialize(sSymbol, sCountry, sExchange, nSymbolType)
-        Return NewDP(oSymbol, nPeriodicity, nCompression)
+        Return LoadDP(oSymbol, nPeriodicity, nCompression)
     End Function
 
     ''' <summary>
@@ -168,14 +169,22 @@ Public Class CDPMgr
         oDP.Group = oSymbol.GetString("Group")
     End Sub
 
-    Private Sub LoadBars(ByVal oSymbol As CSymbol, ByVal oDP As CDP)
+    ''' <summary>
+    ''' A series of the symbol with the bars of its data file, those missing asked of the download
+    ''' plug-in first when the data is on demand.
+    ''' </summary>
+    Private Function LoadDP(ByVal oSymbol As CSymbol, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) As CDP
+        Dim oDP As CDP = NewDP(oSymbol, nPeriodicity, nCompression)
         Dim adDate() As Date = Nothing
         Dim afOpen() As Single = Nothing, afHigh() As Single = Nothing, afLow() As Single = Nothing, afClose() As Single = Nothing
         Dim afVolume() As Single = Nothing, afOpenInt() As Single = Nothing
-        Dim nNumRec As Integer = oSymbol.LoadData(adDate, afOpen, afHigh, afLow, afClose, afVolume, afOpenInt)
+        Dim nNumRec As Integer
 
+        If goGlobals.OnDemand Then DownloadMissingBars(oSymbol, oDP.TradePeriodPC)
+        nNumRec = oSymbol.LoadData(adDate, afOpen, afHigh, afLow, afClose, afVolume, afOpenInt)
         If nNumRec > 0 Then oDP.AddBarsToDP(nNumRec, afOpen, afHigh, afLow, afClose, afVolume, adDate, afOpenInt)
-    End Sub
+        Return oDP
+    End Function
 
     ''' <summary>
     ''' The download plug-in, created by its ProgID and logged in with the INI's [Data] User and
