@@ -100,6 +100,37 @@ Public Class ToolbarReportTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub SeasonalityToolbarShowsTheSymbolsMonths()
+        ' Month ends of ABC: January +10% (100 to 110), February -10% (110 to 99); March is still open.
+        Dim oTradePeriod As INSTradePeriodPC = goTradePeriodMgr.GetReference("ABC", "US", "", enuPeriodicity.enuPeriodDaily, 1, enuNSTimeZone.NSTIMEZONE_EXCHANGE, Nothing)
+        Dim oDP As New CDP
+        oDP.Initialize("ABC", "US", "", enuSymbolType.enuSymbolTypeStock, 0.01, enuPeriodicity.enuPeriodDaily, 1, oTradePeriod, Nothing, Nothing, Nothing)
+        Dim afClose() As Single = {100, 110, 99, 99}
+        Dim adDate() As Date = {#12/31/2007#, #1/31/2008#, #2/29/2008#, #3/3/2008#}
+        For nBar As Integer = 0 To 3
+            oDP.AddBar(adDate(nBar), nBar, afClose(nBar), afClose(nBar), afClose(nBar), afClose(nBar), 0, 0, False)
+        Next
+        Dim oSeason As New OTProcess2009.CSeasonality
+        oSeason.Initialize()
+        oSeason.Update(oDP)
+        oSeason.Terminate()
+
+        Dim oTBs As New CToolBars
+        oTBs.Initialize(New OTCore2009.CToolbarExecute)
+        oTBs.ShowToolBar("Seasonality")
+        CType(oTBs.Item("Seasonality").Form.Controls("cmdSeasonalitySmall"), Button).PerformClick()
+        Dim frmTool As frmSeasonality = Application.OpenForms.OfType(Of frmSeasonality)().Single()
+        frmTool.txtSymbol.Text = "abc"
+        frmTool.cmdShow.PerformClick()
+        Dim oMonths As DataTable = CType(frmTool.grdMonths.DataSource, DataTable)
+        Assert.Equal(New Object() {MonthName(1), 10.0F, 1S}, oMonths.Rows(0).ItemArray)
+        Assert.Equal(-10.0F, CSng(oMonths.Rows(1)(1)), 3)
+        Assert.Equal(0S, oMonths.Rows(2)(2))
+        goGlobals.goSeasonalityModule.Dispose()
+        oTBs.Terminate()
+    End Sub
+
     ''' <summary>
     ''' The strategy run the reporting engine is handed: on IBM's ten daily bars (open 10 + bar,
     ''' close 10 + 1.5 bar), a long from bar 1 to 3, a short from 4 to 6, and a long from 7

@@ -6,7 +6,7 @@ Imports ObroVia
 ''' <summary>
 ''' The capture itself: the hook reports the mouse over the program's windows; a click on a window
 ''' takes that window, a drag takes the region of the screen it spans. The image is saved with the
-''' newest ones (SaveImage), sent to SWLive when the INI says so, and its file handed to the program.
+''' newest ones (SaveImage) and sent to SWLive when the INI says so.
 ''' </summary>
 Partial Friend Class frmTBSnapShot
 
@@ -45,9 +45,8 @@ Partial Friend Class frmTBSnapShot
             End If
             mbImageCaptured = True
 
-            Dim sPath As String = SaveImage(moImage)
+            SaveImage(moImage)
             If CBool(goIni.LoadData(INI_SECT_SCREENCAPTURE, INI_ITEM_IMGTOOMNINET, True)) Then SendImgToSWLive(moImage)
-            If goToolbarExecute IsNot Nothing Then goToolbarExecute.ScreenCaptureFrom(sPath)
 
         Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sProcName)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, True)
