@@ -46,6 +46,8 @@ Public Class frmReportSetup
         mlblDates.SetBounds(8, 184, 184, 16)
         dtpStart.SetBounds(8, 200, 184, 21)
         dtpEnd.SetBounds(208, 200, 184, 21)
+        dtpStart.Format = DateTimePickerFormat.Short
+        dtpEnd.Format = DateTimePickerFormat.Short
         optDetail.SetBounds(8, 232, 184, 20)
         optSummary.SetBounds(208, 232, 184, 20)
         optSummary.Checked = True

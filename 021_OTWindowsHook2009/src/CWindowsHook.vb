@@ -24,6 +24,7 @@ Public Class CWindowsHook
     Private mnCaptureWindow As Integer
     Private moClipWindow As IntPtr
     Private moPen As Pen
+    Private moFramed As Form
     Private moCursor As Cursor = Cursors.Default
     Private ReadOnly mcolHooked As New List(Of Control)
 
@@ -53,6 +54,7 @@ Public Class CWindowsHook
         Next
         mcolHooked.Clear()
         moCursor = Cursors.Default
+        Unframe()
     End Sub
 
     ''' <summary>
@@ -115,11 +117,21 @@ Public Class CWindowsHook
     Private Sub OnMouseMove(ByVal sender As Object, ByVal e As MouseEventArgs)
         Dim oForm As Form = FormOf(sender)
         If moPen IsNot Nothing AndAlso Not Region AndAlso oForm IsNot Nothing AndAlso oForm.Handle <> moClipWindow Then
+            If oForm IsNot moFramed Then Unframe()
+            moFramed = oForm
             Using oGraphics As Graphics = oForm.CreateGraphics()
                 oGraphics.DrawRectangle(moPen, 0, 0, oForm.ClientSize.Width - 1, oForm.ClientSize.Height - 1)
             End Using
         End If
         RaiseEvent MouseMove(oForm, ScreenArgs(sender, e))
+    End Sub
+
+    ''' <summary>
+    ''' The window framed last is drawn again without the frame.
+    ''' </summary>
+    Private Sub Unframe()
+        If moFramed IsNot Nothing AndAlso Not moFramed.IsDisposed Then moFramed.Invalidate(True)
+        moFramed = Nothing
     End Sub
 
     Private Sub OnMouseUp(ByVal sender As Object, ByVal e As MouseEventArgs)

@@ -23,12 +23,6 @@ Friend Class CToolBar
         mbToolbar = bToolbar
     End Sub
 
-    Friend ReadOnly Property TBType() As enuTB_Type
-        Get
-            Return If(mbToolbar, enuTB_Type.TB_TOOLBAR, enuTB_Type.TB_FORM)
-        End Get
-    End Property
-
     Public Property Form() As Form
         Get
             Return moForm
@@ -93,10 +87,6 @@ Friend Class CToolBar
     Public Sub Allow(ByVal nMode As enuMode, ByVal sAlign As String)
         mcolAllowed(nMode) = sAlign
     End Sub
-
-    Public Function Allowed(ByVal nMode As enuMode) As Boolean
-        Return mcolAllowed.ContainsKey(nMode)
-    End Function
 
     ''' <summary>
     ''' Shows the buttons of the current size and orientation where SetPos put them, hides the others,
