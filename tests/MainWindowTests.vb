@@ -296,8 +296,8 @@ Public Class MainWindowTests
                 Dim colPlots As New CPlotTemplateCollectionCore
                 oTemplate.CustomColor("Background") = Color.Navy
                 oTemplate.ColorScheme = enuChartColorScheme.Custom
-                colPlots.Add(enuPCDChartZone.PriceChart, enuPlotType.enuPlotTypeIndicator, Nothing, "OTIndi2009.CWILLR", 0)
-                colPlots.Add(enuPCDChartZone.Custom1, enuPlotType.enuPlotTypeIndicator, Nothing, "OTIndi2009.CWILLR", 1)
+                colPlots.Add(enuPCDChartZone.PriceChart, enuPlotType.enuPlotTypeIndicator, Nothing, "ZennoDex.CPatternGap", 0)
+                colPlots.Add(enuPCDChartZone.Custom1, enuPlotType.enuPlotTypeIndicator, Nothing, "ZennoDex.CPatternGap", 1)
                 oTemplate.SetPlots(colPlots)
                 oTemplate.ColorChart.Add(enuPCDChartZone.Custom1, "Plot1").AddArea(0).AddRule("Close > Open", "Current", Color.Green, "Above")
                 oTemplate.Save()
@@ -310,7 +310,7 @@ Public Class MainWindowTests
                 oTemplate.GetPlots(colPlots)
                 Assert.Equal(2, colPlots.Count)
                 Assert.Equal(enuPCDChartZone.Custom1, colPlots(1).PlotArea)
-                Assert.IsType(Of OTIndi2009.CWILLR)(colPlots(0).Plottable)
+                Assert.IsType(Of ZennoDex.CPatternGap)(colPlots(0).Plottable)
                 Dim oArea As CColorPane.CPaneArea = oTemplate.ColorChart(0)(0)
                 Assert.Equal("Close > Open", oArea.Rule(0))
                 Assert.Equal("Current", oArea.Symbol(0))

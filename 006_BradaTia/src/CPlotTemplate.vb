@@ -12,7 +12,7 @@ Public Class CPlotTemplate
 
     Public PlotArea As enuPCDChartZone = enuPCDChartZone.PriceChart
     Public Type As enuPlotType
-    Public Plottable As Object
+    Public Plottable As CPlottableBase
     Public ProgID As String = ""
     Public SubProgID As Integer
 

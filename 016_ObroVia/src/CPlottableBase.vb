@@ -2,54 +2,25 @@ Option Strict Off
 Option Explicit On
 
 ''' <summary>
-''' What a chart plots beside the price (stops, patterns, trade plans, systems): its name and kind,
-''' the parameters it is computed with and the style of each line it draws. The chart templates save
-''' and load these (BradaTia.CPlottableUtil).
+''' Base of what a chart template holds and plots (indicators, stops, patterns, trade plans): two
+''' plottables compare by their plot type, then by name without regard to case.
 ''' </summary>
-Public Class CPlottableBase
+Public MustInherit Class CPlottableBase
     Implements INSPlottable
+    Implements IComparable
+
+    Public MustOverride ReadOnly Property Name() As String Implements INSPlottable.Name
+
+    Public MustOverride ReadOnly Property PlotType() As enuPlotType Implements INSPlottable.PlotType
 
     ''' <summary>
-    ''' How one of the fulcrum's lines is drawn (Long Position, Short Position, Trade Cushion,
-    ''' Fulcrum Zone).
-    ''' </summary>
-    Public Structure TypeFulcrumPlotInfo
-        Public sName As String
-        Public nColor As Integer
-        Public nWidth As Short
-        Public nStyle As enuLineStyle
-    End Structure
-
-    Private ReadOnly msName As String
-    Private ReadOnly mnPlotType As enuPlotType
-
-    ''' <summary>
-    ''' The parameters, by name.
+    ''' The parameters it is computed with, by name, and the colour, width and style of each line it
+    ''' draws (BradaTia.CPlottableUtil saves and loads them in a chart template).
     ''' </summary>
     Public ReadOnly Parameters As New SortedList(Of String, Object)(StringComparer.OrdinalIgnoreCase)
     Public LineColor() As Integer = {}
     Public LineWidth() As Short = {}
     Public LineStyle() As enuLineStyle = {}
-
-    Public Sub New(ByVal sName As String, ByVal nPlotType As enuPlotType, ByVal nNumLines As Integer)
-        msName = sName
-        mnPlotType = nPlotType
-        ReDim LineColor(nNumLines - 1)
-        ReDim LineWidth(nNumLines - 1)
-        ReDim LineStyle(nNumLines - 1)
-    End Sub
-
-    Public ReadOnly Property Name() As String Implements INSPlottable.Name
-        Get
-            Return msName
-        End Get
-    End Property
-
-    Public ReadOnly Property PlotType() As enuPlotType Implements INSPlottable.PlotType
-        Get
-            Return mnPlotType
-        End Get
-    End Property
 
     Public ReadOnly Property NumLines() As Integer
         Get
@@ -59,5 +30,26 @@ Public Class CPlottableBase
 
     Public Overridable Sub Dispose() Implements INSPlottable.Dispose
     End Sub
+
+    ''' <summary>
+    ''' Nothing sorts before any plottable.
+    ''' </summary>
+    Public Function CompareTo(ByVal oObject As Object) As Integer Implements IComparable.CompareTo
+        Dim oOther As CPlottableBase = TryCast(oObject, CPlottableBase)
+        If oOther Is Nothing Then Return 1
+        If PlotType <> oOther.PlotType Then Return PlotType.CompareTo(oOther.PlotType)
+        Return String.Compare(Name, oOther.Name, StringComparison.OrdinalIgnoreCase)
+    End Function
+
+    ''' <summary>
+    ''' How one line of the Fulcrum plot is drawn: its name, colour (Win32), width and style.
+    ''' </summary>
+    <Serializable()> _
+    Public Structure TypeFulcrumPlotInfo
+        Public sName As String
+        Public nColor As Integer
+        Public nWidth As Short
+        Public nStyle As enuLineStyle
+    End Structure
 
 End Class

@@ -276,7 +276,7 @@ Partial Public Class CChartTemplate
             Dim oPlot As CPlotTemplate = mcolPlots.Add(moIni.LoadData("Plot_" & n, "PlotArea", enuPCDChartZone.PriceChart), moIni.LoadData("Plot_" & n, "Type", enuPlotType.enuPlotTypeNone), Nothing, sProgID, moIni.LoadData("Plot_" & n, "SubProgID", 0))
             If sProgID.Length > 0 Then
                 Try
-                    oPlot.Plottable = CVotingEngineLib.CreatePlottableObject(sProgID)
+                    oPlot.Plottable = TryCast(CVotingEngineLib.CreatePlottableObject(sProgID), CPlottableBase)
                 Catch ex As Exception
                     modOTError.Log("Chart template {0}: {1} can't be created ({2})", msPath, sProgID, ex.Message)
                 End Try
@@ -351,7 +351,7 @@ Partial Public Class CChartTemplate
             For n As Integer = 0 To mcolPlots.Count - 1
                 If String.Equals(mcolPlots(n).ProgID, sProgID, StringComparison.OrdinalIgnoreCase) Then
                     CPlotTemplate.DisposePlottable(mcolPlots(n).Plottable)
-                    mcolPlots(n).Plottable = CVotingEngineLib.CreatePlottableObject(sProgID)
+                    mcolPlots(n).Plottable = TryCast(CVotingEngineLib.CreatePlottableObject(sProgID), CPlottableBase)
                 End If
             Next
         Next
