@@ -45,6 +45,7 @@ Partial Public Class mdiMain
         Text = TL("%1 - %2", AppName(), sName)
         sbMain.Text = TL("Profile %1 open", sName)
         mnuStrategyFinder.Enabled = True
+        mnuPatternEngine.Enabled = True
     End Sub
 
 End Class
