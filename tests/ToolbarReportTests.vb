@@ -67,6 +67,7 @@ Public Class ToolbarReportTests
             frmChart.Show()
             For n As Integer = 1 To 5
                 SnapButton(oTBs, "cmdCaptureWindowSmall").PerformClick()
+                RaiseMouse("MouseMove", frmChart, 10, 10)
                 RaiseMouse("MouseDown", frmChart, 10, 10)
                 RaiseMouse("MouseUp", frmChart, 10, 10)
             Next
@@ -92,6 +93,7 @@ Public Class ToolbarReportTests
 
             SnapButton(oTBs, "cmdCaptureRegionSmall").PerformClick()
             RaiseMouse("MouseDown", frmChart, 30, 20)
+            RaiseMouse("MouseMove", frmChart, 60, 40)
             RaiseMouse("MouseUp", frmChart, 80, 50)
         End Using
         oTBs.Terminate()
