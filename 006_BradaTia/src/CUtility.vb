@@ -14,13 +14,13 @@ Public Class CUtility
     ''' </summary>
     Public Shared Sub JumpToWeb(ByVal sCustomerNumber As String, ByVal sIniPath As String, ByVal sSection As String, ByVal sKey As String, ByVal sParameters As String)
         Dim sURL As String = ReadIniString(sIniPath, sSection, sKey)
-        If sURL.Length > 0 Then Process.Start(ObroVia.TL(sURL, sCustomerNumber, sParameters))
+        If sURL.Length > 0 Then HHCtrl.ShellExecute(0, "open", ObroVia.TL(sURL, sCustomerNumber, sParameters), "", "", 1)
     End Sub
 
     ''' <summary>
     ''' The value of sKey in [sSection] of a Windows INI file, or "".
     ''' </summary>
-    Private Shared Function ReadIniString(ByVal sIniPath As String, ByVal sSection As String, ByVal sKey As String) As String
+    Public Shared Function ReadIniString(ByVal sIniPath As String, ByVal sSection As String, ByVal sKey As String) As String
         Dim sFile As String = sIniPath.Replace("\"c, Path.DirectorySeparatorChar)
         Dim bInSection As Boolean
 
