@@ -167,4 +167,94 @@ Public Class CExperiment
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Runs the experiment: the optimizer applies each set of parameter values to the strategy
+    ''' manager, the strategy runs over the profile's symbols in the experiment's time frame, and each
+    ''' set's statistics are handed on through Progress, until the optimizer has no more sets or the
+    ''' run is stopped or paused. A paused experiment goes on from the set after its last.
+    ''' </summary>
+    Public Sub Execute(ByVal oStrategyMgr As CStrategyManager, ByVal oOTWalkforward As IOTWalkForward, ByVal oOTSignalWatch As IOTSignalWatch, ByVal sProfileName As String, ByVal tSettings As TypeAnalyzeSettings, ByVal nTradeTypes As enuTradeTypes)
+        Dim aoParam() As CParam = mcolParams.ToArray()
+        Dim bMore As Boolean = True
+
+        If Paused Then
+            Paused = False
+            bMore = Optimizer.SelectNewParameters(aoParam, oStrategyMgr, mnIteration, Permutations)
+        Else
+            mnIteration = 0
+            Optimizer.Initialize(aoParam, oStrategyMgr)
+            If CSVOutputPath.Length > 0 AndAlso (Not AppendToFile OrElse Not File.Exists(CSVOutputPath)) Then
+                File.WriteAllText(CSVOutputPath, String.Join(",", mdtStatistics.Columns.Cast(Of DataColumn).Select(Function(o) o.ColumnName)) & vbCrLf)
+            End If
+        End If
+        RaiseEvent StatusBarUpdate(mnIteration, True)
+
+        Do While bMore AndAlso Not Stopped AndAlso Not Paused
+            Dim oStatistics As CStatistics = RunStrategy(tSettings, nTradeTypes)
+            Optimizer.SetFitness(aoParam, mnIteration, oStatistics)
+            RaiseEvent Progress(oStatistics, mnIteration)
+            If CSVOutputPath.Length > 0 AndAlso mdtStatistics.Rows.Count > 0 Then
+                File.AppendAllText(CSVOutputPath, String.Join(",", mdtStatistics.Rows(mdtStatistics.Rows.Count - 1).ItemArray) & vbCrLf)
+            End If
+            mnIteration += 1
+            RaiseEvent StatusBarUpdate(mnIteration, False)
+            ' Lets Pause and Stop be clicked between two runs.
+            Application.DoEvents()
+            If Not Stopped AndAlso Not Paused Then bMore = Optimizer.SelectNewParameters(aoParam, oStrategyMgr, mnIteration, Permutations)
+        Loop
+        SaveExperiment(False)
+    End Sub
+
+    ''' <summary>
+    ''' The statistics of the strategy with the values now applied, over the profile's symbols and the
+    ''' strategy run that the program hands its reporting engine (RalviVio's goReportingEngineLib):
+    ''' each trade is entered and left at the open of the bar after its signal (the last close when
+    ''' there is none), and falls in the forward test when entered in the last nLenFT bars, else in
+    ''' the back test over the nLenBT bars before them.
+    ''' </summary>
+    Private Function RunStrategy(ByVal tSettings As TypeAnalyzeSettings, ByVal nTradeTypes As enuTradeTypes) As CStatistics
+        Dim oStatistics As New CStatistics
+        Dim acolTrades() As List(Of Single()) = {New List(Of Single()), New List(Of Single())}
+        Dim oEngine As RalviVio.CReportingEngineLib = RalviVio.modMain.goReportingEngineLib
+
+        For Each sSymbol As String In If(oEngine Is Nothing, New String() {}, oEngine.Symbols)
+            Dim oDP As CNSDPBase = Nothing
+            Dim oSignals As CSignalsExBase = oEngine.RunStrategy(Strategy, sSymbol, Periodicity, Compression, oDP)
+            If oSignals Is Nothing OrElse oDP Is Nothing Then Continue For
+            Dim nEntry As Integer, nExit As Integer, nNext As Integer, nLastExit As Integer
+            Dim fEntryValue As Single, bLong As Boolean
+            Dim nFTStart As Integer = oDP.NumRec - tSettings.nLenFT
+            Do While oSignals.GetNextTrade(nNext, nEntry, nExit, nNext, nLastExit, fEntryValue, bLong)
+                If nEntry < nFTStart - tSettings.nLenBT OrElse (nTradeTypes And If(bLong, enuTradeTypes.enuLongs, enuTradeTypes.enuShorts)) = 0 Then Continue Do
+                acolTrades(If(nEntry >= nFTStart, 1, 0)).Add(New Single() {NextOpen(oDP, nEntry), NextOpen(oDP, nExit), If(bLong, 1, 0)})
+            Loop
+        Next
+
+        For Each oTest In {Tuple.Create(oStatistics.moBTEquityStatistics, acolTrades(0)), Tuple.Create(oStatistics.moFTEquityStatistics, acolTrades(1))}
+            oTest.Item1.Calculate(oTest.Item2.Select(Function(af) af(0)).ToArray(), oTest.Item2.Select(Function(af) af(1)).ToArray(), oTest.Item2.Select(Function(af) af(2) = 1).ToArray())
+        Next
+        oStatistics.CalculateDeviations()
+        Return oStatistics
+    End Function
+
+    Private Shared Function NextOpen(ByVal oDP As CNSDPBase, ByVal nRec As Integer) As Single
+        If nRec + 1 < oDP.NumRec Then Return oDP.Open(nRec + 1)
+        Return oDP.Close(oDP.NumRec - 1)
+    End Function
+
+    ''' <summary>
+    ''' Makes a new strategy from a results row: the experiment's strategy with that row's parameter
+    ''' values, saved under the first free name after its own ("Name 2"...) or the one the user gives.
+    ''' </summary>
+    Public Sub CreateStrategy(ByVal oStrategyMgr As CStrategyManager, ByVal drv As DataRowView)
+        Dim aoParam() As CParam = mcolParams.ToArray()
+        Dim sNewPath As String = "", sNewName As String = ""
+
+        For i As Integer = 0 To aoParam.Length - 1
+            aoParam(i).fValue = CSng(drv("Param " & i))
+        Next
+        COptimizerBase.ApplyParameters(aoParam, oStrategyMgr)
+        If CStrategyManager.GetNewPath(Strategy, "", sNewPath, sNewName) Then oStrategyMgr.SaveTree(sNewName, oStrategyMgr.GetTree(Strategy))
+    End Sub
+
 End Class

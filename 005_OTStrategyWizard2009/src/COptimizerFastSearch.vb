@@ -483,7 +483,8 @@ Public Class COptimizerFastSearch
                     ResetIndividual(nIndividual1, nGene, aoParam(nGene))
                 End If
 
-                matPopulation(nIndividual1).aoGenes(nGene).fValue = RandomizeParameter(aoParam(nGene))
+                ' A gene of its own: crossover shares gene objects with the parents, the survivors.
+                ResetIndividual(nIndividual1, nGene, aoParam(nGene))
                 matPopulation(nIndividual1).fFitness = FLT_FLOOR
             End If
         Next nIndividual1
@@ -517,7 +518,7 @@ Public Class COptimizerFastSearch
                     For nGene = 0 To aoParam.Length - 1
                         ResetIndividual(nIndividual2, nGene, aoParam(nGene))
                     Next nGene
-                    matPopulation(nIndividual1).fFitness = FLT_FLOOR
+                    matPopulation(nIndividual2).fFitness = FLT_FLOOR
                 Next nAttempts
             Next nIndividual2
         Next nIndividual1

@@ -1,3 +1,5 @@
+<Assembly: System.Runtime.CompilerServices.InternalsVisibleTo("Tests")>
+
 ''' <summary>
 ''' The Strategy Finder as the main window opens it: Display shows its window on the open profile.
 ''' </summary>

@@ -75,4 +75,32 @@ Public Class CProfile
     Public Sub Dispose() Implements IDisposable.Dispose
     End Sub
 
+    ''' <summary>
+    ''' True when test runs keep their orders for the reports and the portfolio simulation (the ToDo
+    ''' list's test settings, section "Analyze" of the profile's INI); on unless switched off there.
+    ''' </summary>
+    Public ReadOnly Property EnableDataForReports() As Boolean
+        Get
+            Using oIni As New CIni(ProfileDatabase, "INI")
+                Return oIni.LoadData("Analyze", "EnableDataForReports", True)
+            End Using
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The profile's test settings (section "Analyze" of its INI): the back test runs over the
+    ''' nLenBT bars before the forward test's last nLenFT bars, both floating with the data.
+    ''' </summary>
+    Public Function GetAnalyzeSettings(ByVal oTP As INSTradePeriodPC, ByVal nMinPeriodicity As enuPeriodicity, ByVal nMinCompression As Short, ByRef tSettings As TypeAnalyzeSettings) As Boolean
+        Using oIni As New CIni(ProfileDatabase, "INI")
+            tSettings.nLenBT = oIni.LoadData("Analyze", "BTLength", 500)
+            tSettings.nLenFT = oIni.LoadData("Analyze", "FTLength", 100)
+        End Using
+        tSettings.bFloatingBacktest = True
+        tSettings.bFloatingForwadTest = True
+        tSettings.bFixedMarketDate = FixedMarketDate
+        tSettings.dMarketDate = MarketDate
+        Return True
+    End Function
+
 End Class

@@ -261,13 +261,22 @@ Public Class ChartDataArray
         moChart = oChart
     End Sub
 
-    Friend Property Values() As Double() = {}
+    Private mafValues() As Double = {}
+
+    ''' <summary>
+    ''' The series' values as last copied in.
+    ''' </summary>
+    Public ReadOnly Property Values() As Double()
+        Get
+            Return mafValues
+        End Get
+    End Property
 
     ''' <summary>
     ''' The series' values from now on: a copy of afValues; the chart is redrawn.
     ''' </summary>
     Public Sub CopyDataIn(ByVal afValues As Array)
-        Values = afValues.Cast(Of Object).Select(Function(v) CDbl(v)).ToArray()
+        mafValues = afValues.Cast(Of Object).Select(Function(v) CDbl(v)).ToArray()
         moChart.Invalidate()
     End Sub
 End Class

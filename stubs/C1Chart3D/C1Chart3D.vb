@@ -18,8 +18,8 @@ Public Class C1Chart3D
 
     Public Property PropBag() As String
     Public ReadOnly Property ChartArea() As New Chart3DArea
-    Public ReadOnly Property Header() As New Chart3DTitle
-    Public ReadOnly Property Footer() As New Chart3DTitle
+    Public ReadOnly Property Header() As New Title
+    Public ReadOnly Property Footer() As New Title
     Public ReadOnly Property ChartGroups() As New List(Of Chart3DGroup)
 
     Public Sub New()
@@ -111,11 +111,6 @@ Public Enum ZoneMethodEnum
     Zones = 1
 End Enum
 
-Public Class Chart3DTitle
-    Public Property Visible() As Boolean
-    Public Property Text() As String = ""
-End Class
-
 Public Class Chart3DArea
     Public ReadOnly Property View() As New Chart3DView
     Public ReadOnly Property AxisX() As New Chart3DAxis
@@ -134,11 +129,8 @@ Public Class Chart3DView
 End Class
 
 Public Class Chart3DAxis
-    Public Property AutoMin() As Boolean = True
-    Public Property AutoMax() As Boolean = True
-    Public Property Min() As Double
-    Public Property Max() As Double
-    Public Property Text() As String = ""
+    Inherits Axis
+
     Public Property AnnoRotated() As Boolean
 End Class
 

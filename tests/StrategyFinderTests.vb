@@ -1,0 +1,287 @@
+Option Strict Off
+Option Explicit On
+
+Imports System.IO
+Imports Xunit
+Imports ObroVia
+Imports BradaTia
+Imports OTVotingEngine2009
+Imports OTStrategyWizard2009
+
+''' <summary>
+''' The Strategy Finder (005) as the main window opens it, on a strategy with a stop-loss and a
+''' profit-target setting, over daily bars the tests build.
+''' </summary>
+Public Class StrategyFinderTests
+
+    Private Const STRATEGY As String = "Stops"
+    Private Shared ReadOnly msDir As String = AppPath() & "\StrategyWizard"
+    ''' <summary>
+    ''' Three rounds of ten closes, each starting at 100; a bar opens at the close before it.
+    ''' </summary>
+    Private Shared ReadOnly mafClose() As Single = {100, 102, 104, 97, 106, 111, 108, 112, 116, 111,
+                                                    100, 95, 103, 106, 94, 108, 112, 104, 99, 101,
+                                                    100, 104, 98, 109, 97, 113, 100, 118, 102, 120}
+
+    Public Sub New()
+        ObroVia.modMain.gbAutoTesting = True
+        Directory.CreateDirectory(msDir.Replace("\"c, Path.DirectorySeparatorChar))
+        File.Delete((msDir & "\StrategyWizard.otd").Replace("\"c, Path.DirectorySeparatorChar))
+        If Directory.Exists(CStrategyManager.StrategiesPath()) Then Directory.Delete(CStrategyManager.StrategiesPath(), True)
+        OTVotingEngine2009.modMain.goVote = New CStrategyManager
+        goVote.SaveTree(STRATEGY, New CVotingTree(New CBlockStops, "Orders", 0))
+        goProfile = New CProfile With {.Name = "StrategyFinderTests"}
+        Using oIni As New CIni(goProfile.ProfileDatabase, "INI")
+            oIni.SaveData("Analyze", "BTLength", 20)
+            oIni.SaveData("Analyze", "FTLength", 10)
+        End Using
+        Call New RalviVio.CReportingEngineLib().Initialize(New String() {"ABC"}, AddressOf RunStrategy)
+    End Sub
+
+    ''' <summary>
+    ''' Stands in for the strategy engine's run, which the engine doesn't have yet: a long at the
+    ''' first bar of each round, left at the first close that reaches the strategy's profit target or
+    ''' stop loss (in percent of the entry bar's close), else at the round's last bar.
+    ''' </summary>
+    Private Shared Function RunStrategy(ByVal sStrategy As String, ByVal sSymbol As String, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short, ByRef oDP As CNSDPBase) As CSignalsExBase
+        Dim colList As New SortedList
+        Dim oSeries As New CDP
+        Dim oSignals As New CSignals
+        Dim dDay As Date = #3/2/2009 9:30:00 AM#
+
+        goVote.GetParameterList(colList)
+        Dim fStop As Single = colList(sStrategy)("Orders")("StopLossPct")
+        Dim fTarget As Single = colList(sStrategy)("Orders")("ProfitTargetPct")
+        Dim oTradePeriod As INSTradePeriodPC = goTradePeriodMgr.GetReference(sSymbol, "US", "", nPeriodicity, nCompression, enuNSTimeZone.NSTIMEZONE_EXCHANGE, Nothing)
+        oSeries.Initialize(sSymbol, "US", "", enuSymbolType.enuSymbolTypeStock, 0.01, nPeriodicity, nCompression, oTradePeriod, Nothing, Nothing, Nothing)
+        For nBar As Integer = 0 To mafClose.Length - 1
+            Dim fOpen As Single = If(nBar = 0, 100, mafClose(nBar - 1))
+            oSeries.AddBar(dDay, oTradePeriod.ConvertDateToTBO(dDay), fOpen, Math.Max(fOpen, mafClose(nBar)), Math.Min(fOpen, mafClose(nBar)), mafClose(nBar), 1000, 0, False)
+            dDay = dDay.AddDays(If(dDay.DayOfWeek = DayOfWeek.Friday, 3, 1))
+        Next
+        oDP = oSeries
+        For nEntry As Integer = 0 To 20 Step 10
+            Dim nExit As Integer = nEntry + 9
+            For nBar As Integer = nEntry + 1 To nEntry + 9
+                If mafClose(nBar) >= mafClose(nEntry) * (1 + fTarget / 100) OrElse mafClose(nBar) <= mafClose(nEntry) * (1 - fStop / 100) Then
+                    nExit = nBar
+                    Exit For
+                End If
+            Next
+            oSignals.AddSignal(enuSignals.enuSignalsLong, nEntry)
+            oSignals.AddSignal(enuSignals.enuSignalsExit, nExit)
+        Next
+        Return oSignals
+    End Function
+
+    Private Shared Function NewParam(ByVal sSetting As String, ByVal fMin As Single, ByVal fMax As Single, ByVal fIncrement As Single) As CParam
+        Return New CParam With {.asParam = {STRATEGY, "Orders", sSetting}, .fMin = fMin, .fMax = fMax, .fIncrement = fIncrement, .fValue = fMin}
+    End Function
+
+    ''' <summary>
+    ''' The Strategy Finder opened as the main window's Strategy Finder item opens it, on an
+    ''' experiment of stop loss 2 to 6 by 2 and profit target 5 to 15 by 5.
+    ''' </summary>
+    Private Shared Function OpenFinder() As frmStrategyFinder
+        Dim oExperiment As New CExperiment With {.Strategy = STRATEGY}
+        oExperiment.Add(NewParam("StopLossPct", 2, 6, 2))
+        oExperiment.Add(NewParam("ProfitTargetPct", 5, 15, 5))
+        oExperiment.SaveExperiment(True)
+        Dim oLib As New CStrategyFinderLib
+        oLib.Display()
+        Return oLib.Form
+    End Function
+
+    ''' <summary>
+    ''' Acts on the dialog of type T once it is shown (a modal dialog runs its own message loop).
+    ''' </summary>
+    Private Shared Sub WhenShown(Of T As Form)(ByVal fnAct As Action(Of T))
+        Dim oTimer As New Timer With {.Interval = 50}
+        AddHandler oTimer.Tick, Sub()
+                                    Dim oDialog As T = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(o) o.Visible)
+                                    If oDialog Is Nothing Then Exit Sub
+                                    oTimer.Stop()
+                                    fnAct(oDialog)
+                                End Sub
+        oTimer.Start()
+    End Sub
+
+    Private Shared Function Row(ByVal oExperiment As CExperiment, ByVal fStop As Single, ByVal fTarget As Single) As DataRow
+        Return oExperiment.mdtStatistics.Select("[Param 0] = " & fStop & " AND [Param 1] = " & fTarget)(0)
+    End Function
+
+    <Fact>
+    Public Sub ExhaustiveRunTriesEveryValueAndWorksOutEachRowsTrades()
+        Dim oForm As frmStrategyFinder = OpenFinder()
+        Try
+            oForm.cmdRun.PerformClick()
+            Assert.Equal(9, oForm.Experiment.mdtStatistics.Rows.Count)
+            ' Stop 4%, target 10%: the back test's rounds gain 100 to 111 and lose 100 to 95
+            ' (1.11 x 0.95 = +5.45%); the forward test's round gains 100 to 113.
+            Dim oRow As DataRow = Row(oForm.Experiment, 4, 10)
+            Assert.Equal(2.0, oRow("BT NT"))
+            Assert.Equal(5.45, CDbl(oRow("BT Prof %")), 3)
+            Assert.Equal(50.0, CDbl(oRow("BT HR")), 3)
+            Assert.Equal(13.0, CDbl(oRow("FT Prof %")), 3)
+            ' Stop 2%: the first round stops out at 97 (-3%).
+            Assert.Equal((0.97 * 0.95 - 1) * 100, CDbl(Row(oForm.Experiment, 2, 10)("BT Prof %")), 3)
+        Finally
+            oForm.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub FastSearchStopsAtItsLimitAndKeepsTheBestCandidate()
+        Dim oForm As FrmStrategyFinder = OpenFinder()
+        Try
+            oForm.optGA.Checked = True
+            WhenShown(Of frmFastSearchSettings)(Sub(oDialog)
+                                                    oDialog.txtCandidates.Text = "4"
+                                                    oDialog.txtRandomization.Text = "50"
+                                                    oDialog.optMaxIter.Checked = True
+                                                    oDialog.txtIterations.Text = "12"
+                                                    oDialog.txtMinTrades.Text = "1"
+                                                    oDialog.txtMaxDeviation.Text = "100000"
+                                                    oDialog.cmdOK.PerformClick()
+                                                End Sub)
+            oForm.cmdEditSettings.PerformClick()
+            oForm.cmdRun.PerformClick()
+
+            Dim oStatistics As DataTable = oForm.Experiment.mdtStatistics
+            Assert.Equal(12, oStatistics.Rows.Count)
+            ' The search ends with the best candidate first: a set of the best back-test gain.
+            Dim fBest As Double = CDbl(oStatistics.Compute("MAX([BT PPT])", ""))
+            Using oIni As New CIni(oForm.Experiment.Path, "Ini")
+                Assert.Equal(fBest, oIni.LoadData("StrategyWizard", "Candidate 0 Function", 0.0) * 100, 3)
+                Dim oFirst As DataRow = Row(oForm.Experiment, oIni.LoadData("StrategyWizard", "Candidate 0 Param 0", 0.0), oIni.LoadData("StrategyWizard", "Candidate 0 Param 1", 0.0))
+                Assert.Equal(fBest, CDbl(oFirst("BT PPT")), 3)
+            End Using
+        Finally
+            oForm.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ResultsAreSavedLoadedBackAndCopiedAndAMissingFileIsRefused()
+        Dim sSaved As String = msDir & "\Saved.otd"
+        Dim sCopy As String = msDir & "\Copied.otd"
+        Dim oExperiment As New CExperiment With {.Strategy = STRATEGY, .Optimizer = New COptimizerExhaustive}
+        File.Delete(sSaved.Replace("\"c, Path.DirectorySeparatorChar))
+        File.Delete(sCopy.Replace("\"c, Path.DirectorySeparatorChar))
+        oExperiment.Add(NewParam("StopLossPct", 2, 6, 2))
+        oExperiment.Add(NewParam("ProfitTargetPct", 5, 15, 5))
+        oExperiment.InitializeDataTables()
+        oExperiment.mdtStatistics.Rows.Add(4, 4, 10, "4, 10")
+        oExperiment.mdtStatistics.Rows(0)("BT Prof %") = 5.45
+        oExperiment.SaveExperiment(True, sSaved)
+
+        Dim oLoaded As New CExperiment With {.Optimizer = New COptimizerExhaustive}
+        oLoaded.SetPath(sSaved)
+        oLoaded.LoadExperiment()
+        Assert.Equal(STRATEGY, oLoaded.Strategy)
+        Assert.Equal(2, oLoaded.Count)
+        Assert.Equal("Stops\Orders\ProfitTargetPct", oLoaded(1).FullName)
+        Assert.Equal(15.0F, oLoaded(1).fMax)
+        Assert.Equal(10.0F, oLoaded.mdtStatistics.Rows(0)("Param 1"))
+
+        ' A copy is written; the experiment stays in its own file.
+        oLoaded.SaveExperiment(True, sCopy)
+        Assert.Equal(sSaved, oLoaded.Path)
+        Dim oCopy As New CExperiment
+        oCopy.SetPath(sCopy)
+        oCopy.LoadExperiment()
+        Assert.Equal(5.45, oCopy.mdtStatistics.Rows(0)("BT Prof %"))
+
+        Dim ex As FileNotFoundException = Assert.Throws(Of FileNotFoundException)(Sub() oCopy.SetPath(msDir & "\Missing.otd"))
+        Assert.Contains("Missing.otd", ex.Message)
+        Assert.Equal(sCopy, oCopy.Path)
+    End Sub
+
+    <Fact>
+    Public Sub CreateStrategyGivesTheNewStrategyTheRowsValues()
+        Dim oForm As frmStrategyFinder = OpenFinder()
+        Try
+            oForm.cmdRun.PerformClick()
+            oForm.tabStrategyFinder.SelectedTab = oForm.tabOutput
+            Dim nRow As Integer = oForm.Experiment.mdtStatistics.Rows.IndexOf(Row(oForm.Experiment, 6, 5))
+            oForm.tdbStatistics.ClearSelection()
+            oForm.tdbStatistics.Rows(nRow).Selected = True
+            oForm.cmdCreateStrategy.PerformClick()
+
+            Dim colList As New SortedList
+            goVote.GetParameterList(colList)
+            Assert.Equal(6.0F, CSng(colList(STRATEGY & " 2")("Orders")("StopLossPct")))
+            Assert.Equal(5.0F, CSng(colList(STRATEGY & " 2")("Orders")("ProfitTargetPct")))
+        Finally
+            oForm.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub FormSetsUpRunsPausesStopsConfiguresTheGridAndDrawsTheCharts()
+        Dim oForm As frmStrategyFinder = OpenFinder()
+        Try
+            Assert.Equal(STRATEGY, oForm.cmbStrategy.Text)
+            Assert.Equal("Daily", oForm.cmbTimeFrame.Text)
+            Assert.Equal(2, oForm.lstExperiment.Items.Count)
+
+            ' A range whose start is past its end is refused; the corrected one is kept.
+            Dim bRefused As Boolean
+            WhenShown(Of frmParamValues)(Sub(oDialog)
+                                             oDialog.txtMin.Text = "15"
+                                             oDialog.txtMax.Text = "5"
+                                             oDialog.cmdOK.PerformClick()
+                                             bRefused = (oDialog.DialogResult = DialogResult.None)
+                                             oDialog.txtMin.Text = "5"
+                                             oDialog.txtMax.Text = "20"
+                                             oDialog.cmdOK.PerformClick()
+                                         End Sub)
+            oForm.lstExperiment.SelectedIndex = 1
+            oForm.cmdEditParam.PerformClick()
+            Assert.True(bRefused)
+            Assert.Equal(20.0F, oForm.Experiment(1).fMax)
+            Assert.Equal(12.0, oForm.Experiment.CalculateStrategyPermutations())
+
+            ' Paused after the first set, resumed, stopped after the third; then a whole run.
+            Dim nRows As Integer
+            Dim fnControl As CExperiment.ProgressEventHandler = Sub(oStatistics, nIteration)
+                                                                    nRows += 1
+                                                                    If nRows = 1 Then oForm.cmdPause.PerformClick()
+                                                                    If nRows = 3 Then oForm.cmdStop.PerformClick()
+                                                                End Sub
+            AddHandler oForm.Experiment.Progress, fnControl
+            oForm.cmdRun.PerformClick()
+            Assert.Equal(1, oForm.Experiment.mdtStatistics.Rows.Count)
+            Assert.Equal("Resume", oForm.cmdRun.Text)
+            oForm.cmdRun.PerformClick()
+            Assert.Equal(3, oForm.Experiment.mdtStatistics.Rows.Count)
+            Assert.Equal("Run", oForm.cmdRun.Text)
+            RemoveHandler oForm.Experiment.Progress, fnControl
+            oForm.cmdRun.PerformClick()
+            Assert.Equal(12, oForm.Experiment.mdtStatistics.Rows.Count)
+
+            ' The grid shows the columns left checked.
+            oForm.tabStrategyFinder.SelectedTab = oForm.tabOutput
+            WhenShown(Of frmConfigureGrid)(Sub(oDialog)
+                                               oDialog.lstColumns.SetItemChecked(oDialog.lstColumns.Items.IndexOf("BT ROI"), False)
+                                               oDialog.cmdOK.PerformClick()
+                                           End Sub)
+            oForm.cmdConfigureGrid.PerformClick()
+            Assert.False(oForm.tdbStatistics.Splits(0).DisplayColumns("BT ROI").Visible)
+            Assert.True(oForm.tdbStatistics.Splits(0).DisplayColumns("BT PPT").Visible)
+
+            ' The 2D chart has a point per row; the 3D chart a 3 x 4 grid of the two parameters.
+            Assert.Equal(12, oForm.c1cOutput2D.ChartGroups(0).ChartData.SeriesList(0).X.Values.Length)
+            Dim afGrid As Array = oForm.c1cOutput3D.ChartGroups(0).ChartData.SetGrid.Values
+            Assert.Equal(3, afGrid.GetLength(0))
+            Assert.Equal(4, afGrid.GetLength(1))
+            Using oBitmap As New Bitmap(400, 300), g As Graphics = Graphics.FromImage(oBitmap)
+                oForm.c1cOutput3D.Draw(g, New Rectangle(0, 0, 400, 300))
+                Assert.NotEqual(Color.White.ToArgb(), oBitmap.GetPixel(200, 150).ToArgb())
+            End Using
+        Finally
+            oForm.Close()
+        End Try
+    End Sub
+
+End Class
