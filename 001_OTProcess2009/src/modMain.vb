@@ -38,9 +38,8 @@ Public Module modMain
     Public goSeasonality As CSeasonality
     Public goGraphicalObjects As CGraphicalObjects
     ''' <summary>
-    ''' The work in hand that the program shows, and the open profile's world (the start sets it).
+    ''' The open profile's world (the start sets it). The work in hand is ObroVia's goProcess.
     ''' </summary>
-    Public goProcess As New CProcessLib
     Public goWorld As IWorld
 
     'NOTE: READ THIS!!

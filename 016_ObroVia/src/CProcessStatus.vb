@@ -7,7 +7,7 @@ Option Explicit On
 ''' </summary>
 Public Class CProcessStatus
 
-    Public Property ProcessMajor As String = ""
+    Public Overridable Property ProcessMajor As String = ""
 
     ''' <summary>
     ''' Lets the program handle its pending messages, and so the completions posted to it.
