@@ -1,5 +1,6 @@
 Imports System.Net
 Imports System.Threading
+Imports BradaTia.modAppUtils
 
 ''' <summary>
 ''' Client of the OmniData gateway: logs the user in and learns which distribution servers to use.

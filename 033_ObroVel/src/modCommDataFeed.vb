@@ -38,10 +38,6 @@ Public Module modCommDataFeed
         End Using
     End Function
 
-    Public Function GetProductName() As String
-        Return AppName()
-    End Function
-
     Public Function GetEXEVersion() As String
         Dim oEntry As Reflection.Assembly = Reflection.Assembly.GetEntryAssembly()
         Return If(oEntry Is Nothing, GetAssemblyVersion(), oEntry.GetName().Version.ToString())
