@@ -112,10 +112,14 @@ Public Class StrategyFinderTests
 
     <Fact>
     Public Sub ExhaustiveRunTriesEveryValueAndWorksOutEachRowsTrades()
+        Dim sOutput As String = (msDir & "\StrategyWizard.txt").Replace("\"c, Path.DirectorySeparatorChar)
+        File.Delete(sOutput)
         Dim oForm As frmStrategyFinder = OpenFinder()
         Try
             oForm.cmdRun.PerformClick()
             Assert.Equal(9, oForm.Experiment.mdtStatistics.Rows.Count)
+            ' The output file has a line of column names and a line for each row.
+            Assert.Equal(10, File.ReadAllLines(sOutput).Length)
             ' Stop 4%, target 10%: the back test's rounds gain 100 to 111 and lose 100 to 95
             ' (1.11 x 0.95 = +5.45%); the forward test's round gains 100 to 113.
             Dim oRow As DataRow = Row(oForm.Experiment, 4, 10)

@@ -7,7 +7,8 @@ Imports OTVotingEngine2009
 ''' An optimisation run of the Strategy Finder: the strategy and time frame, the parameters to search,
 ''' the optimizer that picks each set of values, and the results table (one row per set tried). It is
 ''' kept in a results file (*.otd) under AppPath\StrategyWizard, beside the form's own settings, and
-''' each row is also written to the text file CSVOutputPath.
+''' each row is also written to the text file CSVOutputPath (tab-separated, after a line of the
+''' column names).
 ''' </summary>
 Public Class CExperiment
 
@@ -184,7 +185,7 @@ Public Class CExperiment
             mnIteration = 0
             Optimizer.Initialize(aoParam, oStrategyMgr)
             If CSVOutputPath.Length > 0 AndAlso (Not AppendToFile OrElse Not File.Exists(CSVOutputPath)) Then
-                File.WriteAllText(CSVOutputPath, String.Join(",", mdtStatistics.Columns.Cast(Of DataColumn).Select(Function(o) o.ColumnName)) & vbCrLf)
+                File.WriteAllText(CSVOutputPath, String.Join(vbTab, mdtStatistics.Columns.Cast(Of DataColumn).Select(Function(o) o.ColumnName)) & vbCrLf)
             End If
         End If
         RaiseEvent StatusBarUpdate(mnIteration, True)
@@ -194,7 +195,7 @@ Public Class CExperiment
             Optimizer.SetFitness(aoParam, mnIteration, oStatistics)
             RaiseEvent Progress(oStatistics, mnIteration)
             If CSVOutputPath.Length > 0 AndAlso mdtStatistics.Rows.Count > 0 Then
-                File.AppendAllText(CSVOutputPath, String.Join(",", mdtStatistics.Rows(mdtStatistics.Rows.Count - 1).ItemArray) & vbCrLf)
+                File.AppendAllText(CSVOutputPath, String.Join(vbTab, mdtStatistics.Rows(mdtStatistics.Rows.Count - 1).ItemArray) & vbCrLf)
             End If
             mnIteration += 1
             RaiseEvent StatusBarUpdate(mnIteration, False)
