@@ -43,6 +43,8 @@ Public Module modStart
         goDataServer = goOTProcessCallback
 
         OTVotingEngine2009.modMain.goVote = New OTVotingEngine2009.CStrategyManager
+        ObroVel.modMain.goDPMgr = New OTProcess2009.CDPMgr
+        goOTProcessCallback.DPMgr = ObroVel.modMain.goDPMgr
         ObroVel.modMain.goIndiLib = New OTIndi2009.CIndicatorLib
 
         moDataStore = New OTDataStoreAPI2009.CDataStoreLib
@@ -50,7 +52,7 @@ Public Module modStart
 
         Dim oBrokerManager As New OTBrokerageEngine2009.CBrokerManager
         goBrokerManager = oBrokerManager
-        oBrokerManager.Initialize(Nothing, ObroVel.modMain.goDPMgr, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, OTCore2009.modMain.goSecurity.CustomerNumber)
+        oBrokerManager.Initialize(New CCtrlSignalWatch, ObroVel.modMain.goDPMgr, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, OTCore2009.modMain.goSecurity.CustomerNumber)
 
         oMain = New OTCore2009.mdiMain
         oMain.sbStatusVisible = True

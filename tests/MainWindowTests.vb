@@ -335,4 +335,23 @@ Public Class MainWindowTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub StrategyFinderOpensOnTheOpenProfile()
+        Dim oProfile As New CProfile With {.Name = "FinderProfile"}
+        Try
+            oProfile.Save()
+            moMain.OpenProfile("FinderProfile")
+            ObroVia.modOTError.ResetError()
+
+            moMain.Menu.MenuItems(4).MenuItems(0).PerformClick()
+
+            Dim oFinder As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(o) o.GetType().Name = "frmStrategyFinder")
+            Assert.NotNull(oFinder)
+            Assert.False(ObroVia.modOTError.ErrorOccurred())
+            oFinder.Close()
+        Finally
+            File.Delete(oProfile.ProfileDatabase.Replace("\"c, Path.DirectorySeparatorChar))
+        End Try
+    End Sub
+
 End Class
