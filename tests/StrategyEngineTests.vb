@@ -228,4 +228,24 @@ Public Class StrategyEngineTests
         Assert.Equal(IOrder.enuOrderAction.Sell_Short, oTemplate.ShortPlan(0)(0).OrderAction)
     End Sub
 
+    <Fact>
+    Public Sub TradePlanTemplateIsKeptInTheStrategyFile()
+        SaveStrategy("Alpha")
+        Dim oPlan As New CTradePlan
+        oPlan.AddStep(New CTradeStep)
+        oPlan(0).AddCondition(Order(IOrder.enuOrderAction.Buy, IOrder.enuOrderType.MarketOnClose, 0))
+        Dim oTemplate As New CTradePlanTemplate With {.TemplateName = "Close entry", .LongPlan = oPlan}
+        Dim oUtils As New CTradePlanUtils
+        Using oConn As New CADOConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & AppPath() & "\Strategies\Alpha.ots")
+            Assert.True(oUtils.CreateTradePlanTables("TradePlans", oConn))
+            oUtils.SaveTemplateData(oConn, oTemplate, "TradePlans")
+            Dim sBase As String = Nothing, abData() As Byte = Nothing
+            oUtils.LoadTradePlanData("TradePlans", oConn, sBase, abData)
+            Assert.Equal("Close entry", sBase)
+            Dim oRead As New CTradePlanTemplate
+            oRead.FromBinary("", "IBM", "US", "", enuSymbolType.enuSymbolTypeStock, enuPeriodicity.Daily, 1, Nothing, Nothing, New BinaryReader(New MemoryStream(abData)))
+            Assert.Equal(0, oRead.CompareTo(oTemplate))
+        End Using
+    End Sub
+
 End Class

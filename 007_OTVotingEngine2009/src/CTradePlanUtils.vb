@@ -3027,7 +3027,7 @@ Public Class CTradePlanUtils
                   ByRef sTemplateBase As String, ByRef anTradePlanData() As Byte)
     Dim anData() As Byte
     Dim nBufferOffset As Integer
-    Dim oDataReader As OleDb.OleDbDataReader
+    Dim oDataReader As Common.DbDataReader
     Dim sSQL As String
     Dim nNumBytesRead As Integer
     Dim nOffset As Integer
@@ -3069,7 +3069,7 @@ Public Class CTradePlanUtils
 
     'Clear past data then save new data
     Call ClearPlans(oConn, sUniqueID)
-    Dim oCommand As OleDb.OleDbCommand
+    Dim oCommand As Common.DbCommand
     Dim sSQL As String
     Dim anData() As Byte
 
@@ -3082,12 +3082,12 @@ Public Class CTradePlanUtils
                "([TemplateBase], [TradePlanData]) " & _
                "Values(@TemplateBase, @TradePlanData)"
 
-        oCommand = New OleDb.OleDbCommand(sSQL, oConn.Connection)
+        oCommand = oConn.Connection.CreateCommand() : oCommand.CommandText = sSQL
 
         ' OLE DB binds parameters by position, not by name, so these Add calls must stay in the
         ' same order as the Values list.
-        oCommand.Parameters.Add("@TemplateBase", OleDb.OleDbType.WChar, 255, "TemplateBase")
-        oCommand.Parameters.Add("@TradePlanData", OleDb.OleDbType.Binary, anData.Length, "TradePlanData")
+        AddParameter(oCommand, "@TemplateBase", DbType.String, 255, "TemplateBase")
+        AddParameter(oCommand, "@TradePlanData", DbType.Binary, anData.Length, "TradePlanData")
 
         oCommand.Parameters("@TemplateBase").Value = oTemplate.TemplateName
         oCommand.Parameters("@TradePlanData").Value = anData

@@ -116,4 +116,16 @@ Friend Module modTradePlan
         Trace.WriteLine(sNotification & " " & TimeSpan.FromTicks(Now.Ticks - nStartTicks).TotalMilliseconds & " ms")
     End Sub
 
+    ''' <summary>
+    ''' Adds parameter sName of type nType and size nSize, bound to column sSourceColumn, to oCommand.
+    ''' </summary>
+    Friend Sub AddParameter(ByVal oCommand As Common.DbCommand, ByVal sName As String, ByVal nType As DbType, ByVal nSize As Integer, ByVal sSourceColumn As String)
+        Dim oParameter As Common.DbParameter = oCommand.CreateParameter()
+        oParameter.ParameterName = sName
+        oParameter.DbType = nType
+        oParameter.Size = nSize
+        oParameter.SourceColumn = sSourceColumn
+        oCommand.Parameters.Add(oParameter)
+    End Sub
+
 End Module
