@@ -185,6 +185,16 @@ Public Class StrategyEngineTests
         oPlan.AddStep(oExit)
         Dim oTemplate As New CTradePlanTemplate With {.TemplateName = "Target and stop", .LongPlan = oPlan}
 
+        ' A strategy whose last block is a Trade Plans block, keeping the template in the strategy file.
+        Dim oTree As New CVotingTree(New CBlockTradePlans, "TradePlans", 1)
+        oTree.maoTree(0) = New CVotingTree(New CBlockSystemTesting, "Systems", 0)
+        OTVotingEngine2009.modMain.goVote.SaveTree("Alpha", oTree)
+        Using oConn As New CADOConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & AppPath() & "\Strategies\Alpha.ots")
+            Dim oUtils As New CTradePlanUtils
+            oUtils.CreateTradePlanTables("TradePlans", oConn)
+            oUtils.SaveTemplateData(oConn, oTemplate, "TradePlans")
+        End Using
+
         ' Buy signals on bars 2 and 6: the first trade reaches its target, the second its stop.
         Dim oDP As CDP = DailyBars(New Single(,) {{99, 100, 98, 99}, {99, 101, 98, 100}, {100, 101, 99, 100}, {101, 103, 100, 102}, {102, 105, 99, 104},
                                                   {105, 112, 104, 110}, {110, 111, 108, 109}, {110, 111, 109, 110}, {109, 110, 103, 104}, {104, 105, 103, 104}})
@@ -192,10 +202,8 @@ Public Class StrategyEngineTests
         anSig(2) = enuSignals.enuSignalsLong
         anSig(6) = enuSignals.enuSignalsLong
         Dim aoOrders() As COrderStrategy = Nothing
-        Dim anTBO() As Integer = Enumerable.Range(0, 10).ToArray()
 
-        Dim nOrders As Integer = New CTradePlanUtils().ApplyPlan(oDP, oDP, anTBO, oDP.ArrClose(), 252, New TypeTradeCommissions, Nothing, Nothing, anSig, Nothing, 2, aoOrders, 0, 9, False, False,
-                                                                 oTemplate, "TradePlans", "Alpha", ITradePlan.enuEntryType.UseLongPlan)
+        Dim nOrders As Integer = OTVotingEngine2009.modMain.goVote.ApplyTradePlan("Alpha", oDP, anSig, New TypeTradeCommissions, aoOrders)
 
         Assert.Equal(2, nOrders)
         Assert.Equal({3, 5}, {aoOrders(0).nEntryRec, aoOrders(0).nExitRec})
@@ -226,26 +234,6 @@ Public Class StrategyEngineTests
         Assert.True(oCompiler.Compiled)
         Assert.True(oCompiler.MethodExistsInAssembly("_mod_Alpha_TradePlans_LongPlan_0_0", "_Alpha_TradePlans_LongPlan_0_0", Nothing))
         Assert.Equal(IOrder.enuOrderAction.Sell_Short, oTemplate.ShortPlan(0)(0).OrderAction)
-    End Sub
-
-    <Fact>
-    Public Sub TradePlanTemplateIsKeptInTheStrategyFile()
-        SaveStrategy("Alpha")
-        Dim oPlan As New CTradePlan
-        oPlan.AddStep(New CTradeStep)
-        oPlan(0).AddCondition(Order(IOrder.enuOrderAction.Buy, IOrder.enuOrderType.MarketOnClose, 0))
-        Dim oTemplate As New CTradePlanTemplate With {.TemplateName = "Close entry", .LongPlan = oPlan}
-        Dim oUtils As New CTradePlanUtils
-        Using oConn As New CADOConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & AppPath() & "\Strategies\Alpha.ots")
-            Assert.True(oUtils.CreateTradePlanTables("TradePlans", oConn))
-            oUtils.SaveTemplateData(oConn, oTemplate, "TradePlans")
-            Dim sBase As String = Nothing, abData() As Byte = Nothing
-            oUtils.LoadTradePlanData("TradePlans", oConn, sBase, abData)
-            Assert.Equal("Close entry", sBase)
-            Dim oRead As New CTradePlanTemplate
-            oRead.FromBinary("", "IBM", "US", "", enuSymbolType.enuSymbolTypeStock, enuPeriodicity.Daily, 1, Nothing, Nothing, New BinaryReader(New MemoryStream(abData)))
-            Assert.Equal(0, oRead.CompareTo(oTemplate))
-        End Using
     End Sub
 
 End Class

@@ -205,6 +205,37 @@ Public Class CStrategyManager
         Return frm
     End Function
 
+    ''' <summary>
+    ''' Applies the trade plan of strategy sName (the template its Trade Plans block keeps in the
+    ''' strategy file, its rules compiled) to the entry signals anSig of oDP, both long and short;
+    ''' aoOrders gets the orders, anSig their entry and exit codes. Returns the number of orders (0
+    ''' when the strategy has no trade plan).
+    ''' </summary>
+    Public Function ApplyTradePlan(ByVal sName As String, ByVal oDP As CNSDPBase, ByRef anSig() As Integer, ByVal tCommissions As TypeTradeCommissions, ByRef aoOrders() As COrderStrategy) As Integer
+        Dim sPath As String = StrategiesPath() & sName & ".ots"
+        Dim oUtils As New CTradePlanUtils
+        Dim oBlock As CStrategyBlockBase = GetTree(sName).GetStrategies().Values.Cast(Of CStrategyBlockBase)().FirstOrDefault(Function(b) TypeOf b Is CBlockTradePlans)
+        Dim abData() As Byte = Nothing
+        Dim sError As String = Nothing
+
+        aoOrders = New COrderStrategy() {}
+        If oBlock Is Nothing Then Return 0
+        Using oConn As New CADOConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & sPath)
+            oUtils.CreateTradePlanTables(oBlock.UniqueID, oConn)
+            oUtils.LoadTradePlanData(oBlock.UniqueID, oConn, Nothing, abData)
+        End Using
+        If abData Is Nothing Then Return 0
+
+        Dim oTemplate As New CTradePlanTemplate
+        oTemplate.FromBinary("", oDP.Symbol, oDP.Country, oDP.Exchange, oDP.SymbolType, oDP.Periodicity, oDP.Compression, Nothing, Nothing, New BinaryReader(New MemoryStream(abData)))
+        If Not oUtils.CompileTemplate(sName, oBlock.UniqueID, oTemplate, sError) Then Return 0
+
+        Dim oOTDP As COTDPBase = oDP
+        Dim nNumSig As Integer = anSig.Count(Function(n) (n And 3) <> 0)
+        Return oUtils.ApplyPlan(oDP, oOTDP, oOTDP.ArrTBO, oDP.ArrClose(), oDP.TradePeriod(oDP.Periodicity, oDP.Compression).NumBarsPerYear, tCommissions, Nothing, Nothing, _
+                                anSig, Nothing, nNumSig, aoOrders, 0, oDP.NumRec - 1, False, False, oTemplate, oBlock.UniqueID, sName, ITradePlan.enuEntryType.UseBoth)
+    End Function
+
     Private Function ProfilePath() As String
         If goProfile Is Nothing Then Return ""
         Return goProfile.ProfileDatabase
