@@ -13,29 +13,28 @@ Imports BradaTia
 Public Class CStrategyManager
 
     Private Const STRATEGY_SECTION As String = "Strategy"
-    Private mcolTimeFrames As New SortedList
 
     ''' <summary>
-    ''' The time frames strategies are analysed in: daily, weekly and monthly bars, and for a
+    ''' The time frames strategies are analysed in: daily, weekly and monthly bars, and for an open
     ''' profile that isn't end-of-day also 1, 5, 15 and 60 minute bars.
     ''' </summary>
-    Public Sub New()
-        Dim bIntraday As Boolean = goProfile IsNot Nothing AndAlso Not goProfile.IsEODProfile
-        If bIntraday Then
+    Private Function TimeFrames() As SortedList
+        Dim colTimeFrames As New SortedList
+        Dim colPeriods As New List(Of CPeriod)
+        If goProfile IsNot Nothing AndAlso Not goProfile.IsEODProfile Then
             For Each nMinutes As Short In New Short() {1, 5, 15, 60}
-                AddTimeFrame(enuPeriodicity.enuPeriodMinutes, nMinutes)
+                colPeriods.Add(New CPeriod(enuPeriodicity.enuPeriodMinutes, nMinutes))
             Next
         End If
-        AddTimeFrame(enuPeriodicity.enuPeriodDaily, 1)
-        AddTimeFrame(enuPeriodicity.enuPeriodWeekly, 1)
-        AddTimeFrame(enuPeriodicity.enuPeriodMonthly, 1)
-    End Sub
-
-    Private Sub AddTimeFrame(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short)
-        Dim oPeriod As New CPeriod(nPeriodicity, nCompression)
-        oPeriod.Analyze = True
-        mcolTimeFrames.Add(oPeriod, oPeriod)
-    End Sub
+        colPeriods.Add(New CPeriod(enuPeriodicity.enuPeriodDaily, 1))
+        colPeriods.Add(New CPeriod(enuPeriodicity.enuPeriodWeekly, 1))
+        colPeriods.Add(New CPeriod(enuPeriodicity.enuPeriodMonthly, 1))
+        For Each oPeriod As CPeriod In colPeriods
+            oPeriod.Analyze = True
+            colTimeFrames.Add(oPeriod, oPeriod)
+        Next
+        Return colTimeFrames
+    End Function
 
     Public Shared Function StrategiesPath() As String
         Return AppPath() & "\Strategies\"
@@ -131,10 +130,11 @@ Public Class CStrategyManager
     ''' The time frames, as parallel arrays of periodicity and compression.
     ''' </summary>
     Public Sub PCArrays(ByRef apc() As enuPeriodicity, ByRef aiCompressions() As Short)
-        ReDim apc(mcolTimeFrames.Count - 1)
-        ReDim aiCompressions(mcolTimeFrames.Count - 1)
+        Dim colTimeFrames As SortedList = TimeFrames()
+        ReDim apc(colTimeFrames.Count - 1)
+        ReDim aiCompressions(colTimeFrames.Count - 1)
         Dim i As Integer
-        For Each oPeriod As CPeriod In mcolTimeFrames.Values
+        For Each oPeriod As CPeriod In colTimeFrames.Values
             apc(i) = oPeriod.Periodicity
             aiCompressions(i) = oPeriod.Compression
             i += 1
@@ -142,7 +142,7 @@ Public Class CStrategyManager
     End Sub
 
     Public Function Period(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) As CPeriod
-        Return mcolTimeFrames(New CPeriod(nPeriodicity, nCompression))
+        Return TimeFrames()(New CPeriod(nPeriodicity, nCompression))
     End Function
 
     ''' <summary>
@@ -160,14 +160,14 @@ Public Class CStrategyManager
         Using oIni As New CIni(sStrategyPath, "INI")
             bAllTimeFrames = CBool(oIni.LoadData(STRATEGY_SECTION, "AllTimeFrames", True))
             For Each sTimeFrame As String In CStr(oIni.LoadData(STRATEGY_SECTION, "TimeFrames", "")).Split(";"c)
-                For Each oPeriod As CPeriod In mcolTimeFrames.Values
+                For Each oPeriod As CPeriod In TimeFrames().Values
                     If oPeriod.Description = sTimeFrame Then colEnabled.Add(oPeriod, oPeriod)
                 Next
             Next
         End Using
 
         Dim frm As New frmStrategyMain
-        frm.InitEditMode(sStrategyPath, oProfile.ProfileDatabase, "", oTree, sProfileName, sName, mcolTimeFrames, colEnabled, bAllTimeFrames, TL("Strategy: %1", sName), delAddParam)
+        frm.InitEditMode(sStrategyPath, oProfile.ProfileDatabase, "", oTree, sProfileName, sName, TimeFrames(), colEnabled, bAllTimeFrames, TL("Strategy: %1", sName), delAddParam)
         AddHandler frm.FormClosed, Sub(sender As Object, e As FormClosedEventArgs)
                                        If frm.DialogResult = DialogResult.OK AndAlso delAddParam Is Nothing Then SaveEdit(frm, colEnabled)
                                    End Sub
@@ -200,7 +200,7 @@ Public Class CStrategyManager
     Public Function ShowVoteProbe(ByVal sName As String, ByVal oDP As CNSDPBase, ByVal oSignals As CVotingSignalsBase, ByVal oSymbol As INSSymbol, ByVal oResult As CVotingResultBase, ByVal nRec As Integer) As Form
         Dim frm As New frmStrategyMain
         frm.InitVoteProbeMode(StrategiesPath() & sName & ".ots", ProfilePath(), "", GetTree(sName), IIf(goProfile Is Nothing, "", goProfile.Name), sName, _
-                              mcolTimeFrames, New SortedList, True, TL("Vote Probe: %1", sName), oDP, oSignals, oSymbol, oResult, nRec)
+                              TimeFrames(), New SortedList, True, TL("Vote Probe: %1", sName), oDP, oSignals, oSymbol, oResult, nRec)
         frm.Show()
         Return frm
     End Function
