@@ -13,12 +13,8 @@ Imports System.Drawing
 Partial Friend Class frmStrategyMain
     Inherits ObroVia.frmBase
 
-
     Dim moTreeOriginal As CVotingTree
     Dim mdSettingsDate As Date
-
-
-
 
 #If VOTINGENGINE = 1 Then
     ''' <summary>
