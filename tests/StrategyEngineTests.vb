@@ -140,7 +140,7 @@ Public Class StrategyEngineTests
 
         BradaTia.goProfile = New CProfile
         BradaTia.goProfile.Name = "Test"
-        Dim frm As frmStrategyMain = OTVotingEngine2009.modMain.goVote.ShowVoteProbe("Alpha", oDP, oSignals, Nothing, Nothing, 2)
+        Dim frm As frmStrategyMain = OTVotingEngine2009.modMain.goVote.ShowVoteProbe("Alpha", oDP, oSignals, Nothing, New CVotingResult, 2)
         Try
             Assert.Equal(enuSignals.BuySignal, CType(frm.pnlFlowChart.Controls("Systems"), ctlBlock).FirstSignal)
             Assert.Equal(enuSignals.SellSignal, CType(frm.pnlFlowChart.Controls("Vote"), ctlBlock).FirstSignal)
