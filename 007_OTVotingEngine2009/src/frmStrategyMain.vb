@@ -524,7 +524,6 @@ Partial Friend Class frmStrategyMain
     End Sub
 
     'Purpose : Shows the reports for the current strategy 
-#If REPORTSETUP Then ' The report setup (008 RalviVio.frmReportSetup) isn't written yet: define REPORTSETUP=1 when it is.
     Private Sub cmdReports_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdReports.Click
         Dim strError As String = String.Empty
         Dim sAnalyzeSettings As TypeAnalyzeSettings
@@ -562,7 +561,6 @@ Partial Friend Class frmStrategyMain
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strError, True)
         End Try
     End Sub
-#End If
 
     'Purpose : Displays a context menu for the strategy flow chart
     'Inputs  : Form-related information and the mouse location
