@@ -354,4 +354,34 @@ Public Class MainWindowTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' The window of type name sType that clicking oItem opened (closed again), or Nothing.
+    ''' </summary>
+    Private Shared Function Opened(ByVal oItem As MenuItem, ByVal sType As String) As String
+        Dim colModal As List(Of Form) = ClickThrough(oItem)
+        Dim oForm As Form = colModal.Concat(Application.OpenForms.Cast(Of Form)()).FirstOrDefault(Function(o) o.GetType().Name = sType)
+        If oForm Is Nothing Then Return Nothing
+        If Not oForm.IsDisposed Then oForm.Close()
+        Return oForm.GetType().Name
+    End Function
+
+    <Fact>
+    Public Sub ToolsAndFileItemsOpenThePartsWindowsBehindTheLicence()
+        Dim oProfile As New CProfile With {.Name = "JoinsProfile"}
+        Try
+            oProfile.Save()
+            moMain.OpenProfile("JoinsProfile")
+            Assert.Equal("frmIDE", Opened(moMain.mnuToolsIDE, "frmIDE"))
+            Assert.Equal("frmMain", Opened(moMain.mnuToolsOmniPilot, "frmMain"))
+            Assert.Equal("frmCriteriaLibrary", Opened(moMain.mnuToolsCriteriaLibrary, "frmCriteriaLibrary"))
+            Assert.Equal("frmFolioView", Opened(moMain.mnuToolsFolioFN, "frmFolioView"))
+            Assert.Null(Opened(moMain.mnuToolsTradeCopierClient, "frmTradeProcessorClient"))
+            Assert.Null(Opened(moMain.mnuToolsTradeCopierServer, "frmTradeProcessorServer"))
+            Assert.Equal("frmToolBars", Opened(moMain.mnuFileToolbar, "frmToolBars"))
+            Assert.Equal("frmReportSetup", Opened(moMain.mnuFileExport, "frmReportSetup"))
+        Finally
+            File.Delete(oProfile.ProfileDatabase.Replace("\"c, Path.DirectorySeparatorChar))
+        End Try
+    End Sub
+
 End Class

@@ -53,6 +53,7 @@ Partial Public Class mdiMain
 
     Private Sub mdiMain_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs)
         CancelProcess()
+        TerminateToolBars()
         BradaTia.goGlobals.ExitStarted = True
         If BradaTia.goGlobals.goIni IsNot Nothing Then BradaTia.goGlobals.goIni.SaveFormPosition(Me)
     End Sub

@@ -46,7 +46,8 @@ Partial Public Class mdiMain
         mnuModeAuto.RadioCheck = True
         mnuModeSimulation.RadioCheck = True
         mnuMode.MenuItems.AddRange(New MenuItem() {mnuModeAuto, mnuModeSimulation})
-        mnuTools.MenuItems.AddRange(New MenuItem() {mnuToolsOptions, mnuToolsInitRealtime, mnuToolsImportPriorSettings, mnuToolsRepairDB})
+        mnuTools.MenuItems.AddRange(New MenuItem() {mnuToolsOptions, mnuToolsInitRealtime, mnuToolsImportPriorSettings, mnuToolsRepairDB, New MenuItem("-"), _
+            mnuToolsIDE, mnuToolsOmniPilot, mnuToolsCriteriaLibrary, mnuToolsTradeCopierClient, mnuToolsTradeCopierServer, mnuToolsFolioFN})
         mnuWindows.MenuItems.AddRange(New MenuItem() {mnuWindowCascade, mnuWindowTileHorizontal, mnuWindowTileVertical, mnuWindowArrangeAutomatically, mnuSepFile6, mnuWindowCloseAll})
         mnuStrategy.MenuItems.AddRange(New MenuItem() {mnuStrategyFinder, mnuPatternEngine})
         mnuHelp.MenuItems.AddRange(New MenuItem() {mnuHelpContents, mnuHelpIndex, mnuHelpSearch, mnuSepFile3, mnuHelpWhatsNew, mnuHelpQuickStart, mnuHelpSystems, mnuHelpOmniScan, mnuSepFile4, _
