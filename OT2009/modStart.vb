@@ -33,6 +33,8 @@ Public Module modStart
 
         goGlobals.goIni = New CIni(AppPath() & INI_DB, INI_TABLE)
         If goGlobals.gcolProfiles Is Nothing Then goGlobals.gcolProfiles = New SortedList
+        goGlobals.InternetTimeOut = goGlobals.goIni.LoadData("Options", "InternetTimeOut", 30)
+        goGlobals.LimitBarsDaily = goGlobals.goIni.LoadData("Options", "LimitBarsDaily", 0)
 
         If goTradePeriodMgr Is Nothing Then goTradePeriodMgr = New CTradePeriodMgr
 

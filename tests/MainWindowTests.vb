@@ -384,4 +384,16 @@ Public Class MainWindowTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub OptionsKeepTheSettingsThePartsRead()
+        ClickThrough(moMain.mnuToolsOptions, Sub(oForm)
+                                                 Find(Of NumericUpDown)(oForm, "nudTimeOut").Value = 45
+                                                 Find(Of NumericUpDown)(oForm, "nudMaxBarsSaved").Value = 500
+                                                 Press(oForm, "cmdOK")
+                                             End Sub)
+        Assert.Equal(45, goGlobals.InternetTimeOut)
+        Assert.Equal(500, goDataServer.MaxBarsSaved())
+        Assert.Equal(45.0, goGlobals.goIni.LoadData("Options", "InternetTimeOut", 0))
+    End Sub
+
 End Class

@@ -81,7 +81,9 @@ Partial Public Class mdiMain
         Dim sNativeStack As String = String.Empty
 
         Try
-            Throw New NotImplementedException(FUNC_NAME)
+            Using oForm As New frmOptions
+                oForm.ShowDialog()
+            End Using
 
         Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
