@@ -74,6 +74,14 @@ Partial Public Class mdiMain
         mnuWindows.Enabled = MdiChildren.Length > 0
     End Sub
 
+    ''' <summary>
+    ''' The splash picture covers the child windows' area while the program starts; it goes once the
+    ''' main window shows.
+    ''' </summary>
+    Private Sub mdiMain_Shown(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Shown
+        picSplash.Visible = False
+    End Sub
+
     Public Sub Busy() Implements INSMouse.Busy
         moBusy.Busy()
     End Sub

@@ -41,6 +41,7 @@ Partial Public Class mdiMain
     ''' </summary>
     Private Sub BuildMainMenu()
         Me.Controls.Add(Me.sbStatus)
+        sbMain.AutoSize = StatusBarPanelAutoSize.Contents
         mnuFileNew.Enabled = True
         mnuFile.MenuItems.AddRange(New MenuItem() {mnuFileNew, mnuFileOpen, mnuFileClose, mnuFileSep1, mnuFileToolbar, mnuFileExport, mnuFileStatusBar, mnuFileSep2, mnuFileExit})
         mnuModeAuto.RadioCheck = True
@@ -52,6 +53,10 @@ Partial Public Class mdiMain
         mnuStrategy.MenuItems.AddRange(New MenuItem() {mnuStrategyFinder, mnuPatternEngine})
         mnuHelp.MenuItems.AddRange(New MenuItem() {mnuHelpContents, mnuHelpIndex, mnuHelpSearch, mnuSepFile3, mnuHelpWhatsNew, mnuHelpQuickStart, mnuHelpSystems, mnuHelpOmniScan, mnuSepFile4, _
             mnuHelpOnlineNirvana, mnuHelpOnlineSignalWatch, mnuHelpOnlineNirvanaClub, mnuHelpOnlineTechSupport, mnuHelpOnlineForum, mnuHelpOnlineMessageCenter, mnuSepFile0, mnuHelpRegistration, mnuHelpAbout})
+        ' The Tools and Window menus set their items' state in their Click handlers: they run as the
+        ' menus open.
+        AddHandler mnuTools.Popup, Sub(sender, e) mnuTools.PerformClick()
+        AddHandler mnuWindows.Popup, Sub(sender, e) mnuWindows.PerformClick()
         mnuDebug.Visible = False
         mnuTest.Visible = False
         Me.Menu = New MainMenu(New MenuItem() {mnuFile, mnuMode, mnuTools, mnuWindows, mnuStrategy, mnuHelp, mnuDebug, mnuTest})
