@@ -140,7 +140,7 @@ Public Class StrategyEngineTests
 
         BradaTia.goProfile = New CProfile
         BradaTia.goProfile.Name = "Test"
-        Dim frm As frmStrategyMain = OTVotingEngine2009.modMain.goVote.ShowVoteProbe("Alpha", oDP, oSignals, Nothing, Nothing, 2)
+        Dim frm As frmStrategyMain = OTVotingEngine2009.modMain.goVote.ShowVoteProbe("Alpha", oDP, oSignals, Nothing, New CVotingResult, 2)
         Try
             Assert.Equal(enuSignals.BuySignal, CType(frm.pnlFlowChart.Controls("Systems"), ctlBlock).FirstSignal)
             Assert.Equal(enuSignals.SellSignal, CType(frm.pnlFlowChart.Controls("Vote"), ctlBlock).FirstSignal)
@@ -185,6 +185,16 @@ Public Class StrategyEngineTests
         oPlan.AddStep(oExit)
         Dim oTemplate As New CTradePlanTemplate With {.TemplateName = "Target and stop", .LongPlan = oPlan}
 
+        ' A strategy whose last block is a Trade Plans block, keeping the template in the strategy file.
+        Dim oTree As New CVotingTree(New CBlockTradePlans, "TradePlans", 1)
+        oTree.maoTree(0) = New CVotingTree(New CBlockSystemTesting, "Systems", 0)
+        OTVotingEngine2009.modMain.goVote.SaveTree("Alpha", oTree)
+        Using oConn As New CADOConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & AppPath() & "\Strategies\Alpha.ots")
+            Dim oUtils As New CTradePlanUtils
+            oUtils.CreateTradePlanTables("TradePlans", oConn)
+            oUtils.SaveTemplateData(oConn, oTemplate, "TradePlans")
+        End Using
+
         ' Buy signals on bars 2 and 6: the first trade reaches its target, the second its stop.
         Dim oDP As CDP = DailyBars(New Single(,) {{99, 100, 98, 99}, {99, 101, 98, 100}, {100, 101, 99, 100}, {101, 103, 100, 102}, {102, 105, 99, 104},
                                                   {105, 112, 104, 110}, {110, 111, 108, 109}, {110, 111, 109, 110}, {109, 110, 103, 104}, {104, 105, 103, 104}})
@@ -192,10 +202,8 @@ Public Class StrategyEngineTests
         anSig(2) = enuSignals.enuSignalsLong
         anSig(6) = enuSignals.enuSignalsLong
         Dim aoOrders() As COrderStrategy = Nothing
-        Dim anTBO() As Integer = Enumerable.Range(0, 10).ToArray()
 
-        Dim nOrders As Integer = New CTradePlanUtils().ApplyPlan(oDP, oDP, anTBO, oDP.ArrClose(), 252, New TypeTradeCommissions, Nothing, Nothing, anSig, Nothing, 2, aoOrders, 0, 9, False, False,
-                                                                 oTemplate, "TradePlans", "Alpha", ITradePlan.enuEntryType.UseLongPlan)
+        Dim nOrders As Integer = OTVotingEngine2009.modMain.goVote.ApplyTradePlan("Alpha", oDP, anSig, New TypeTradeCommissions, aoOrders)
 
         Assert.Equal(2, nOrders)
         Assert.Equal({3, 5}, {aoOrders(0).nEntryRec, aoOrders(0).nExitRec})
