@@ -109,6 +109,12 @@ Public Class ProcessTests
             goDataServer = goOTProcessCallback
             Assert.Equal(3, oMgr.GetDataReference("PTA", "US", "NYSE", enuSymbolType.enuSymbolTypeStock, tSymbol, enuPeriodicity.Daily, 1, False, oRTData).NumRec)
             oMgr.FreeDataReference(oRTData)
+            ' Its weekly series is the daily bars in one week, with the symbol's profit data.
+            Dim oWeekly As CDP = oMgr.GetDataReference("PTA", "US", "NYSE", enuSymbolType.enuSymbolTypeStock, tSymbol, enuPeriodicity.Weekly, 1, False, oRTData)
+            Assert.Equal(1, oWeekly.NumRec)
+            Assert.Equal(New Single() {10, 13, 9, 12.5}, New Single() {oWeekly.Open(0), oWeekly.High(0), oWeekly.Low(0), oWeekly.Close(0)})
+            Assert.Equal(1.0, oWeekly.ProfitData.PriceFactor)
+            oMgr.FreeDataReference(oRTData)
         Finally
             goOTProcessCallback = Nothing
             goDataServer = Nothing

@@ -201,8 +201,18 @@ Partial Public Class CRTData
         Trace.WriteLineIf(gtsDebugRealTime.TraceInfo, String.Format(sFormat, avArgs))
     End Sub
 
+    ''' <summary>
+    ''' Gives the series the profit data of its symbol's record (price factor, leverage, pip, spread,
+    ''' margin) unless it has its own; the symbol list holds no earnings or analysts' estimates.
+    ''' </summary>
     Private Sub SetDPWithProfitDataNET(ByVal bSaved As Boolean, ByVal oDP As CDP, ByVal nSymbolType As enuSymbolType, ByVal oTradePeriodPC As INSTradePeriodPC, ByVal oDPMgr As IOTDPMgr)
-        ' The symbol list holds no earnings or analysts' estimates to add to the series.
+        Dim oSymbol As INSSymbol
+
+        If oDP.ProfitData IsNot Nothing Then Exit Sub
+        oSymbol = oDPMgr.GetSymbolObject(oDP)
+        If oSymbol Is Nothing Then Exit Sub
+        oDP.ProfitData = New CProfitData With {.SymbolType = nSymbolType, .PriceFactor = oSymbol.PriceFactor, .Pip = oSymbol.Pip, .Spread = oSymbol.Spread, _
+                                               .DefaultMargin = oSymbol.Margin, .Leverage = If(oSymbol.Leverage > 0, oSymbol.Leverage, 1)}
     End Sub
 #End Region
 
