@@ -33,6 +33,8 @@ Public Module modStart
 
         goGlobals.goIni = New CIni(AppPath() & INI_DB, INI_TABLE)
         If goGlobals.gcolProfiles Is Nothing Then goGlobals.gcolProfiles = New SortedList
+        goGlobals.InternetTimeOut = goGlobals.goIni.LoadData("Options", "InternetTimeOut", 30)
+        goGlobals.LimitBarsDaily = goGlobals.goIni.LoadData("Options", "LimitBarsDaily", 0)
 
         If goTradePeriodMgr Is Nothing Then goTradePeriodMgr = New CTradePeriodMgr
 
@@ -43,6 +45,8 @@ Public Module modStart
         goDataServer = goOTProcessCallback
 
         OTVotingEngine2009.modMain.goVote = New OTVotingEngine2009.CStrategyManager
+        ObroVel.modMain.goDPMgr = New OTProcess2009.CDPMgr
+        goOTProcessCallback.DPMgr = ObroVel.modMain.goDPMgr
         ObroVel.modMain.goIndiLib = New OTIndi2009.CIndicatorLib
 
         moDataStore = New OTDataStoreAPI2009.CDataStoreLib
@@ -50,7 +54,7 @@ Public Module modStart
 
         Dim oBrokerManager As New OTBrokerageEngine2009.CBrokerManager
         goBrokerManager = oBrokerManager
-        oBrokerManager.Initialize(Nothing, ObroVel.modMain.goDPMgr, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, OTCore2009.modMain.goSecurity.CustomerNumber)
+        oBrokerManager.Initialize(New CCtrlSignalWatch, ObroVel.modMain.goDPMgr, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, OTCore2009.modMain.goSecurity.CustomerNumber)
 
         oMain = New OTCore2009.mdiMain
         oMain.sbStatusVisible = True

@@ -287,4 +287,113 @@ Public Class MainWindowTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub ChartTemplateKeepsItsColoursAndPlotsAndConvertsAnOldOne()
+        Dim sDir As String = NewFolder()
+        Dim sPath As String = Path.Combine(sDir, "Chart.ott")
+        Try
+            Using oTemplate As New CChartTemplate(sPath)
+                Dim colPlots As New CPlotTemplateCollectionCore
+                oTemplate.CustomColor("Background") = Color.Navy
+                oTemplate.ColorScheme = enuChartColorScheme.Custom
+                colPlots.Add(enuPCDChartZone.PriceChart, enuPlotType.enuPlotTypeIndicator, Nothing, "ZennoDex.CPatternGap", 0)
+                colPlots.Add(enuPCDChartZone.Custom1, enuPlotType.enuPlotTypeIndicator, Nothing, "ZennoDex.CPatternGap", 1)
+                oTemplate.SetPlots(colPlots)
+                oTemplate.ColorChart.Add(enuPCDChartZone.Custom1, "Plot1").AddArea(0).AddRule("Close > Open", "Current", Color.Green, "Above")
+                oTemplate.Save()
+            End Using
+
+            Using oTemplate As New CChartTemplate(sPath)
+                Dim colPlots As New CPlotTemplateCollectionCore
+                oTemplate.Load()
+                Assert.Equal(Color.Navy.ToArgb(), oTemplate.ChartColor("Background").ToArgb())
+                oTemplate.GetPlots(colPlots)
+                Assert.Equal(2, colPlots.Count)
+                Assert.Equal(enuPCDChartZone.Custom1, colPlots(1).PlotArea)
+                Assert.IsType(Of ZennoDex.CPatternGap)(colPlots(0).Plottable)
+                Dim oArea As CColorPane.CPaneArea = oTemplate.ColorChart(0)(0)
+                Assert.Equal("Close > Open", oArea.Rule(0))
+                Assert.Equal("Current", oArea.Symbol(0))
+                Assert.Equal(Color.Green.ToArgb(), oArea.Color(0).ToArgb())
+                Assert.False(oTemplate.Dirty)
+            End Using
+
+            Using oOld As New CIni(sPath, "INI")
+                oOld.SaveData("Template", "Version", 1)
+                oOld.SaveData("Plot_0", "ProgID", "OTIndi2008.CWILLR")
+                oOld.SaveData("Plot_1", "ProgID", "NSGMMA2008.CGMMA")
+            End Using
+            Using oTemplate As New CChartTemplate(sPath)
+                Dim colPlots As New CPlotTemplateCollectionCore
+                oTemplate.Load()
+                oTemplate.GetPlots(colPlots)
+                Assert.Equal(New String() {"OTGMMA2009.CGMMA", "OTIndi2009.CWILLR"}, colPlots.Values.Cast(Of CPlotTemplate)().Select(Function(o) o.ProgID).OrderBy(Function(s) s).ToArray())
+                Assert.True(oTemplate.Dirty)
+            End Using
+        Finally
+            Directory.Delete(sDir, True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub StrategyFinderOpensOnTheOpenProfile()
+        Dim oProfile As New CProfile With {.Name = "FinderProfile"}
+        Try
+            oProfile.Save()
+            moMain.OpenProfile("FinderProfile")
+            ObroVia.modOTError.ResetError()
+
+            moMain.Menu.MenuItems(4).MenuItems(0).PerformClick()
+
+            Dim oFinder As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(o) o.GetType().Name = "frmStrategyFinder")
+            Assert.NotNull(oFinder)
+            Assert.False(ObroVia.modOTError.ErrorOccurred())
+            oFinder.Close()
+        Finally
+            File.Delete(oProfile.ProfileDatabase.Replace("\"c, Path.DirectorySeparatorChar))
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' The window of type name sType that clicking oItem opened (closed again), or Nothing.
+    ''' </summary>
+    Private Shared Function Opened(ByVal oItem As MenuItem, ByVal sType As String) As String
+        Dim colModal As List(Of Form) = ClickThrough(oItem)
+        Dim oForm As Form = colModal.Concat(Application.OpenForms.Cast(Of Form)()).FirstOrDefault(Function(o) o.GetType().Name = sType)
+        If oForm Is Nothing Then Return Nothing
+        If Not oForm.IsDisposed Then oForm.Close()
+        Return oForm.GetType().Name
+    End Function
+
+    <Fact>
+    Public Sub ToolsAndFileItemsOpenThePartsWindowsBehindTheLicence()
+        Dim oProfile As New CProfile With {.Name = "JoinsProfile"}
+        Try
+            oProfile.Save()
+            moMain.OpenProfile("JoinsProfile")
+            Assert.Equal("frmIDE", Opened(moMain.mnuToolsIDE, "frmIDE"))
+            Assert.Equal("frmMain", Opened(moMain.mnuToolsOmniPilot, "frmMain"))
+            Assert.Equal("frmCriteriaLibrary", Opened(moMain.mnuToolsCriteriaLibrary, "frmCriteriaLibrary"))
+            Assert.Equal("frmFolioView", Opened(moMain.mnuToolsFolioFN, "frmFolioView"))
+            Assert.Null(Opened(moMain.mnuToolsTradeCopierClient, "frmTradeProcessorClient"))
+            Assert.Null(Opened(moMain.mnuToolsTradeCopierServer, "frmTradeProcessorServer"))
+            Assert.Equal("frmToolBars", Opened(moMain.mnuFileToolbar, "frmToolBars"))
+            Assert.Equal("frmReportSetup", Opened(moMain.mnuFileExport, "frmReportSetup"))
+        Finally
+            File.Delete(oProfile.ProfileDatabase.Replace("\"c, Path.DirectorySeparatorChar))
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub OptionsKeepTheSettingsThePartsRead()
+        ClickThrough(moMain.mnuToolsOptions, Sub(oForm)
+                                                 Find(Of NumericUpDown)(oForm, "nudTimeOut").Value = 45
+                                                 Find(Of NumericUpDown)(oForm, "nudMaxBarsSaved").Value = 500
+                                                 Press(oForm, "cmdOK")
+                                             End Sub)
+        Assert.Equal(45, goGlobals.InternetTimeOut)
+        Assert.Equal(500, goDataServer.MaxBarsSaved())
+        Assert.Equal(45.0, goGlobals.goIni.LoadData("Options", "InternetTimeOut", 0))
+    End Sub
+
 End Class

@@ -13,6 +13,21 @@ Public MustInherit Class CPlottableBase
 
     Public MustOverride ReadOnly Property PlotType() As enuPlotType Implements INSPlottable.PlotType
 
+    ''' <summary>
+    ''' The parameters it is computed with, by name, and the colour, width and style of each line it
+    ''' draws (BradaTia.CPlottableUtil saves and loads them in a chart template).
+    ''' </summary>
+    Public ReadOnly Parameters As New SortedList(Of String, Object)(StringComparer.OrdinalIgnoreCase)
+    Public LineColor() As Integer = {}
+    Public LineWidth() As Short = {}
+    Public LineStyle() As enuLineStyle = {}
+
+    Public ReadOnly Property NumLines() As Integer
+        Get
+            Return LineColor.Length
+        End Get
+    End Property
+
     Public Overridable Sub Dispose() Implements INSPlottable.Dispose
     End Sub
 

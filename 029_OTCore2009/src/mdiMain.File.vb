@@ -42,6 +42,8 @@ Partial Public Class mdiMain
         goProfile = New CProfile
         goProfile.Name = sName
         goGlobals.gcolProfiles(sName) = goProfile
+        ' The strategies' time frames follow the profile's mode.
+        OTVotingEngine2009.modMain.goVote = New OTVotingEngine2009.CStrategyManager
         Text = TL("%1 - %2", AppName(), sName)
         sbMain.Text = TL("Profile %1 open", sName)
         mnuStrategyFinder.Enabled = True
