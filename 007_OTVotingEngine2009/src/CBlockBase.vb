@@ -135,6 +135,54 @@ Public MustInherit Class CBlockBase
         Return True
     End Function
 
+    Protected Function Setting(ByVal sName As String) As Single
+        Return CSng(mcolParameters(sName))
+    End Function
+
+    ''' <summary>
+    ''' The block's signals over oDP (each an array of one signal code a bar) from those of the
+    ''' blocks that feed it; a block with no rule of its own for the run passes them on.
+    ''' </summary>
+    Friend Overridable Function Run(ByVal sStrategy As String, ByVal oDP As CNSDPBase, ByVal aanInputs As List(Of Integer())) As List(Of Integer())
+        Return aanInputs
+    End Function
+
+    ''' <summary>
+    ''' Walks the signals anSig as a position. A signal is decided at a bar's close and filled at the
+    ''' next bar's open (the last bar's close on the last bar). A long or short entry opens a position
+    ''' when none is open; an exit, the opposite entry, or a close that has lost fStopLossPct or gained
+    ''' fProfitTargetPct percent of the entry (0 for none) closes it, and the opposite entry then opens
+    ''' the next. Returns the entries and exits (an exit and an entry on one bar are both set), and
+    ''' adds each closed trade's profit a share to afProfits.
+    ''' </summary>
+    Friend Shared Function Trades(ByVal oDP As CNSDPBase, ByVal anSig() As Integer, ByVal fStopLossPct As Single, ByVal fProfitTargetPct As Single, ByVal afProfits As List(Of Single)) As Integer()
+        Dim anTrades(oDP.NumRec - 1) As Integer
+        Dim nPosition As Integer, fEntry As Single
+        For nRec As Integer = 0 To oDP.NumRec - 1
+            Dim nEntry As Integer = anSig(nRec) And 3
+            If nPosition <> 0 Then
+                Dim fGainPct As Single = (oDP.Close(nRec) - fEntry) * 100 / fEntry * If(nPosition = 1, 1, -1)
+                If (anSig(nRec) And enuSignals.enuSignalsExit) <> 0 OrElse nEntry = 3 - nPosition OrElse _
+                   (fStopLossPct > 0 AndAlso fGainPct <= -fStopLossPct) OrElse (fProfitTargetPct > 0 AndAlso fGainPct >= fProfitTargetPct) Then
+                    anTrades(nRec) = enuSignals.enuSignalsExit
+                    afProfits.Add((FillPrice(oDP, nRec) - fEntry) * If(nPosition = 1, 1, -1))
+                    nPosition = 0
+                End If
+            End If
+            If nPosition = 0 AndAlso (nEntry = 1 OrElse nEntry = 2) Then
+                anTrades(nRec) = anTrades(nRec) Or nEntry
+                nPosition = nEntry
+                fEntry = FillPrice(oDP, nRec)
+            End If
+        Next
+        Return anTrades
+    End Function
+
+    Private Shared Function FillPrice(ByVal oDP As CNSDPBase, ByVal nRec As Integer) As Single
+        If nRec + 1 < oDP.NumRec Then Return oDP.Open(nRec + 1)
+        Return oDP.Close(nRec)
+    End Function
+
     ''' <summary>
     ''' Hands the setting sName to the Strategy Finder, with the range around its value to start from.
     ''' </summary>

@@ -236,6 +236,42 @@ Public Class CStrategyManager
                                 anSig, Nothing, nNumSig, aoOrders, 0, oDP.NumRec - 1, False, False, oTemplate, oBlock.UniqueID, sName, ITradePlan.enuEntryType.UseBoth)
     End Function
 
+    ''' <summary>
+    ''' Runs strategy sStrategy over the series of sSymbol in the time frame given, as the program's
+    ''' data manager (ObroVel's goDPMgr) hands it out: each block of its tree, from the systems to
+    ''' the last, works on the signals of the blocks that feed it. Returns the last block's entries
+    ''' and exits; oDP gets the series. Nothing when the symbol has no series.
+    ''' </summary>
+    Public Function RunStrategy(ByVal sStrategy As String, ByVal sSymbol As String, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short, ByRef oDP As CNSDPBase) As CSignalsExBase
+        Dim tSymbol As New tSymbol
+        Dim oSignals As New CSignals
+        oDP = Nothing
+        If ObroVel.modMain.goDPMgr Is Nothing Then Return Nothing
+        ' The symbol comes by name alone: the symbol list's entry of that name, whatever its type.
+        For Each nType As enuSymbolType In [Enum].GetValues(GetType(enuSymbolType)).Cast(Of enuSymbolType)().Distinct()
+            If oDP Is Nothing AndAlso nType > 0 Then oDP = ObroVel.modMain.goDPMgr.GetDPEx(sSymbol, "", "", nType, tSymbol, nPeriodicity, nCompression, False)
+        Next
+        If oDP Is Nothing Then Return Nothing
+
+        oSignals.Reset()
+        Dim aanSig As List(Of Integer()) = RunBlocks(sStrategy, GetTree(sStrategy), oDP)
+        For nRec As Integer = 0 To oDP.NumRec - 1
+            If aanSig.Count = 0 Then Exit For
+            If (aanSig(0)(nRec) And enuSignals.enuSignalsExit) <> 0 Then oSignals.AddSignal(enuSignals.enuSignalsExit, nRec)
+            If (aanSig(0)(nRec) And 3) <> 0 Then oSignals.AddSignal(aanSig(0)(nRec) And 3, nRec)
+        Next
+        Return oSignals
+    End Function
+
+    Private Function RunBlocks(ByVal sStrategy As String, ByVal oTree As CVotingTree, ByVal oDP As CNSDPBase) As List(Of Integer())
+        Dim aanInputs As New List(Of Integer())
+        For Each oInput As CVotingTree In oTree.maoTree
+            If oInput IsNot Nothing Then aanInputs.AddRange(RunBlocks(sStrategy, oInput, oDP))
+        Next
+        If Not TypeOf oTree.moBlock Is CBlockBase Then Return aanInputs
+        Return CType(oTree.moBlock, CBlockBase).Run(sStrategy, oDP, aanInputs)
+    End Function
+
     Private Function ProfilePath() As String
         If goProfile Is Nothing Then Return ""
         Return goProfile.ProfileDatabase

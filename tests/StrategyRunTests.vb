@@ -1,0 +1,94 @@
+Option Strict Off
+Option Explicit On
+
+Imports System.IO
+Imports Xunit
+Imports ObroVia
+Imports BradaTia
+Imports OTVotingEngine2009
+Imports OTProcess2009
+Imports OTVBA2009
+
+''' <summary>
+''' The strategy run (CStrategyManager.RunStrategy, the run the reporting engine and the Strategy
+''' Finder are handed): a strategy's blocks over a symbol's series from the data manager.
+''' </summary>
+Public Class StrategyRunTests
+
+    ''' <summary>
+    ''' The entry and exit bars of each closed trade, and their net profit (filled at the next open).
+    ''' </summary>
+    Private Shared Function Trades(ByVal oSignals As CSignalsExBase, ByVal oDP As CNSDPBase, ByRef fNet As Single) As List(Of Integer())
+        Dim aanTrades As New List(Of Integer())
+        Dim nEntry, nExit, nNext, nLastExit As Integer, fEntry As Single, bLong As Boolean
+        fNet = 0
+        Do While oSignals.GetNextTrade(0, nEntry, nExit, nNext, nLastExit, fEntry, bLong)
+            aanTrades.Add(New Integer() {nEntry, nExit})
+            fNet += oDP.Open(nExit + 1) - oDP.Open(nEntry + 1)
+        Loop
+        Return aanTrades
+    End Function
+
+    <Fact>
+    Public Sub StrategyRunTradesTheSystemScriptsVotesWithItsOrders()
+        Dim sDir As String = Path.Combine(Path.GetTempPath(), "StrategyRunTests_" & Guid.NewGuid().ToString("N"))
+        Dim tSymbol As New tSymbol
+        ObroVia.modMain.gbAutoTesting = True
+        goVote = New CStrategyManager
+        Try
+            ' The symbol's bars, as the data manager reads them: open, high, low, close.
+            goGlobals.SymbolDir = sDir
+            Directory.CreateDirectory(sDir)
+            Assert.NotNull(New CSymbol().GetConfirmSymbol("SRUN", "US", "NYSE", enuSymbolType.enuSymbolTypeStock, tSymbol, True))
+            File.WriteAllLines(Path.Combine(sDir, "SRUN.csv"), {"2009-03-02 00:00:00,100,101,99,100,1000,0", "2009-03-03 00:00:00,100,100,97,98,1000,0",
+                "2009-03-04 00:00:00,97,98,95,96,1000,0", "2009-03-05 00:00:00,96,99,96,99,1000,0", "2009-03-06 00:00:00,100,102,99,101,1000,0",
+                "2009-03-09 00:00:00,101,101,94,95,1000,0", "2009-03-10 00:00:00,96,100,96,100,1000,0", "2009-03-11 00:00:00,99,104,99,103,1000,0",
+                "2009-03-12 00:00:00,103,104,101,102,1000,0", "2009-03-13 00:00:00,102,103,101,102,1000,0"})
+            ObroVel.modMain.goDPMgr = New CDPMgr
+
+            ' A system script: long after a lower close, out after a higher one.
+            CIDE.SaveScript(enumVBAScriptType.enuSystem, "", "DipBuyer", "Dim anSig(SymbolData.NumRec - 1) As Integer" & vbCrLf &
+                "For n As Integer = 1 To SymbolData.NumRec - 1" & vbCrLf &
+                "    If SymbolData.Close(n) < SymbolData.Close(n - 1) Then anSig(n) = enuSignals.Buy" & vbCrLf &
+                "    If SymbolData.Close(n) > SymbolData.Close(n - 1) Then anSig(n) = enuSignals.enuSignalsExit" & vbCrLf &
+                "Next" & vbCrLf & "Return anSig", True)
+
+            ' Systems -> Vote -> Orders (stop loss 5%, profit target 10%).
+            Dim oSystems As New CBlockSystemTesting, oVote As New CBlockClassicOTVoting
+            oSystems.SetParameters(New SortedList From {{"MinTrades", 2}, {"MinWinPct", 50}})
+            oVote.SetParameters(New SortedList From {{"MinVotes", 1}})
+            Dim oTree As New CVotingTree(New CBlockStops, "Orders", 1)
+            oTree.maoTree(0) = New CVotingTree(oVote, "Vote", 1)
+            oTree.maoTree(0).maoTree(0) = New CVotingTree(oSystems, "Systems", 0)
+            If File.Exists(CStrategyManager.StrategiesPath() & "Dips.ots") Then File.Delete(CStrategyManager.StrategiesPath() & "Dips.ots")
+            goVote.SaveTree("Dips", oTree)
+
+            ' Bought on bars 1, 5 and 8, sold on 3 and 6: 97 -> 100 and 96 -> 99; the last is still open.
+            Dim oDP As CNSDPBase = Nothing, fNet As Single
+            Dim oSignals As CSignalsExBase = goVote.RunStrategy("Dips", "SRUN", enuPeriodicity.Daily, 1, oDP)
+            Assert.Equal(10, oDP.NumRec)
+            Assert.Equal({New Integer() {1, 3}, New Integer() {5, 6}}, Trades(oSignals, oDP, fNet))
+            Assert.Equal(6.0F, fNet)
+
+            ' A 1% stop loss closes the first trade on bar 2 (96, down 1.03% from 97): 97 -> 96.
+            Dim colList As New SortedList
+            goVote.GetParameterList(colList)
+            colList("Dips")("Orders")("StopLossPct") = 1.0F
+            goVote.SetParameters(colList)
+            oSignals = goVote.RunStrategy("Dips", "SRUN", enuPeriodicity.Daily, 1, oDP)
+            Assert.Equal({New Integer() {1, 2}, New Integer() {5, 6}}, Trades(oSignals, oDP, fNet))
+            Assert.Equal(2.0F, fNet)
+
+            ' A system with fewer trades of its own than the Systems block asks for gives no votes.
+            colList("Dips")("Systems")("MinTrades") = 3.0F
+            goVote.SetParameters(colList)
+            Assert.Empty(Trades(goVote.RunStrategy("Dips", "SRUN", enuPeriodicity.Daily, 1, oDP), oDP, fNet))
+            Assert.Null(goVote.RunStrategy("Dips", "NOSUCH", enuPeriodicity.Daily, 1, oDP))
+        Finally
+            ObroVel.modMain.goDPMgr = Nothing
+            goGlobals.SymbolDir = Nothing
+            Directory.Delete(sDir, True)
+        End Try
+    End Sub
+
+End Class
