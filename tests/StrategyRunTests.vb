@@ -91,4 +91,35 @@ Public Class StrategyRunTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub VoteConfirmFilterAndOrdersRules()
+        Dim oTradePeriod As INSTradePeriodPC = goTradePeriodMgr.GetReference("SRUN", "US", "", enuPeriodicity.Daily, 1, enuNSTimeZone.NSTIMEZONE_EXCHANGE, Nothing)
+        Dim oDP As New CDP
+        oDP.Initialize("SRUN", "US", "", enuSymbolType.enuSymbolTypeStock, 0.01, enuPeriodicity.Daily, 1, oTradePeriod, Nothing, Nothing, Nothing)
+        Dim afClose() As Single = {10, 11, 12, 11, 10, 9, 10, 11}
+        For nBar As Integer = 0 To afClose.Length - 1
+            oDP.AddBar(#3/2/2009#.AddDays(nBar), nBar, afClose(nBar), afClose(nBar), afClose(nBar), afClose(nBar), 1000, 0, False)
+        Next
+
+        ' A buys on bar 1 and sells short on 4; B buys on 2 and gets out on 5: long from 1, out on the
+        ' tie at 4, short from 5.
+        Dim oVote As New CBlockClassicOTVoting
+        oVote.SetParameters(New SortedList From {{"MinVotes", 1}})
+        Dim aanVote As List(Of Integer()) = oVote.Run("S", oDP, New List(Of Integer()) From {New Integer() {0, 1, 0, 0, 2, 0, 0, 0}, New Integer() {0, 0, 1, 0, 0, 4, 0, 0}})
+        Assert.Equal(New Integer() {0, 1, 0, 0, 4, 2, 0, 0}, aanVote(0))
+
+        ' Confirmed a bar later unless another signal came: the exit on 4 is not.
+        Dim aanConfirmed As List(Of Integer()) = New CBlockClassicConfirmation().Run("S", oDP, aanVote)
+        Assert.Equal(New Integer() {0, 0, 1, 0, 0, 0, 2, 0}, aanConfirmed(0))
+
+        ' Over a 2-bar average: the long on bar 2 (12 > 11.5) passes, the short on 6 (10 > 9.5) doesn't.
+        Dim oFilter As New CBlockFilter
+        oFilter.SetParameters(New SortedList From {{"Periods", 2}})
+        Assert.Equal(New Integer() {0, 0, 1, 0, 0, 0, 0, 0}, oFilter.Run("S", oDP, aanConfirmed)(0))
+
+        ' The Orders block reverses on the opposite entry (out and short on bar 3, filled at 10), and
+        ' its 10% profit target takes the short out on bar 5 (9).
+        Assert.Equal(New Integer() {0, 1, 0, 6, 0, 4, 0, 0}, New CBlockStops().Run("S", oDP, New List(Of Integer()) From {New Integer() {0, 1, 0, 2, 0, 0, 0, 0}})(0))
+    End Sub
+
 End Class
