@@ -44,6 +44,7 @@ Partial Public Class mdiMain
         goGlobals.gcolProfiles(sName) = goProfile
         ' The strategies' time frames follow the profile's mode.
         OTVotingEngine2009.modMain.goVote = New OTVotingEngine2009.CStrategyManager
+        InitReportingEngine()
         Text = TL("%1 - %2", AppName(), sName)
         sbMain.Text = TL("Profile %1 open", sName)
         mnuStrategyFinder.Enabled = True

@@ -62,22 +62,30 @@ Partial Public Class mdiMain
     End Sub
 
     ''' <summary>
-    ''' File > Report: the report set-up on the open profile's strategies, time frames and symbols
-    ''' (Database\Symbols.otd); each symbol's run is its series from the data manager.
+    ''' File > Report: the report set-up on the open profile's strategies and time frames.
     ''' </summary>
     Private Sub mnuFileExport_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuFileExport.Click
         Dim asStrategies() As String = Nothing
         Dim anPeriodicities() As enuPeriodicity = Nothing
         Dim anCompressions() As Short = Nothing
         Dim tSettings As TypeAnalyzeSettings = Nothing
-        Dim oEngine As New RalviVio.CReportingEngineLib
 
         If goProfile Is Nothing Then Exit Sub
         OTVotingEngine2009.modMain.goVote.GetStrategyNames(asStrategies)
         OTVotingEngine2009.modMain.goVote.PCArrays(anPeriodicities, anCompressions)
         goProfile.GetAnalyzeSettings(Nothing, -1, 0, tSettings)
-        oEngine.Initialize(ProfileSymbols(), AddressOf RunStrategy)
-        oEngine.ShowReportSetup(goProfile.ProfileDatabase, goProfile.Name, asStrategies, anPeriodicities, anCompressions, tSettings)
+        moReportingEngine.ShowReportSetup(goProfile.ProfileDatabase, goProfile.Name, asStrategies, anPeriodicities, anCompressions, tSettings)
+    End Sub
+
+    ''' <summary>
+    ''' The reporting engine of the open profile: its symbols (Database\Symbols.otd) and the strategy
+    ''' run (goVote.RunStrategy); the report and the Strategy Finder's runs go through it.
+    ''' </summary>
+    Private moReportingEngine As RalviVio.CReportingEngineLib
+
+    Private Sub InitReportingEngine()
+        moReportingEngine = New RalviVio.CReportingEngineLib
+        moReportingEngine.Initialize(ProfileSymbols(), AddressOf OTVotingEngine2009.modMain.goVote.RunStrategy)
     End Sub
 
     Private Shared Function ProfileSymbols() As String()
@@ -93,16 +101,6 @@ Partial Public Class mdiMain
         oRS.Close()
         oDB.Close()
         Return colSymbols.ToArray()
-    End Function
-
-    ''' <summary>
-    ''' A symbol's run for the report: its series of the time frame; the strategy engine gives no
-    ''' signals of its own yet, so the run has none.
-    ''' </summary>
-    Private Shared Function RunStrategy(ByVal sStrategy As String, ByVal sSymbol As String, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short, ByRef oDP As CNSDPBase) As CSignalsExBase
-        Dim tSymbol As New tSymbol
-        oDP = ObroVel.modMain.goDPMgr.GetDPEx(sSymbol, "US", "", enuSymbolType.enuSymbolTypeStock, tSymbol, nPeriodicity, nCompression, False)
-        Return New CSignals
     End Function
 
     Private Sub TerminateToolBars()
