@@ -34,7 +34,7 @@ Public Class StrategyRunTests
         Dim sDir As String = Path.Combine(Path.GetTempPath(), "StrategyRunTests_" & Guid.NewGuid().ToString("N"))
         Dim tSymbol As New tSymbol
         ObroVia.modMain.gbAutoTesting = True
-        goVote = New CStrategyManager
+        Dim oMain As OTCore2009.mdiMain = OT2009.modStart.Startup()
         Try
             ' The symbol's bars, as the data manager reads them: open, high, low, close.
             goGlobals.SymbolDir = sDir
@@ -44,7 +44,10 @@ Public Class StrategyRunTests
                 "2009-03-04 00:00:00,97,98,95,96,1000,0", "2009-03-05 00:00:00,96,99,96,99,1000,0", "2009-03-06 00:00:00,100,102,99,101,1000,0",
                 "2009-03-09 00:00:00,101,101,94,95,1000,0", "2009-03-10 00:00:00,96,100,96,100,1000,0", "2009-03-11 00:00:00,99,104,99,103,1000,0",
                 "2009-03-12 00:00:00,103,104,101,102,1000,0", "2009-03-13 00:00:00,102,103,101,102,1000,0"})
-            ObroVel.modMain.goDPMgr = New CDPMgr
+            ' Opening a profile hands the reporting engine the strategy run and the symbol list's symbols.
+            oMain.OpenProfile("StrategyRun")
+            Dim oEngine As RalviVio.CReportingEngineLib = RalviVio.modMain.goReportingEngineLib
+            Assert.Contains("SRUN", oEngine.Symbols)
 
             ' A system script: long after a lower close, out after a higher one.
             CIDE.SaveScript(enumVBAScriptType.enuSystem, "", "DipBuyer", "Dim anSig(SymbolData.NumRec - 1) As Integer" & vbCrLf &
@@ -65,7 +68,7 @@ Public Class StrategyRunTests
 
             ' Bought on bars 1, 5 and 8, sold on 3 and 6: 97 -> 100 and 96 -> 99; the last is still open.
             Dim oDP As CNSDPBase = Nothing, fNet As Single
-            Dim oSignals As CSignalsExBase = goVote.RunStrategy("Dips", "SRUN", enuPeriodicity.Daily, 1, oDP)
+            Dim oSignals As CSignalsExBase = oEngine.RunStrategy("Dips", "SRUN", enuPeriodicity.Daily, 1, oDP)
             Assert.Equal(10, oDP.NumRec)
             Assert.Equal({New Integer() {1, 3}, New Integer() {5, 6}}, Trades(oSignals, oDP, fNet))
             Assert.Equal(6.0F, fNet)
@@ -75,17 +78,19 @@ Public Class StrategyRunTests
             goVote.GetParameterList(colList)
             colList("Dips")("Orders")("StopLossPct") = 1.0F
             goVote.SetParameters(colList)
-            oSignals = goVote.RunStrategy("Dips", "SRUN", enuPeriodicity.Daily, 1, oDP)
+            oSignals = oEngine.RunStrategy("Dips", "SRUN", enuPeriodicity.Daily, 1, oDP)
             Assert.Equal({New Integer() {1, 2}, New Integer() {5, 6}}, Trades(oSignals, oDP, fNet))
             Assert.Equal(2.0F, fNet)
 
             ' A system with fewer trades of its own than the Systems block asks for gives no votes.
             colList("Dips")("Systems")("MinTrades") = 3.0F
             goVote.SetParameters(colList)
-            Assert.Empty(Trades(goVote.RunStrategy("Dips", "SRUN", enuPeriodicity.Daily, 1, oDP), oDP, fNet))
-            Assert.Null(goVote.RunStrategy("Dips", "NOSUCH", enuPeriodicity.Daily, 1, oDP))
+            Assert.Empty(Trades(oEngine.RunStrategy("Dips", "SRUN", enuPeriodicity.Daily, 1, oDP), oDP, fNet))
+            Assert.Null(oEngine.RunStrategy("Dips", "NOSUCH", enuPeriodicity.Daily, 1, oDP))
         Finally
-            ObroVel.modMain.goDPMgr = Nothing
+            oMain.Dispose()
+            OT2009.modStart.Shutdown()
+            goProfile = Nothing
             goGlobals.SymbolDir = Nothing
             Directory.Delete(sDir, True)
         End Try

@@ -44,6 +44,8 @@ Partial Public Class mdiMain
         goGlobals.gcolProfiles(sName) = goProfile
         ' The strategies' time frames follow the profile's mode.
         OTVotingEngine2009.modMain.goVote = New OTVotingEngine2009.CStrategyManager
+        ' The reports and the Strategy Finder take their trades from the strategy run, over the symbols.
+        Call New RalviVio.CReportingEngineLib().Initialize(ProfileSymbols(), AddressOf OTVotingEngine2009.modMain.goVote.RunStrategy)
         Text = TL("%1 - %2", AppName(), sName)
         sbMain.Text = TL("Profile %1 open", sName)
         mnuStrategyFinder.Enabled = True

@@ -63,7 +63,7 @@ Partial Public Class mdiMain
 
     ''' <summary>
     ''' File > Report: the report set-up on the open profile's strategies, time frames and symbols
-    ''' (Database\Symbols.otd); each symbol's run is its series from the data manager.
+    ''' (Database\Symbols.otd); each symbol's trades come from the strategy run (goVote.RunStrategy).
     ''' </summary>
     Private Sub mnuFileExport_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuFileExport.Click
         Dim asStrategies() As String = Nothing
@@ -76,7 +76,7 @@ Partial Public Class mdiMain
         OTVotingEngine2009.modMain.goVote.GetStrategyNames(asStrategies)
         OTVotingEngine2009.modMain.goVote.PCArrays(anPeriodicities, anCompressions)
         goProfile.GetAnalyzeSettings(Nothing, -1, 0, tSettings)
-        oEngine.Initialize(ProfileSymbols(), AddressOf RunStrategy)
+        oEngine.Initialize(ProfileSymbols(), AddressOf OTVotingEngine2009.modMain.goVote.RunStrategy)
         oEngine.ShowReportSetup(goProfile.ProfileDatabase, goProfile.Name, asStrategies, anPeriodicities, anCompressions, tSettings)
     End Sub
 
@@ -93,16 +93,6 @@ Partial Public Class mdiMain
         oRS.Close()
         oDB.Close()
         Return colSymbols.ToArray()
-    End Function
-
-    ''' <summary>
-    ''' A symbol's run for the report: its series of the time frame; the strategy engine gives no
-    ''' signals of its own yet, so the run has none.
-    ''' </summary>
-    Private Shared Function RunStrategy(ByVal sStrategy As String, ByVal sSymbol As String, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short, ByRef oDP As CNSDPBase) As CSignalsExBase
-        Dim tSymbol As New tSymbol
-        oDP = ObroVel.modMain.goDPMgr.GetDPEx(sSymbol, "US", "", enuSymbolType.enuSymbolTypeStock, tSymbol, nPeriodicity, nCompression, False)
-        Return New CSignals
     End Function
 
     Private Sub TerminateToolBars()
