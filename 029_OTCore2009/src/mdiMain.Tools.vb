@@ -62,30 +62,22 @@ Partial Public Class mdiMain
     End Sub
 
     ''' <summary>
-    ''' File > Report: the report set-up on the open profile's strategies and time frames.
+    ''' File > Report: the report set-up on the open profile's strategies, time frames and symbols
+    ''' (Database\Symbols.otd); each symbol's trades come from the strategy run (goVote.RunStrategy).
     ''' </summary>
     Private Sub mnuFileExport_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuFileExport.Click
         Dim asStrategies() As String = Nothing
         Dim anPeriodicities() As enuPeriodicity = Nothing
         Dim anCompressions() As Short = Nothing
         Dim tSettings As TypeAnalyzeSettings = Nothing
+        Dim oEngine As New RalviVio.CReportingEngineLib
 
         If goProfile Is Nothing Then Exit Sub
         OTVotingEngine2009.modMain.goVote.GetStrategyNames(asStrategies)
         OTVotingEngine2009.modMain.goVote.PCArrays(anPeriodicities, anCompressions)
         goProfile.GetAnalyzeSettings(Nothing, -1, 0, tSettings)
-        moReportingEngine.ShowReportSetup(goProfile.ProfileDatabase, goProfile.Name, asStrategies, anPeriodicities, anCompressions, tSettings)
-    End Sub
-
-    ''' <summary>
-    ''' The reporting engine of the open profile: its symbols (Database\Symbols.otd) and the strategy
-    ''' run (goVote.RunStrategy); the report and the Strategy Finder's runs go through it.
-    ''' </summary>
-    Private moReportingEngine As RalviVio.CReportingEngineLib
-
-    Private Sub InitReportingEngine()
-        moReportingEngine = New RalviVio.CReportingEngineLib
-        moReportingEngine.Initialize(ProfileSymbols(), AddressOf OTVotingEngine2009.modMain.goVote.RunStrategy)
+        oEngine.Initialize(ProfileSymbols(), AddressOf OTVotingEngine2009.modMain.goVote.RunStrategy)
+        oEngine.ShowReportSetup(goProfile.ProfileDatabase, goProfile.Name, asStrategies, anPeriodicities, anCompressions, tSettings)
     End Sub
 
     Private Shared Function ProfileSymbols() As String()
