@@ -9,70 +9,50 @@ Imports OTVotingEngine2009
 Imports OTStrategyWizard2009
 
 ''' <summary>
-''' The Strategy Finder (005) as the main window opens it, on a strategy with a stop-loss and a
-''' profit-target setting, over daily bars the tests build.
+''' The Strategy Finder (005) as the main window opens it on a profile, its runs through the
+''' program's strategy run: a system script that buys the first bar of each round of ten and gets
+''' out on its last, voted and traded by an Orders block whose stop loss and profit target are
+''' the experiment's parameters.
 ''' </summary>
 Public Class StrategyFinderTests
+    Implements IDisposable
 
     Private Const STRATEGY As String = "Stops"
     Private Shared ReadOnly msDir As String = AppPath() & "\StrategyWizard"
-    ''' <summary>
-    ''' Three rounds of ten closes, each starting at 100; a bar opens at the close before it.
-    ''' </summary>
-    Private Shared ReadOnly mafClose() As Single = {100, 102, 104, 97, 106, 111, 108, 112, 116, 111,
-                                                    100, 95, 103, 106, 94, 108, 112, 104, 99, 101,
-                                                    100, 104, 98, 109, 97, 113, 100, 118, 102, 120}
+    Private ReadOnly msData As String = Path.Combine(Path.GetTempPath(), "StrategyFinderTests_" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly moMain As OTCore2009.mdiMain
 
     Public Sub New()
-        ObroVia.modMain.gbAutoTesting = True
+        ' Three rounds of ten closes, each starting at 100; a bar opens at the close before it.
+        Dim afClose() As Single = {100, 102, 104, 97, 106, 111, 108, 112, 116, 111,
+                                   100, 95, 103, 106, 94, 108, 112, 104, 99, 101,
+                                   100, 104, 98, 109, 97, 113, 100, 118, 102, 120}
+        Dim asBars(afClose.Length - 1) As String
+        Dim dDay As Date = #3/2/2009#
+        For nBar As Integer = 0 To afClose.Length - 1
+            Dim fOpen As Single = If(nBar = 0, 100, afClose(nBar - 1))
+            asBars(nBar) = String.Join(",", dDay.ToString("yyyy-MM-dd"), fOpen, Math.Max(fOpen, afClose(nBar)), Math.Min(fOpen, afClose(nBar)), afClose(nBar), 1000, 0)
+            dDay = dDay.AddDays(If(dDay.DayOfWeek = DayOfWeek.Friday, 3, 1))
+        Next
         Directory.CreateDirectory(msDir.Replace("\"c, Path.DirectorySeparatorChar))
         File.Delete((msDir & "\StrategyWizard.otd").Replace("\"c, Path.DirectorySeparatorChar))
         If Directory.Exists(CStrategyManager.StrategiesPath()) Then Directory.Delete(CStrategyManager.StrategiesPath(), True)
-        OTVotingEngine2009.modMain.goVote = New CStrategyManager
-        goVote.SaveTree(STRATEGY, New CVotingTree(New CBlockStops, "Orders", 0))
-        goProfile = New CProfile With {.Name = "StrategyFinderTests"}
+        moMain = StartWithSymbol(msData, "SFIND", asBars, "StrategyFinderTests")
         Using oIni As New CIni(goProfile.ProfileDatabase, "INI")
             oIni.SaveData("Analyze", "BTLength", 20)
             oIni.SaveData("Analyze", "FTLength", 10)
         End Using
-        Call New RalviVio.CReportingEngineLib().Initialize(New String() {"ABC"}, AddressOf RunStrategy)
+        SaveSystem("Rounds", "Dim anSig(SymbolData.NumRec - 1) As Integer" & vbCrLf &
+            "For n As Integer = 0 To SymbolData.NumRec - 1" & vbCrLf &
+            "    If n Mod 10 = 0 Then anSig(n) = enuSignals.Buy" & vbCrLf &
+            "    If n Mod 10 = 9 Then anSig(n) = enuSignals.enuSignalsExit" & vbCrLf &
+            "Next" & vbCrLf & "Return anSig")
+        SaveStrategy(STRATEGY, 1, 5, 10)
     End Sub
 
-    ''' <summary>
-    ''' Stands in for the strategy engine's run, which the engine doesn't have yet: a long at the
-    ''' first bar of each round, left at the first close that reaches the strategy's profit target or
-    ''' stop loss (in percent of the entry bar's close), else at the round's last bar.
-    ''' </summary>
-    Private Shared Function RunStrategy(ByVal sStrategy As String, ByVal sSymbol As String, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short, ByRef oDP As CNSDPBase) As CSignalsExBase
-        Dim colList As New SortedList
-        Dim oSeries As New CDP
-        Dim oSignals As New CSignals
-        Dim dDay As Date = #3/2/2009 9:30:00 AM#
-
-        goVote.GetParameterList(colList)
-        Dim fStop As Single = colList(sStrategy)("Orders")("StopLossPct")
-        Dim fTarget As Single = colList(sStrategy)("Orders")("ProfitTargetPct")
-        Dim oTradePeriod As INSTradePeriodPC = goTradePeriodMgr.GetReference(sSymbol, "US", "", nPeriodicity, nCompression, enuNSTimeZone.NSTIMEZONE_EXCHANGE, Nothing)
-        oSeries.Initialize(sSymbol, "US", "", enuSymbolType.enuSymbolTypeStock, 0.01, nPeriodicity, nCompression, oTradePeriod, Nothing, Nothing, Nothing)
-        For nBar As Integer = 0 To mafClose.Length - 1
-            Dim fOpen As Single = If(nBar = 0, 100, mafClose(nBar - 1))
-            oSeries.AddBar(dDay, oTradePeriod.ConvertDateToTBO(dDay), fOpen, Math.Max(fOpen, mafClose(nBar)), Math.Min(fOpen, mafClose(nBar)), mafClose(nBar), 1000, 0, False)
-            dDay = dDay.AddDays(If(dDay.DayOfWeek = DayOfWeek.Friday, 3, 1))
-        Next
-        oDP = oSeries
-        For nEntry As Integer = 0 To 20 Step 10
-            Dim nExit As Integer = nEntry + 9
-            For nBar As Integer = nEntry + 1 To nEntry + 9
-                If mafClose(nBar) >= mafClose(nEntry) * (1 + fTarget / 100) OrElse mafClose(nBar) <= mafClose(nEntry) * (1 - fStop / 100) Then
-                    nExit = nBar
-                    Exit For
-                End If
-            Next
-            oSignals.AddSignal(enuSignals.enuSignalsLong, nEntry)
-            oSignals.AddSignal(enuSignals.enuSignalsExit, nExit)
-        Next
-        Return oSignals
-    End Function
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Finish(moMain, msData)
+    End Sub
 
     Private Shared Function NewParam(ByVal sSetting As String, ByVal fMin As Single, ByVal fMax As Single, ByVal fIncrement As Single) As CParam
         Return New CParam With {.asParam = {STRATEGY, "Orders", sSetting}, .fMin = fMin, .fMax = fMax, .fIncrement = fIncrement, .fValue = fMin}
@@ -120,14 +100,16 @@ Public Class StrategyFinderTests
             Assert.Equal(9, oForm.Experiment.mdtStatistics.Rows.Count)
             ' The output file has a line of column names and a line for each row.
             Assert.Equal(10, File.ReadAllLines(sOutput).Length)
-            ' Stop 4%, target 10%: the back test's rounds gain 100 to 111 and lose 100 to 95
-            ' (1.11 x 0.95 = +5.45%); the forward test's round gains 100 to 113.
+            ' Stop 4%, target 10%: each round is bought on its first bar and filled at the next open,
+            ' 100. The first round's close reaches 111 (+11%) on bar 5, sold at bar 6's open, 111; the
+            ' second's falls to 95 (-5%) on bar 11, sold at 95: 1.11 x 0.95 = +5.45% in the back test.
+            ' The forward test's round reaches 113 on bar 25, sold at 113.
             Dim oRow As DataRow = Row(oForm.Experiment, 4, 10)
             Assert.Equal(2.0, oRow("BT NT"))
             Assert.Equal(5.45, CDbl(oRow("BT Prof %")), 3)
             Assert.Equal(50.0, CDbl(oRow("BT HR")), 3)
             Assert.Equal(13.0, CDbl(oRow("FT Prof %")), 3)
-            ' Stop 2%: the first round stops out at 97 (-3%).
+            ' Stop 2%: the first round's close falls to 97 (-3%) on bar 3, sold at 97.
             Assert.Equal((0.97 * 0.95 - 1) * 100, CDbl(Row(oForm.Experiment, 2, 10)("BT Prof %")), 3)
         Finally
             oForm.Close()

@@ -6,8 +6,6 @@ Imports Xunit
 Imports ObroVia
 Imports BradaTia
 Imports OTVotingEngine2009
-Imports OTProcess2009
-Imports OTVBA2009
 
 ''' <summary>
 ''' The strategy run (CStrategyManager.RunStrategy, the run the reporting engine and the Strategy
@@ -32,39 +30,25 @@ Public Class StrategyRunTests
     <Fact>
     Public Sub StrategyRunTradesTheSystemScriptsVotesWithItsOrders()
         Dim sDir As String = Path.Combine(Path.GetTempPath(), "StrategyRunTests_" & Guid.NewGuid().ToString("N"))
-        Dim tSymbol As New tSymbol
-        ObroVia.modMain.gbAutoTesting = True
-        Dim oMain As OTCore2009.mdiMain = OT2009.modStart.Startup()
-        Try
-            ' The symbol's bars, as the data manager reads them: open, high, low, close.
-            goGlobals.SymbolDir = sDir
-            Directory.CreateDirectory(sDir)
-            Assert.NotNull(New CSymbol().GetConfirmSymbol("SRUN", "US", "NYSE", enuSymbolType.enuSymbolTypeStock, tSymbol, True))
-            File.WriteAllLines(Path.Combine(sDir, "SRUN.csv"), {"2009-03-02 00:00:00,100,101,99,100,1000,0", "2009-03-03 00:00:00,100,100,97,98,1000,0",
+        ' The symbol's bars, as the data manager reads them: open, high, low, close. Opening a profile
+        ' hands the reporting engine the strategy run and the symbol list's symbols.
+        Dim oMain As OTCore2009.mdiMain = StartWithSymbol(sDir, "SRUN", {"2009-03-02 00:00:00,100,101,99,100,1000,0", "2009-03-03 00:00:00,100,100,97,98,1000,0",
                 "2009-03-04 00:00:00,97,98,95,96,1000,0", "2009-03-05 00:00:00,96,99,96,99,1000,0", "2009-03-06 00:00:00,100,102,99,101,1000,0",
                 "2009-03-09 00:00:00,101,101,94,95,1000,0", "2009-03-10 00:00:00,96,100,96,100,1000,0", "2009-03-11 00:00:00,99,104,99,103,1000,0",
-                "2009-03-12 00:00:00,103,104,101,102,1000,0", "2009-03-13 00:00:00,102,103,101,102,1000,0"})
-            ' Opening a profile hands the reporting engine the strategy run and the symbol list's symbols.
-            oMain.OpenProfile("StrategyRun")
+                "2009-03-12 00:00:00,103,104,101,102,1000,0", "2009-03-13 00:00:00,102,103,101,102,1000,0"}, "StrategyRun")
+        Try
             Dim oEngine As RalviVio.CReportingEngineLib = RalviVio.modMain.goReportingEngineLib
             Assert.Contains("SRUN", oEngine.Symbols)
 
             ' A system script: long after a lower close, out after a higher one.
-            CIDE.SaveScript(enumVBAScriptType.enuSystem, "", "DipBuyer", "Dim anSig(SymbolData.NumRec - 1) As Integer" & vbCrLf &
+            SaveSystem("DipBuyer", "Dim anSig(SymbolData.NumRec - 1) As Integer" & vbCrLf &
                 "For n As Integer = 1 To SymbolData.NumRec - 1" & vbCrLf &
                 "    If SymbolData.Close(n) < SymbolData.Close(n - 1) Then anSig(n) = enuSignals.Buy" & vbCrLf &
                 "    If SymbolData.Close(n) > SymbolData.Close(n - 1) Then anSig(n) = enuSignals.enuSignalsExit" & vbCrLf &
-                "Next" & vbCrLf & "Return anSig", True)
+                "Next" & vbCrLf & "Return anSig")
 
             ' Systems -> Vote -> Orders (stop loss 5%, profit target 10%).
-            Dim oSystems As New CBlockSystemTesting, oVote As New CBlockClassicOTVoting
-            oSystems.SetParameters(New SortedList From {{"MinTrades", 2}, {"MinWinPct", 50}})
-            oVote.SetParameters(New SortedList From {{"MinVotes", 1}})
-            Dim oTree As New CVotingTree(New CBlockStops, "Orders", 1)
-            oTree.maoTree(0) = New CVotingTree(oVote, "Vote", 1)
-            oTree.maoTree(0).maoTree(0) = New CVotingTree(oSystems, "Systems", 0)
-            If File.Exists(CStrategyManager.StrategiesPath() & "Dips.ots") Then File.Delete(CStrategyManager.StrategiesPath() & "Dips.ots")
-            goVote.SaveTree("Dips", oTree)
+            SaveStrategy("Dips", 2, 5, 10)
 
             ' Bought on bars 1, 5 and 8, sold on 3 and 6: 97 -> 100 and 96 -> 99; the last is still open.
             Dim oDP As CNSDPBase = Nothing, fNet As Single
@@ -88,11 +72,7 @@ Public Class StrategyRunTests
             Assert.Empty(Trades(oEngine.RunStrategy("Dips", "SRUN", enuPeriodicity.Daily, 1, oDP), oDP, fNet))
             Assert.Null(oEngine.RunStrategy("Dips", "NOSUCH", enuPeriodicity.Daily, 1, oDP))
         Finally
-            oMain.Dispose()
-            OT2009.modStart.Shutdown()
-            goProfile = Nothing
-            goGlobals.SymbolDir = Nothing
-            Directory.Delete(sDir, True)
+            Finish(oMain, sDir)
         End Try
     End Sub
 

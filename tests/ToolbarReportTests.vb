@@ -12,6 +12,10 @@ Imports RalviVio
 ''' performance report (008).
 ''' </summary>
 Public Class ToolbarReportTests
+    Implements IDisposable
+
+    Private ReadOnly msData As String = Path.Combine(Path.GetTempPath(), "ReportTests_" & Guid.NewGuid().ToString("N"))
+    Private moMain As OTCore2009.mdiMain
 
     Public Sub New()
         ObroVia.modMain.gbAutoTesting = True
@@ -134,41 +138,32 @@ Public Class ToolbarReportTests
     End Sub
 
     ''' <summary>
-    ''' The strategy run the reporting engine is handed: on IBM's ten daily bars (open 10 + bar,
-    ''' close 10 + 1.5 bar), a long from bar 1 to 3, a short from 4 to 6, and a long from 7
-    ''' (posted at 16.5) to the last bar.
+    ''' The report set-up as File > Report opens it on a profile, SREP ticked, over strategy Trend: its
+    ''' system buys on bar 1 and gets out on 3, sells short on 4 and gets out on 6, buys on 7 and
+    ''' gets out on the last bar, 9, of SREP's ten daily bars (open 10 + bar, close 10 + 1.5 bar).
     ''' </summary>
-    Private Shared Function RunStrategy(ByVal sStrategy As String, ByVal sSymbol As String, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short, ByRef oDP As CNSDPBase) As CSignalsExBase
-        Dim oTradePeriod As INSTradePeriodPC = goTradePeriodMgr.GetReference(sSymbol, "US", "", nPeriodicity, nCompression, enuNSTimeZone.NSTIMEZONE_EXCHANGE, Nothing)
-        Dim oSeries As New CDP
-        oSeries.Initialize(sSymbol, "US", "", enuSymbolType.enuSymbolTypeStock, 0.01, nPeriodicity, nCompression, oTradePeriod, Nothing, Nothing, Nothing)
-        Dim dDay As Date = #3/2/2009 9:30:00 AM#
+    Private Function NewReportSetup() As frmReportSetup
+        Dim asBars(9) As String
+        Dim dDay As Date = #3/2/2009#
         For nBar As Integer = 0 To 9
-            oSeries.AddBar(dDay, oTradePeriod.ConvertDateToTBO(dDay), 10 + nBar, 12 + 2 * nBar, 9 + nBar, 10 + 1.5F * nBar, 0, 0, False)
+            asBars(nBar) = String.Join(",", dDay.ToString("yyyy-MM-dd"), 10 + nBar, 12 + 2 * nBar, 9 + nBar, 10 + 1.5 * nBar, 0, 0)
             dDay = dDay.AddDays(If(dDay.DayOfWeek = DayOfWeek.Friday, 3, 1))
         Next
-        oDP = oSeries
-        Dim oSignals As New CSignals
-        If sSymbol <> "IBM" Then Return oSignals
-        oSignals.AddSignal(enuSignals.Buy, 1)
-        oSignals.AddSignal(enuSignals.enuSignalsExit, 3)
-        oSignals.AddSignal(enuSignals.Short, 4)
-        oSignals.AddSignal(enuSignals.enuSignalsExit, 6)
-        oSignals.AddSignal(enuSignals.Buy, 16.5F, 7)
-        oSignals.AddSignal(enuSignals.enuSignalsExit, 9)
-        Return oSignals
-    End Function
-
-    ''' <summary>
-    ''' The report set-up as the Report item opens it, over IBM and MSFT, with one strategy.
-    ''' </summary>
-    Private Shared Function NewReportSetup() As frmReportSetup
-        Dim oEngine As New CReportingEngineLib
-        oEngine.Initialize(New String() {"IBM", "MSFT"}, AddressOf RunStrategy)
+        moMain = StartWithSymbol(msData, "SREP", asBars, "ReportTests")
+        SaveSystem("Swings", "Dim anSig(SymbolData.NumRec - 1) As Integer" & vbCrLf &
+            "anSig(1) = enuSignals.Buy : anSig(3) = enuSignals.enuSignalsExit" & vbCrLf &
+            "anSig(4) = enuSignals.Short : anSig(6) = enuSignals.enuSignalsExit" & vbCrLf &
+            "anSig(7) = enuSignals.Buy : anSig(9) = enuSignals.enuSignalsExit" & vbCrLf & "Return anSig")
+        SaveStrategy("Trend", 1, 0, 0)
         NewReportSetup = New frmReportSetup
         NewReportSetup.Initialize("", "Test", New String() {"Trend"}, New enuPeriodicity() {enuPeriodicity.enuPeriodDaily}, New Short() {1}, Nothing)
+        NewReportSetup.lstSymbols.SetItemChecked(NewReportSetup.lstSymbols.Items.IndexOf("SREP"), True)
         NewReportSetup.Show()
     End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If moMain IsNot Nothing Then Finish(moMain, msData)
+    End Sub
 
     ''' <summary>
     ''' The rows the symbol report opened by the set-up shows, the report closed.
@@ -185,30 +180,30 @@ Public Class ToolbarReportTests
     Public Sub ReportSetupRefusesAStartAfterTheEnd()
         Using frmSetup As frmReportSetup = NewReportSetup()
             Dim nForms As Integer = Application.OpenForms.Count
-            frmSetup.lstSymbols.SetItemChecked(1, True)
             frmSetup.dtpStart.Value = #3/13/2009#
             frmSetup.dtpEnd.Value = #3/2/2009#
             frmSetup.cmdOK.PerformClick()
             Assert.Equal(nForms, Application.OpenForms.Count)
 
+            ' No trade is entered on the first day.
             frmSetup.dtpStart.Value = #3/2/2009#
             frmSetup.cmdOK.PerformClick()
             Dim asSymbols() As String = Nothing
             Assert.Equal(0, OpenedReport(asSymbols).Rows.Count)
-            Assert.Equal(New String() {"MSFT"}, asSymbols)
+            Assert.Equal(New String() {"SREP"}, asSymbols)
         End Using
     End Sub
 
     <Fact>
     Public Sub ReportSumsTheSymbolsTrades()
         Using frmSetup As frmReportSetup = NewReportSetup()
-            frmSetup.lstSymbols.SetItemChecked(0, True)
             frmSetup.dtpStart.Value = #3/2/2009#
             frmSetup.dtpEnd.Value = #3/13/2009#
             frmSetup.cmdOK.PerformClick()
             Dim oRow As DataRow = OpenedReport(Nothing).Rows(0)
-            ' +2 (12 to 14), -2 (short 15 to 17), +7 (16.5 to the last close, 23.5).
-            Assert.Equal(New Object() {"Trend", 7.0, 3, 2, -2.0, 2.0}, oRow.ItemArray)
+            ' Each filled at the next bar's open: +2 (long 12 to 14), -2 (short 15 to 17), +5.5 (long
+            ' 18 to the last close, 23.5).
+            Assert.Equal(New Object() {"Trend", 5.5, 3, 2, -2.0, 2.0}, oRow.ItemArray)
         End Using
     End Sub
 

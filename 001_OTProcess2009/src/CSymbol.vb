@@ -17,7 +17,7 @@ Public Class CSymbol
     Private Const CREATE_TABLE As String = "CREATE TABLE Symbols (Symbol TEXT(20), Name TEXT(80), Country TEXT(10), Exchange TEXT(20), SymType SHORT, " & _
         "[Group] TEXT(40), Sector TEXT(40), SubGroup TEXT(40), [Index] TEXT(20), Commodity TEXT(20), PathName TEXT(255), TickSize DOUBLE, TypicalPrice SINGLE, Margin DOUBLE, PriceFactor DOUBLE, Updated DATETIME, " & _
         "Start DATETIME, [End] DATETIME, [Open] SINGLE, High SINGLE, Low SINGLE, [Close] SINGLE, Volume SINGLE)"
-    Private Const SELECT_SYMBOL As String = "PARAMETERS [p0] Text, [p1] Short; SELECT * FROM Symbols WHERE Symbol = [p0] AND SymType = [p1]"
+    Private Const SELECT_SYMBOL As String = "PARAMETERS [p0] Text, [p1] Short; SELECT * FROM Symbols WHERE Symbol = [p0] AND ([p1] = -1 OR SymType = [p1])"
 
     Private msSymbol As String = ""
     Private msCountry As String = ""
@@ -58,7 +58,7 @@ Public Class CSymbol
     End Sub
 
     ''' <summary>
-    ''' Setting the symbol reads its record (of the symbol type set before).
+    ''' Setting the symbol reads its record (of the symbol type set before; stNONE, any type).
     ''' </summary>
     Public Property Symbol() As String
         Get
@@ -97,6 +97,7 @@ Public Class CSymbol
             For Each oField As DAO.Field In rs.Fields
                 mcolFields(oField.Name) = oField.Value
             Next
+            If mnSymType = enuSymbolType.stNONE Then mnSymType = CType(GetLong("SymType"), enuSymbolType)
             If msExchange = "" Then msExchange = GetString("Exchange")
             If msCountry = "" Then msCountry = GetString("Country")
         End If

@@ -248,9 +248,7 @@ Public Class CStrategyManager
         oDP = Nothing
         If ObroVel.modMain.goDPMgr Is Nothing Then Return Nothing
         ' The symbol comes by name alone: the symbol list's entry of that name, whatever its type.
-        For Each nType As enuSymbolType In [Enum].GetValues(GetType(enuSymbolType)).Cast(Of enuSymbolType)().Distinct()
-            If oDP Is Nothing AndAlso nType > 0 Then oDP = ObroVel.modMain.goDPMgr.GetDPEx(sSymbol, "", "", nType, tSymbol, nPeriodicity, nCompression, False)
-        Next
+        oDP = ObroVel.modMain.goDPMgr.GetDPEx(sSymbol, "", "", enuSymbolType.stNONE, tSymbol, nPeriodicity, nCompression, False)
         If oDP Is Nothing Then Return Nothing
 
         oSignals.Reset()
