@@ -17,6 +17,13 @@ Public Module modStart
     ''' </summary>
     Private moDataStore As OTDataStoreAPI2009.CDataStoreLib
 
+    ''' <summary>
+    ''' The user's login to the web service (goWebComm), made in the background at the start: the
+    ''' data service's provider and user of the INI, and the date the service gave, for the logout.
+    ''' </summary>
+    Private msWebProvider, msWebUser As String
+    Private moWebLogin As Threading.Tasks.Task(Of Date)
+
     Public Sub Main()
         Application.EnableVisualStyles()
         Application.Run(Startup())
@@ -48,28 +55,51 @@ Public Module modStart
         ObroVel.modMain.goDPMgr = New OTProcess2009.CDPMgr
         goOTProcessCallback.DPMgr = ObroVel.modMain.goDPMgr
         ObroVel.modMain.goIndiLib = New OTIndi2009.CIndicatorLib
+        ObroVia.modMain.goProcess = New OTProcess2009.CProcessLib
+        OTProcess2009.modMain.goSeasonality = New OTProcess2009.CSeasonality
+        OTProcess2009.modMain.goSeasonality.Initialize()
+        OTProcess2009.modMain.goCOTData = New OTProcess2009.CCOTData
+        OTProcess2009.modMain.goCOTData.Initialize("")
 
         moDataStore = New OTDataStoreAPI2009.CDataStoreLib
         moDataStore.Initialize()
 
         Dim oBrokerManager As New OTBrokerageEngine2009.CBrokerManager
         goBrokerManager = oBrokerManager
-        oBrokerManager.Initialize(New CCtrlSignalWatch, ObroVel.modMain.goDPMgr, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, OTCore2009.modMain.goSecurity.CustomerNumber)
+        oBrokerManager.Initialize(New CCtrlSignalWatch, ObroVel.modMain.goDPMgr, Nothing, Nothing, New COrderEventsNotify, Nothing, Nothing, Nothing, OTCore2009.modMain.goSecurity.CustomerNumber)
+
+        ' A web service that doesn't answer must not hold up the start: the login runs in the background.
+        Dim oWebComm As New OTWeb2009.CWebComm
+        OTCore2009.modMain.goWebComm = oWebComm
+        msWebProvider = goGlobals.goIni.LoadData("Data", "DownloadProgID", OTProcess2009.CDPMgr.DOWNLOAD_PROGID)
+        msWebUser = goGlobals.goIni.LoadData("Data", "User", "")
+        moWebLogin = Threading.Tasks.Task.Run(Function() oWebComm.LoginUser(msWebProvider, msWebUser, "", AppName(), goGlobals.DISPLAY_VER, "", Environment.OSVersion.VersionString, Environment.MachineName, "", "", "", ""))
 
         oMain = New OTCore2009.mdiMain
         oMain.sbStatusVisible = True
         ObroVia.modMain.goMouse = oMain
+        goMainWindow = oMain
+        oMain.tmrPeriodicTasksEnabled = True
         Return oMain
     End Function
 
     ''' <summary>
-    ''' What the program closes after its main window: the brokers and the data store.
+    ''' What the program closes after its main window: the user's logout, the brokers, the data store
+    ''' and the seasonal and COT databases.
     ''' </summary>
     Public Sub Shutdown()
+        Dim oWebComm As OTWeb2009.CWebComm = OTCore2009.modMain.goWebComm
+        If oWebComm IsNot Nothing AndAlso moWebLogin.Result > Date.MinValue Then oWebComm.LogoutUser(msWebProvider, msWebUser, moWebLogin.Result, OTProcess2009.modMain.goSymbolMgr.Count, New Short() {}, New Short() {}, New Short() {})
+        If oWebComm IsNot Nothing Then oWebComm.Dispose()
+        OTCore2009.modMain.goWebComm = Nothing
         If goBrokerManager IsNot Nothing Then goBrokerManager.Shutdown()
         goBrokerManager = Nothing
         If moDataStore IsNot Nothing Then moDataStore.Terminate()
         moDataStore = Nothing
+        If OTProcess2009.modMain.goSeasonality IsNot Nothing Then OTProcess2009.modMain.goSeasonality.Terminate()
+        OTProcess2009.modMain.goSeasonality = Nothing
+        If OTProcess2009.modMain.goCOTData IsNot Nothing Then OTProcess2009.modMain.goCOTData.Terminate()
+        OTProcess2009.modMain.goCOTData = Nothing
     End Sub
 
 End Module

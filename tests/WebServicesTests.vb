@@ -38,7 +38,7 @@ Public Class WebServicesTests
         Directory.Delete(msData, True)
     End Sub
 
-    Private Shared Function FreePort() As Integer
+    Friend Shared Function FreePort() As Integer
         Dim oListener As New TcpListener(IPAddress.Loopback, 0)
         oListener.Start()
         FreePort = CType(oListener.LocalEndpoint, IPEndPoint).Port

@@ -458,6 +458,7 @@ Partial Public Class mdiMain
         Dim sNativeStack As String = String.Empty
 
         Try
+            CheckSubscription()
             goOTProcessCallback.ShowRegistration()
 
         Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)

@@ -11,4 +11,10 @@ Public Module modMain
     ''' </summary>
     Public goSecurity As BradaTia.CSecurity
 
+    ''' <summary>
+    ''' The program's web service, created at the start: the user's login and logout, the
+    ''' subscription check, the message center's new messages and the trade log.
+    ''' </summary>
+    Public goWebComm As OTWeb2009.CWebComm
+
 End Module

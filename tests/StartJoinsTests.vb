@@ -1,0 +1,127 @@
+Option Strict Off
+Option Explicit On
+
+Imports System.IO
+Imports System.Net
+Imports Xunit
+Imports ObroVia
+Imports BradaTia
+Imports OTCore2009
+
+''' <summary>
+''' The joins the start makes: the web service (its stand-in started on a free loopback port before
+''' the program), the process, seasonality and COT globals, and the vote probe of the Strategy menu.
+''' </summary>
+Public Class StartJoinsTests
+    Implements IDisposable
+
+    Private ReadOnly msData As String = Path.Combine(Path.GetTempPath(), "startjoins" & Guid.NewGuid().ToString("N"))
+    Private moServer As HttpListener
+    Private moMain As mdiMain
+
+    Public Sub New()
+        ObroVia.modMain.gbAutoTesting = True
+        Directory.CreateDirectory(msData)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If moMain IsNot Nothing Then moMain.Dispose()
+        OT2009.modStart.Shutdown()
+        If moServer IsNot Nothing Then moServer.Close()
+        Directory.Delete(msData, True)
+    End Sub
+
+    ''' <summary>
+    ''' The web service's stand-in on the files given (name, text, ...), then the program started.
+    ''' </summary>
+    Private Function Start(ByVal ParamArray asFiles() As String) As mdiMain
+        For i As Integer = 0 To asFiles.Length - 1 Step 2
+            File.WriteAllText(Path.Combine(msData, asFiles(i)), asFiles(i + 1))
+        Next
+        Dim nPort As Integer = WebServicesTests.FreePort()
+        moServer = OTWebServer.modServer.Start(nPort, msData)
+        WebServicesTests.SetServiceAddress("OTWebService", nPort)
+        moMain = OT2009.modStart.Startup()
+        moMain.Show()
+        Return moMain
+    End Function
+
+    Private Function Recorded(ByVal sOperation As String) As String()
+        Return File.ReadAllLines(Path.Combine(msData, sOperation & ".txt"))
+    End Function
+
+    <Fact>
+    Public Sub TheUsersLoginAtTheStartAndLogoutAtExitAreRecorded()
+        Start()
+        moMain.Close()
+        OT2009.modStart.Shutdown()
+        Assert.StartsWith(OTProcess2009.CDPMgr.DOWNLOAD_PROGID & vbTab, Recorded("LoginUser").Single())
+        Assert.Contains(vbTab & AppName() & vbTab, Recorded("LoginUser")(0))
+        Assert.StartsWith(OTProcess2009.CDPMgr.DOWNLOAD_PROGID & vbTab, Recorded("LogoutUser").Single())
+    End Sub
+
+    <Fact>
+    Public Sub RegistrationFindsNoSubscriptionAndTheLicenceStays()
+        Start()
+        Dim oTimer As New Timer With {.Interval = 50}
+        AddHandler oTimer.Tick, Sub() Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(o) o.Modal)?.Close()
+        oTimer.Start()
+        moMain.mnuHelpRegistration.PerformClick()
+        oTimer.Stop()
+        Assert.Equal("Not subscribed: " & goOTProcessCallback.Edition(False), moMain.sbMain.Text)
+        Assert.EndsWith("(Unregistered)", moMain.sbMain.Text)
+        Assert.False(OTCore2009.modMain.goSecurity.AuthorizedRT())
+    End Sub
+
+    <Fact>
+    Public Sub ANewMessageReachesTheNotifyWindowOnce()
+        ' One administrative message for customer 0, the unregistered program's number.
+        Start("messages.txt", "0" & vbTab & "3")
+        moMain.tmrPeriodicTasksInterval = 20
+        Dim oWatch As Stopwatch = Stopwatch.StartNew()
+        Do While oWatch.Elapsed.TotalSeconds < 10 AndAlso Not Application.OpenForms.OfType(Of OTWeb2009.frmMessageNotify)().Any()
+            Application.DoEvents()
+        Loop
+        ' Later ticks tell nothing more.
+        Do While oWatch.Elapsed.TotalSeconds < 1
+            Application.DoEvents()
+        Loop
+        Dim oNotify As Form = Application.OpenForms.OfType(Of OTWeb2009.frmMessageNotify)().Single()
+        Try
+            Assert.Equal(New Point(moMain.Right - oNotify.Width, moMain.Bottom - oNotify.Height), oNotify.Location)
+            Assert.Contains("Administrative: 1", oNotify.Controls.OfType(Of Label)().First(Function(o) Not TypeOf o Is LinkLabel).Text)
+        Finally
+            oNotify.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AnExecutedOrderGoesToTheTradeLog()
+        Start()
+        Dim oOrder As New OTBrokerageUtility2009.COrder With {.Symbol = "IBM", .Country = "US", .Exchange = "NYSE", .AccountName = "Acct", .ExecutionDate = #1/9/2026#, _
+            .OrderAction = IOrder.enuOrderAction.Buy, .OrderType = IOrder.enuOrderType.Limit, .QuantityFilled = 100, .ExecutionPrice = 110.25, .Commission = 1}
+        CType(goBrokerManager.OTUtility, IOrderEventsNotify).OrderExecuted(oOrder)
+        Assert.Equal("2026-01-09T00:00:00" & vbTab & "0" & vbTab & vbTab, Recorded("SetOrderExecutionByProductEx").Single().Substring(0, 23))
+        Assert.EndsWith(vbTab & "100" & vbTab & "110.25" & vbTab & "1" & vbTab & "11025", Recorded("SavePositionTransaction").Single())
+        Assert.Contains(vbTab & "Acct" & vbTab & "IBM" & vbTab & "US" & vbTab & "NYSE" & vbTab, Recorded("SavePositionTransaction")(0))
+    End Sub
+
+    <Fact>
+    Public Sub TheStartGivesTheSeriesTheirSeasonalFigures()
+        Dim sDir As String = Path.Combine(msData, "Data")
+        Dim oMain As mdiMain = StartWithSymbol(sDir, "SEAS", {"2008-12-31 00:00:00,100,100,100,100,1000,0", "2009-01-30 00:00:00,110,110,110,110,1000,0",
+                "2009-02-27 00:00:00,99,99,99,99,1000,0", "2009-03-31 00:00:00,99,99,99,99,1000,0"}, "Seasons")
+        Try
+            Assert.IsType(Of OTProcess2009.CProcessLib)(ObroVia.modMain.goProcess)
+            Assert.NotNull(OTProcess2009.modMain.goCOTData)
+            ' The daily series' months give the figures; the weekly series, loaded after, carries them.
+            Dim tSymbol As New tSymbol
+            OTProcess2009.modMain.goSeasonality.Update(ObroVel.modMain.goDPMgr.GetDPEx("SEAS", "", "", enuSymbolType.stNONE, tSymbol, enuPeriodicity.Daily, 1, False))
+            Dim oWeekly As COTDPBase = ObroVel.modMain.goDPMgr.GetDPEx("SEAS", "", "", enuSymbolType.stNONE, tSymbol, enuPeriodicity.Weekly, 1, False)
+            Assert.Equal(10.0F, CType(oWeekly.SeasonalityData(), OTProcess2009.CSeasonalityData).MonthlyChange(1), 3)
+        Finally
+            Finish(oMain, sDir)
+        End Try
+    End Sub
+
+End Class
