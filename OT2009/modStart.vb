@@ -1,6 +1,8 @@
 Option Strict Off
 Option Explicit On
 
+<Assembly: System.Runtime.CompilerServices.InternalsVisibleTo("Tests")>
+
 ''' <summary>
 ''' The program's start: sets up what every part expects to find, then opens the main window.
 ''' </summary>
@@ -22,7 +24,7 @@ Public Module modStart
     ''' data service's provider and user of the INI, and the date the service gave, for the logout.
     ''' </summary>
     Private msWebProvider, msWebUser As String
-    Private moWebLogin As Threading.Tasks.Task(Of Date)
+    Friend moWebLogin As Threading.Tasks.Task(Of Date)
 
     Public Sub Main()
         Application.EnableVisualStyles()

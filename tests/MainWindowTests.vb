@@ -18,6 +18,8 @@ Public Class MainWindowTests
     Public Sub New()
         ObroVia.modMain.gbAutoTesting = True
         moMain = OT2009.modStart.Startup()
+        ' The user's login, in the background, has answered (or logged its error) before a test begins.
+        OT2009.modStart.moWebLogin.Wait()
         moMain.Show()
         Application.DoEvents()
     End Sub

@@ -124,4 +124,32 @@ Public Class StartJoinsTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub VoteProbeShowsEachBlocksVoteOnTheProfilesFirstSymbol()
+        ' Closes 100, 98, 97: the system buys on bars 1 and 2, the vote and the orders go long on bar 1 only.
+        Dim sDir As String = Path.Combine(msData, "Data")
+        Dim oMain As mdiMain = StartWithSymbol(sDir, "AVP", {"2009-03-02 00:00:00,100,100,100,100,1000,0", "2009-03-03 00:00:00,99,99,98,98,1000,0",
+                "2009-03-04 00:00:00,98,98,97,97,1000,0"}, "Probe")
+        Try
+            SaveSystem("DipBuyer", "Dim anSig(SymbolData.NumRec - 1) As Integer" & vbCrLf &
+                "For n As Integer = 1 To SymbolData.NumRec - 1" & vbCrLf &
+                "    If SymbolData.Close(n) < SymbolData.Close(n - 1) Then anSig(n) = enuSignals.Buy" & vbCrLf &
+                "Next" & vbCrLf & "Return anSig")
+            SaveStrategy("Probed", 0, 0, 0)
+            oMain.Menu.MenuItems(4).PerformClick()
+            oMain.mnuStrategyVoteProbe.MenuItems.Cast(Of MenuItem)().Single(Function(o) o.Text = "Probed").PerformClick()
+            Dim frm As OTVotingEngine2009.frmStrategyMain = Application.OpenForms.OfType(Of OTVotingEngine2009.frmStrategyMain)().Single()
+            Try
+                Assert.Equal("Advisor voting for " & Format(#3/4/2009#, "Long Date"), frm.lblAdvisorVoting.Text)
+                Assert.Equal(enuSignals.BuySignal, CType(frm.pnlFlowChart.Controls("Systems"), OTVotingEngine2009.ctlBlock).FirstSignal)
+                Assert.Equal(enuSignals.NeutalSignal, CType(frm.pnlFlowChart.Controls("Vote"), OTVotingEngine2009.ctlBlock).FirstSignal)
+                Assert.Equal(enuSignals.NeutalSignal, CType(frm.pnlFlowChart.Controls("Orders"), OTVotingEngine2009.ctlBlock).FirstSignal)
+            Finally
+                frm.Close()
+            End Try
+        Finally
+            Finish(oMain, sDir)
+        End Try
+    End Sub
+
 End Class

@@ -15,6 +15,11 @@ Public Class CStrategyManager
     Private Const STRATEGY_SECTION As String = "Strategy"
 
     ''' <summary>
+    ''' The signals of each block of the last strategy run, by the block's unique ID (the vote probe's).
+    ''' </summary>
+    Public VotingSignals As CVotingSignals
+
+    ''' <summary>
     ''' The time frames strategies are analysed in: daily, weekly and monthly bars, and for an open
     ''' profile that isn't end-of-day also 1, 5, 15 and 60 minute bars.
     ''' </summary>
@@ -252,7 +257,8 @@ Public Class CStrategyManager
         If oDP Is Nothing Then Return Nothing
 
         oSignals.Reset()
-        Dim aanSig As List(Of Integer()) = RunBlocks(sStrategy, GetTree(sStrategy), oDP)
+        VotingSignals = New CVotingSignals(sStrategy)
+        Dim aanSig As List(Of Integer()) = RunBlocks(sStrategy, GetTree(sStrategy), oDP, VotingSignals)
         For nRec As Integer = 0 To oDP.NumRec - 1
             If aanSig.Count = 0 Then Exit For
             If (aanSig(0)(nRec) And enuSignals.enuSignalsExit) <> 0 Then oSignals.AddSignal(enuSignals.enuSignalsExit, nRec)
@@ -261,13 +267,30 @@ Public Class CStrategyManager
         Return oSignals
     End Function
 
-    Private Function RunBlocks(ByVal sStrategy As String, ByVal oTree As CVotingTree, ByVal oDP As CNSDPBase) As List(Of Integer())
+    ''' <summary>
+    ''' Runs the block of oTree on the signals of the blocks that feed it; oSignals gets the block's
+    ''' signals: the Systems block's each as a system's track, another block's first as its vote line.
+    ''' </summary>
+    Private Function RunBlocks(ByVal sStrategy As String, ByVal oTree As CVotingTree, ByVal oDP As CNSDPBase, ByVal oSignals As CVotingSignals) As List(Of Integer())
         Dim aanInputs As New List(Of Integer())
+        Dim oBlockSignals As New CVotingSignals(oTree.moBlock?.UniqueID)
+        oSignals.AddChild(oBlockSignals)
         For Each oInput As CVotingTree In oTree.maoTree
-            If oInput IsNot Nothing Then aanInputs.AddRange(RunBlocks(sStrategy, oInput, oDP))
+            If oInput IsNot Nothing Then aanInputs.AddRange(RunBlocks(sStrategy, oInput, oDP, oBlockSignals))
         Next
         If Not TypeOf oTree.moBlock Is CBlockBase Then Return aanInputs
-        Return CType(oTree.moBlock, CBlockBase).Run(sStrategy, oDP, aanInputs)
+        Dim aanOutputs As List(Of Integer()) = CType(oTree.moBlock, CBlockBase).Run(sStrategy, oDP, aanInputs)
+        For i As Integer = 0 To aanOutputs.Count - 1
+            Dim anSig() As Integer = aanOutputs(i)
+            Dim anRec() As Integer = Enumerable.Range(0, anSig.Length).Where(Function(n) anSig(n) <> 0).ToArray()
+            Dim anCodes() As Integer = anRec.Select(Function(n) anSig(n)).ToArray()
+            If TypeOf oTree.moBlock Is CBlockSystemTesting Then
+                oBlockSignals.AddSystem(oDP.Periodicity, oDP.Compression, CStr(i + 1), True, False, 0, anRec.Length, anCodes, anRec)
+            ElseIf i = 0 Then
+                oBlockSignals.SetVoteLine(oDP.Periodicity, oDP.Compression, anRec.Length, anCodes, anRec, New Short(anRec.Length - 1) {}, New Short(anRec.Length - 1) {})
+            End If
+        Next
+        Return aanOutputs
     End Function
 
     Private Function ProfilePath() As String

@@ -50,12 +50,13 @@ Partial Public Class mdiMain
         mnuTools.MenuItems.AddRange(New MenuItem() {mnuToolsOptions, mnuToolsInitRealtime, mnuToolsImportPriorSettings, mnuToolsRepairDB, New MenuItem("-"), _
             mnuToolsIDE, mnuToolsOmniPilot, mnuToolsCriteriaLibrary, mnuToolsTradeCopierClient, mnuToolsTradeCopierServer, mnuToolsFolioFN})
         mnuWindows.MenuItems.AddRange(New MenuItem() {mnuWindowCascade, mnuWindowTileHorizontal, mnuWindowTileVertical, mnuWindowArrangeAutomatically, mnuSepFile6, mnuWindowCloseAll})
-        mnuStrategy.MenuItems.AddRange(New MenuItem() {mnuStrategyFinder, mnuPatternEngine})
+        mnuStrategy.MenuItems.AddRange(New MenuItem() {mnuStrategyFinder, mnuPatternEngine, mnuStrategyVoteProbe})
         mnuHelp.MenuItems.AddRange(New MenuItem() {mnuHelpContents, mnuHelpIndex, mnuHelpSearch, mnuSepFile3, mnuHelpWhatsNew, mnuHelpQuickStart, mnuHelpSystems, mnuHelpOmniScan, mnuSepFile4, _
             mnuHelpOnlineNirvana, mnuHelpOnlineSignalWatch, mnuHelpOnlineNirvanaClub, mnuHelpOnlineTechSupport, mnuHelpOnlineForum, mnuHelpOnlineMessageCenter, mnuSepFile0, mnuHelpRegistration, mnuHelpAbout})
-        ' The Tools and Window menus set their items' state in their Click handlers: they run as the
-        ' menus open.
+        ' The Tools, Window and Strategy menus set their items' state in their Click handlers: they run
+        ' as the menus open.
         AddHandler mnuTools.Popup, Sub(sender, e) mnuTools.PerformClick()
+        AddHandler mnuStrategy.Popup, Sub(sender, e) mnuStrategy.PerformClick()
         AddHandler mnuWindows.Popup, Sub(sender, e) mnuWindows.PerformClick()
         mnuDebug.Visible = False
         mnuTest.Visible = False
