@@ -68,8 +68,7 @@ Public Class StartJoinsTests
         oTimer.Start()
         moMain.mnuHelpRegistration.PerformClick()
         oTimer.Stop()
-        Assert.Equal("Not subscribed: " & goOTProcessCallback.Edition(False), moMain.sbMain.Text)
-        Assert.EndsWith("(Unregistered)", moMain.sbMain.Text)
+        Assert.Equal("Not subscribed: Unregistered", moMain.sbMain.Text)
         Assert.False(OTCore2009.modMain.goSecurity.AuthorizedRT())
     End Sub
 

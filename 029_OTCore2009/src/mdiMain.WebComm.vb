@@ -26,7 +26,7 @@ Partial Public Class mdiMain
     Private Sub CheckSubscription()
         If goWebComm Is Nothing OrElse goWebComm.DoSubscriptionCheck(goGlobals.goIni.LoadData("Data", "User", ""), goGlobals.goIni.LoadData("Data", "Password", ""), "") Then Exit Sub
         goSecurity.Initialize()
-        sbMain.Text = TL("Not subscribed: %1", goOTProcessCallback.Edition(False))
+        sbMain.Text = TL("Not subscribed: %1", goOTProcessCallback.Edition(True))
     End Sub
 
     Private ReadOnly Property WindowHandle() As Integer Implements IWindowInfo.Handle
