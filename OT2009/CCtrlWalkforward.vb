@@ -76,7 +76,11 @@ Public Class CCtrlWalkforward
     End Sub
 
     Public Sub RunToDo(ByVal bUpdateCOT As Boolean, ByVal bUpdatePortfolio As Boolean, ByVal bConfirmOrders As Boolean, ByVal bDownloadData As Boolean, ByVal bRunLists As Boolean, ByVal bRecalcAllOmniScanLists As Boolean, ByVal bAnalyze As Boolean, ByVal bForceALL As Boolean, ByVal bAnalyzeCurrentListOnly As Boolean, ByVal bTrain As Boolean, ByVal bIncludeGroupComponents As Boolean, ByVal bRunPortfolioSimulation As Boolean, ByVal bWaitForCompletion As Boolean) Implements IOTWalkForward.RunToDo
-        Throw New NotSupportedException(TL("The to-do list can't be run from here."))
+        If Not bDownloadData Then Throw New NotSupportedException(TL("The to-do list can't be run from here."))
+        ' The data download: the bars the profile's symbols lack, through the data manager's download plug-in.
+        For Each sSymbol As String In OTCore2009.mdiMain.ProfileSymbols()
+            DirectCast(ObroVel.modMain.goDPMgr, OTProcess2009.CDPMgr).DownloadData(sSymbol)
+        Next
     End Sub
 
     Public Sub RunToDoDefault(ByVal bWaitForCompletion As Boolean) Implements IOTWalkForward.RunToDoDefault

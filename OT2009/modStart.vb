@@ -35,6 +35,7 @@ Public Module modStart
         If goGlobals.gcolProfiles Is Nothing Then goGlobals.gcolProfiles = New SortedList
         goGlobals.InternetTimeOut = goGlobals.goIni.LoadData("Options", "InternetTimeOut", 30)
         goGlobals.LimitBarsDaily = goGlobals.goIni.LoadData("Options", "LimitBarsDaily", 0)
+        goGlobals.OnDemand = goGlobals.goIni.LoadData("Data", "OnDemand", False)
 
         If goTradePeriodMgr Is Nothing Then goTradePeriodMgr = New CTradePeriodMgr
 

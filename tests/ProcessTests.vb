@@ -45,6 +45,8 @@ Public Class ProcessTests
             Assert.Equal(1S, oData.NumYears(2))
             Assert.Equal(0S, oData.NumYears(12))
             Assert.Null(oSeason.GetSeasonalityData("XYZ", "NYSE"))
+            ' A symbol named without its exchange (the seasonality toolbar's) finds the figures of its own.
+            Assert.Equal(10.0F, oSeason.GetSeasonalityData("ABC", "").MonthlyChange(1), 3)
 
             ' The COT reports come in as rows of cot32.otd.
             Assert.True(oCOT.Initialize(sDir & "\Database\cot32.otd"))

@@ -208,6 +208,18 @@ Public Class CDPMgr
         End Set
     End Property
 
+    ''' <summary>
+    ''' The to-do run's data download: the bars missing from the data file of the symbol list's
+    ''' entry sSymbol (by its name alone, whatever its type), asked of the download plug-in.
+    ''' </summary>
+    Public Sub DownloadData(ByVal sSymbol As String)
+        Dim tSymbol As New tSymbol
+        For Each nType As enuSymbolType In [Enum].GetValues(GetType(enuSymbolType)).Cast(Of enuSymbolType)().Distinct().Where(Function(n) n > 0)
+            Dim oSymbol As CSymbol = New CSymbol().GetConfirmSymbol(sSymbol, "", "", nType, tSymbol, False)
+            If oSymbol IsNot Nothing Then DownloadMissingBars(oSymbol, GetTradePeriod(oSymbol.Symbol, oSymbol.Country, oSymbol.Exchange, enuPeriodicity.Daily, 1))
+        Next
+    End Sub
+
     Private Shared Function IniValue(ByVal sKey As String, ByVal vDefault As Object) As Object
         If goGlobals.goIni Is Nothing Then Return vDefault
         Return goGlobals.goIni.LoadData("Data", sKey, vDefault)

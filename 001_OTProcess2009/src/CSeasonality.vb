@@ -81,7 +81,7 @@ Public Class CSeasonality
         Dim sOTError As String = String.Empty
         Try
             Dim oData As CSeasonalityData = Nothing
-            Dim rs As DAO.Recordset = NewQuery(mdbSeason, "PARAMETERS [p0] Text, [p1] Text; SELECT SeasonMonth, PctChange, NumYears FROM Seasonality WHERE Symbol = [p0] AND Exchange = [p1]", sSymbol, sExchange).OpenRecordset()
+            Dim rs As DAO.Recordset = NewQuery(mdbSeason, "PARAMETERS [p0] Text, [p1] Text; SELECT SeasonMonth, PctChange, NumYears FROM Seasonality WHERE Symbol = [p0] AND (Exchange = [p1] OR [p1] = '')", sSymbol, sExchange).OpenRecordset()
 
             Do While Not rs.EOF
                 If oData Is Nothing Then oData = New CSeasonalityData(sSymbol, sExchange)

@@ -80,7 +80,7 @@ Partial Public Class mdiMain
         oEngine.ShowReportSetup(goProfile.ProfileDatabase, goProfile.Name, asStrategies, anPeriodicities, anCompressions, tSettings)
     End Sub
 
-    Private Shared Function ProfileSymbols() As String()
+    Public Shared Function ProfileSymbols() As String()
         Dim colSymbols As New List(Of String)
         Dim sPath As String = AppPath() & "\Database\Symbols.otd"
         If Not IO.File.Exists(sPath.Replace("\"c, IO.Path.DirectorySeparatorChar)) Then Return colSymbols.ToArray()
