@@ -385,6 +385,65 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
+    Public Sub PatternEngineAnalysesTheOpenProfilesFirstSymbol()
+        Dim sDir As String = Path.Combine(Path.GetTempPath(), "PatternEngine_" & Guid.NewGuid().ToString("N"))
+        Dim oProfile As New CProfile With {.Name = "PatternProfile"}
+        Try
+            ' The symbol list's first symbol: its fourth bar's low (11.5) above the third's high (11).
+            goGlobals.SymbolDir = sDir
+            Directory.CreateDirectory(sDir)
+            Call New OTProcess2009.CSymbol().GetConfirmSymbol("AAGAP", "US", "NYSE", enuSymbolType.enuSymbolTypeStock, New tSymbol, True)
+            File.WriteAllLines(Path.Combine(sDir, "AAGAP.csv"), {"2009-03-02 00:00:00,10,10.5,9.5,10,1000,0", "2009-03-03 00:00:00,10.2,10.7,9.7,10.2,1000,0",
+                "2009-03-04 00:00:00,10.5,11,10,10.5,1000,0", "2009-03-05 00:00:00,12,12.5,11.5,12,1000,0"})
+            oProfile.Save()
+            moMain.OpenProfile("PatternProfile")
+
+            moMain.mnuPatternEngine.PerformClick()
+            Dim frmTool As Object = Application.OpenForms.Cast(Of Form)().Single(Function(o) o.GetType().Name = "frmPatternTool")
+            Assert.Equal("Pattern Manager - AAGAP", frmTool.Text)
+            Assert.Contains("Buy", frmTool.ResultLines(0))
+        Finally
+            OTPatternEngine2009.goPatternTool.Dispose()
+            goGlobals.SymbolDir = Nothing
+            File.Delete(oProfile.ProfileDatabase.Replace("\"c, Path.DirectorySeparatorChar))
+            Directory.Delete(sDir, True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ToDoRunDownloadsTheProfilesSymbolsThroughTheStandIn()
+        Dim sDir As String = Path.Combine(Path.GetTempPath(), "ToDo_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(sDir)
+        File.WriteAllText(Path.Combine(sDir, "users.txt"), "ann,secret" & vbLf)
+        File.WriteAllText(Path.Combine(sDir, "bars.csv"), "Symbol,Date,Open,High,Low,Close,Volume" & vbLf & "TODO,2009-03-02,16.1,16.3,15.9,16.0,1000" & vbLf &
+                          "TODO,2009-03-03,16.0,16.5,15.8,16.4,1200" & vbLf & "TODO,2009-03-04,16.4,17.0,16.2,16.9,1500" & vbLf)
+        Dim oServer As New OmniDataServer.COmniDataServer("localhost", 0, Path.Combine(sDir, "users.txt"), Path.Combine(sDir, "bars.csv"))
+        Try
+            oServer.Start()
+            Directory.CreateDirectory(Path.Combine(AppPath(), "Database"))
+            File.WriteAllText(Path.Combine(AppPath(), "Database", "Nirvana.ini"), "[OmniData]" & vbCrLf & "GatewaySrv=localhost:" & oServer.Port & vbCrLf)
+            goGlobals.goIni.SaveData("Data", "User", "ann")
+            goGlobals.goIni.SaveData("Data", "Password", "secret")
+            goGlobals.SymbolDir = sDir
+            goGlobals.LabMarketDate = #3/5/2009#
+            goGlobals.LabModeBegin = True
+            Call New OTProcess2009.CSymbol().GetConfirmSymbol("TODO", "US", "NYSE", enuSymbolType.enuSymbolTypeStock, New tSymbol, True)
+            File.WriteAllLines(Path.Combine(sDir, "TODO.csv"), {"2009-03-02 00:00:00,16.1,16.3,15.9,16,1000,0"})
+
+            ' The bars after the file's last one, up to the trade date before 3/5, are downloaded.
+            Call New OT2009.CCtrlWalkforward().RunToDo(False, False, False, True, False, False, False, False, False, False, False, False, True)
+            Assert.Equal(3, File.ReadAllLines(Path.Combine(sDir, "TODO.csv")).Length)
+        Finally
+            oServer.Stop()
+            goGlobals.LabModeBegin = False
+            goGlobals.SymbolDir = Nothing
+            goGlobals.goIni.SaveData("Data", "User", "")
+            goGlobals.goIni.SaveData("Data", "Password", "")
+            Directory.Delete(sDir, True)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub OptionsKeepTheSettingsThePartsRead()
         ClickThrough(moMain.mnuToolsOptions, Sub(oForm)
                                                  Find(Of NumericUpDown)(oForm, "nudTimeOut").Value = 45
