@@ -34,15 +34,15 @@ Partial Friend Class frmTBSnapShot
                     If Not gbAutoTesting Then MsgBox(TL("Drag the mouse over the region to capture."), MsgBoxStyle.Exclamation)
                     Exit Sub
                 End If
-                moImage = New Bitmap(mtRect.Width, mtRect.Height)
-                Using oGraphics As Graphics = Graphics.FromImage(moImage)
-                    oGraphics.CopyFromScreen(mtRect.Location, Point.Empty, mtRect.Size)
-                End Using
             Else
+                ' The window as it shows on the screen (Mono's DrawToBitmap leaves out its controls).
                 Dim frm As Form = CType(sender, Form)
-                moImage = New Bitmap(frm.Width, frm.Height)
-                frm.DrawToBitmap(CType(moImage, Bitmap), New Rectangle(Point.Empty, frm.Size))
+                mtRect = If(frm.Parent Is Nothing, frm.Bounds, frm.Parent.RectangleToScreen(frm.Bounds))
             End If
+            moImage = New Bitmap(mtRect.Width, mtRect.Height)
+            Using oGraphics As Graphics = Graphics.FromImage(moImage)
+                oGraphics.CopyFromScreen(mtRect.Location, Point.Empty, mtRect.Size)
+            End Using
             mbImageCaptured = True
 
             SaveImage(moImage)
