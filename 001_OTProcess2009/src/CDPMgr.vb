@@ -213,11 +213,8 @@ Public Class CDPMgr
     ''' entry sSymbol (by its name alone, whatever its type), asked of the download plug-in.
     ''' </summary>
     Public Sub DownloadData(ByVal sSymbol As String)
-        Dim tSymbol As New tSymbol
-        For Each nType As enuSymbolType In [Enum].GetValues(GetType(enuSymbolType)).Cast(Of enuSymbolType)().Distinct().Where(Function(n) n > 0)
-            Dim oSymbol As CSymbol = New CSymbol().GetConfirmSymbol(sSymbol, "", "", nType, tSymbol, False)
-            If oSymbol IsNot Nothing Then DownloadMissingBars(oSymbol, GetTradePeriod(oSymbol.Symbol, oSymbol.Country, oSymbol.Exchange, enuPeriodicity.Daily, 1))
-        Next
+        Dim oSymbol As CSymbol = New CSymbol().GetConfirmSymbol(sSymbol, "", "", enuSymbolType.stNONE, New tSymbol, False)
+        If oSymbol IsNot Nothing Then DownloadMissingBars(oSymbol, GetTradePeriod(oSymbol.Symbol, oSymbol.Country, oSymbol.Exchange, enuPeriodicity.Daily, 1))
     End Sub
 
     Private Shared Function IniValue(ByVal sKey As String, ByVal vDefault As Object) As Object

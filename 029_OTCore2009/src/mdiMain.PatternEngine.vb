@@ -17,11 +17,8 @@ Partial Public Class mdiMain
             OTPatternEngine2009.goPatternTool.LoadPatternManager(Nothing, Nothing)
             ' On the open profile's first symbol (the symbol list's entry of that name, whatever its type), daily.
             Dim asSymbols() As String = ProfileSymbols()
-            Dim tSymbol As New tSymbol
             Dim oDP As IOTDP = Nothing
-            For Each nType As enuSymbolType In [Enum].GetValues(GetType(enuSymbolType))
-                If oDP Is Nothing AndAlso nType > 0 AndAlso asSymbols.Length > 0 Then oDP = ObroVel.modMain.goDPMgr.GetDPEx(asSymbols(0), "", "", nType, tSymbol, enuPeriodicity.Daily, 1, False)
-            Next
+            If asSymbols.Length > 0 Then oDP = ObroVel.modMain.goDPMgr.GetDPEx(asSymbols(0), "", "", enuSymbolType.stNONE, New tSymbol, enuPeriodicity.Daily, 1, False)
             If oDP IsNot Nothing Then OTPatternEngine2009.goPatternTool.AnalyzePatternForSymbol(ObroVel.modMain.goDPMgr.GetSymbolObject(oDP), DirectCast(oDP, CNSDPBase), ObroVel.modMain.goIndiLib, enuPeriodicity.Daily, 1)
 
         Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
