@@ -9,9 +9,8 @@ Module modServer
         End If
         Dim oServer As New COmniDataServer(If(asArgs.Length > 3, asArgs(3), "localhost"), Integer.Parse(asArgs(0)), asArgs(1), asArgs(2))
         oServer.Start()
-        Console.WriteLine("OmniData stand-in listening on loopback port {0}. Press Enter to stop.", oServer.Port)
-        Console.ReadLine()
-        oServer.Stop()
+        Console.WriteLine("OmniData stand-in listening on loopback port {0}.", oServer.Port)
+        Threading.Thread.Sleep(Threading.Timeout.Infinite)
     End Sub
 
 End Module
