@@ -125,9 +125,10 @@ Public Class StartJoinsTests
 
     <Fact>
     Public Sub VoteProbeShowsEachBlocksVoteOnTheProfilesFirstSymbol()
-        ' Closes 100, 98, 97: the system buys on bars 1 and 2, the vote and the orders go long on bar 1 only.
+        ' The symbol list's first symbol, closes 100, 98, 97: the system buys on bars 1 and 2, the vote and
+        ' the orders go long on bar 1 only.
         Dim sDir As String = Path.Combine(msData, "Data")
-        Dim oMain As mdiMain = StartWithSymbol(sDir, "AVP", {"2009-03-02 00:00:00,100,100,100,100,1000,0", "2009-03-03 00:00:00,99,99,98,98,1000,0",
+        Dim oMain As mdiMain = StartWithSymbol(sDir, "A0VP", {"2009-03-02 00:00:00,100,100,100,100,1000,0", "2009-03-03 00:00:00,99,99,98,98,1000,0",
                 "2009-03-04 00:00:00,98,98,97,97,1000,0"}, "Probe")
         Try
             SaveSystem("DipBuyer", "Dim anSig(SymbolData.NumRec - 1) As Integer" & vbCrLf &

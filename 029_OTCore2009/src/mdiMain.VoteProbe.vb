@@ -29,7 +29,7 @@ Partial Public Class mdiMain
         Dim asSymbols() As String = ProfileSymbols()
         Dim oDP As CNSDPBase = Nothing
 
-        If asSymbols.Length = 0 OrElse oVote.RunStrategy(sName, asSymbols(0), enuPeriodicity.enuPeriodDaily, 1, oDP) Is Nothing Then
+        If asSymbols.Length = 0 OrElse oVote.RunStrategy(sName, asSymbols(0), enuPeriodicity.enuPeriodDaily, 1, oDP) Is Nothing OrElse oDP.NumRec = 0 Then
             sbMain.Text = TL("The vote probe has no symbol's data to run %1 on.", sName)
             Exit Sub
         End If
