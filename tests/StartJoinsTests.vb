@@ -46,6 +46,19 @@ Public Class StartJoinsTests
         Return moMain
     End Function
 
+    ''' <summary>
+    ''' Finishes a test of StartWithSymbol, its symbol taken out of the symbol list again (the list's
+    ''' first symbol is what other tests probe).
+    ''' </summary>
+    Private Shared Sub FinishWithSymbol(ByVal oMain As mdiMain, ByVal sDir As String, ByVal sSymbol As String)
+        Finish(oMain, sDir)
+        Dim oDB As DAO.Database = New DAO.DBEngine().OpenDatabase(AppPath() & "\Database\Symbols.otd")
+        Dim oQuery As DAO.QueryDef = oDB.CreateQueryDef("", "PARAMETERS [p0] Text; DELETE FROM Symbols WHERE Symbol = [p0]")
+        oQuery.Parameters("p0").Value = sSymbol
+        oQuery.Execute()
+        oDB.Close()
+    End Sub
+
     Private Function Recorded(ByVal sOperation As String) As String()
         Return File.ReadAllLines(Path.Combine(msData, sOperation & ".txt"))
     End Function
@@ -119,7 +132,7 @@ Public Class StartJoinsTests
             Dim oWeekly As COTDPBase = ObroVel.modMain.goDPMgr.GetDPEx("SEAS", "", "", enuSymbolType.stNONE, tSymbol, enuPeriodicity.Weekly, 1, False)
             Assert.Equal(10.0F, CType(oWeekly.SeasonalityData(), OTProcess2009.CSeasonalityData).MonthlyChange(1), 3)
         Finally
-            Finish(oMain, sDir)
+            FinishWithSymbol(oMain, sDir, "SEAS")
         End Try
     End Sub
 
@@ -148,7 +161,7 @@ Public Class StartJoinsTests
                 frm.Close()
             End Try
         Finally
-            Finish(oMain, sDir)
+            FinishWithSymbol(oMain, sDir, "A0VP")
         End Try
     End Sub
 
