@@ -62,6 +62,33 @@ Public Class ScriptIDETests
     End Sub
 
     <Fact>
+    Public Sub NewSystemOnAFreshInstallGoesWhereTheStrategyRunFindsIt()
+        ' A fresh install: the program's folder has no VBA folders, so the IDE's tree is empty.
+        Dim sKept As String = msVBA & ".kept"
+        If Directory.Exists(msVBA) Then Directory.Move(msVBA, sKept)
+        Dim oTimer As New Timer With {.Interval = 50}
+        AddHandler oTimer.Tick, Sub()
+                                    Dim oBox As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(o) o.Modal)
+                                    If oBox Is Nothing Then Exit Sub
+                                    oTimer.Stop()
+                                    oBox.Controls.OfType(Of TextBox)().First().Text = "FreshSys"
+                                    oBox.AcceptButton.PerformClick()
+                                End Sub
+        Try
+            CIDE.GetInstance().ShowIDE(False)
+            oTimer.Start()
+            CIDE.GetInstance().IDEForm.mnuFileNewSystem.PerformClick()
+            Assert.Contains(CIDE.GetScriptFiles(enumVBAScriptType.enuSystem), Function(s) Path.GetFileName(s) = "FreshSys.txt")
+            Assert.Equal(enumVBAScriptType.enuSystem, CIDE.DetermineScriptType(msVBA & "\Systems\FreshSys.txt"))
+        Finally
+            oTimer.Dispose()
+            CIDE.GetInstance().IDEForm.Hide()
+            If Directory.Exists(msVBA) Then Directory.Delete(msVBA, True)
+            If Directory.Exists(sKept) Then Directory.Move(sKept, msVBA)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub NewScriptNamesMustBeFileAndVisualBasicNames()
         Assert.Equal("MyInd", FileNameFixup("MyInd"))
         Assert.NotEqual("My/Ind", FileNameFixup("My/Ind"))

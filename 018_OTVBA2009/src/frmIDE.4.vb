@@ -665,6 +665,8 @@ Partial Public Class frmIDE
     Dim sDir As String
 
     oRootNodeSelected = TreeView1.SelectedNode
+    ' With nothing selected (an empty tree on a fresh install) the script goes to its type's folder.
+    If oRootNodeSelected Is Nothing Then oRootNodeSelected = New TreeNode(CIDE.GetScriptDirectory(nScriptType, "").Substring(1))
     ' When a file node is selected, its parent folder is used; only one level up is checked.
     If oRootNodeSelected.Parent IsNot Nothing Then
       ' User has opted to create a new file
@@ -678,6 +680,8 @@ Partial Public Class frmIDE
       ' This code prevents the creation of new scripts in paths that are not
       ' standard script types, i.e. Spy directories
       sDir = CIDE.GetScriptDirectory(nScriptType, "")
+      ' Listed, as the pro tree lists it, so that the new script is shown, opened and saved.
+      If FindNode(TreeView1.Nodes, sDir.Substring(1)) Is Nothing Then TreeView1.Nodes.Add(sDir.Substring(1))
     End If
 
     'before we go further
