@@ -189,14 +189,7 @@ Public Class WebServicesTests
         Dim nPort As Integer = FreePort()
         moServer = FolioServer.modServer.Start(nPort, Path.Combine(msData, "folio.xml"))
         SetServiceAddress("FolioService", nPort)
-        ' The brokerage database as shipped, with no saved positions (other tests make the file anew).
-        Dim sPositions As String = BradaTia.modAppUtils.AppPath() & "\Brokerage\Brokerage.otd"
-        Call New BradaTia.CIni(sPositions, "INI").Dispose()
-        Dim oPositions As DAO.Database = New DAO.DBEngine().OpenDatabase(sPositions)
-        oPositions.Execute("CREATE TABLE IF NOT EXISTS [FolioPositions] ([Symbol] TEXT(50) NOT NULL, [Country] TEXT(10), [Exchange] TEXT(20), [SymbolType] INTEGER, [AccountNumber] TEXT(50) NOT NULL, " & _
-            "[FolioNumber] TEXT(50) NOT NULL, [Position] INTEGER, [TargetPercentage] REAL, [TargetPercentageSaved] REAL, [PurchaseDate] DATETIME)")
-        oPositions.Execute("DELETE FROM [FolioPositions]")
-        oPositions.Close()
+        ClearSavedPositions()
         Dim sIni As String = Path.Combine(msData, "ot.otd")
         Dim oIni As New BradaTia.CIni(sIni, "FolioFN")
         oIni.SaveData("FolioFN Options", "ConnectionTimeout", 3)
@@ -213,6 +206,19 @@ Public Class WebServicesTests
         moFolioView.cmdLogin.PerformClick()
         Return moFolioView
     End Function
+
+    ''' <summary>
+    ''' The brokerage database as shipped, with no saved positions (other tests make the file anew).
+    ''' </summary>
+    Private Shared Sub ClearSavedPositions()
+        Dim sPositions As String = BradaTia.modAppUtils.AppPath() & "\Brokerage\Brokerage.otd"
+        Call New BradaTia.CIni(sPositions, "INI").Dispose()
+        Dim oPositions As DAO.Database = New DAO.DBEngine().OpenDatabase(sPositions)
+        oPositions.Execute("CREATE TABLE IF NOT EXISTS [FolioPositions] ([Symbol] TEXT(50) NOT NULL, [Country] TEXT(10), [Exchange] TEXT(20), [SymbolType] INTEGER, [AccountNumber] TEXT(50) NOT NULL, " & _
+            "[FolioNumber] TEXT(50) NOT NULL, [Position] INTEGER, [TargetPercentage] REAL, [TargetPercentageSaved] REAL, [PurchaseDate] DATETIME)")
+        oPositions.Execute("DELETE FROM [FolioPositions]")
+        oPositions.Close()
+    End Sub
 
     Private Shared Function Shown(ByVal oGrid As DataGridView, ByVal sColumn As String) As String
         Return String.Join(",", oGrid.Rows.Cast(Of DataGridViewRow)().Select(Function(o) CType(o.DataBoundItem, DataRowView).Item(sColumn)))
@@ -284,6 +290,27 @@ Public Class WebServicesTests
         oView.cmdCancelOrders.PerformClick()
         Assert.Equal(WSFOLIOfn.orderStateType.CANCELED, ServiceOrders().Single().orderState.Value)
         Assert.Equal("", Shown(oView.grdOrders, "Symbol"))
+    End Sub
+
+    <Fact>
+    Public Sub FolioAccountFromTheToolsMenuShowsTheSampleUsersHoldings()
+        File.Copy(Path.Combine(BradaTia.modAppUtils.AppPath(), "..", "..", "..", "stubs", "FolioServer", "folio.xml"), Path.Combine(msData, "folio.xml"))
+        Dim nPort As Integer = FreePort()
+        moServer = FolioServer.modServer.Start(nPort, Path.Combine(msData, "folio.xml"))
+        SetServiceAddress("FolioService", nPort)
+        ClearSavedPositions()
+        Dim oMain As OTCore2009.mdiMain = OT2009.modStart.Startup()
+        Try
+            oMain.mnuToolsFolioFN.PerformClick()
+            moFolioView = Application.OpenForms.OfType(Of frmFolioView)().Single()
+            moFolioView.txtUserID.Text = "demo"
+            moFolioView.txtPassword.Text = "demo"
+            moFolioView.cmdLogin.PerformClick()
+            Assert.Equal("IBM,MSFT", Shown(moFolioView.grdHoldings, "Symbol"))
+        Finally
+            oMain.Dispose()
+            OT2009.modStart.Shutdown()
+        End Try
     End Sub
 
     ''' <summary>

@@ -238,12 +238,13 @@ Public Class CSymbol
 #End Region
 
 #Region " INSSymbol "
+    ''' <summary>
+    ''' The symbol, also when the symbol list lacks it (Found tells; its fields are then empty).
+    ''' </summary>
     Public Function GetSymbol(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType) As INSSymbol Implements INSSymbol.GetSymbol
         Dim oSymbol As New CSymbol
         oSymbol.Initialize(sSymbol, sCountry, sExchange, nSymbolType)
-        If oSymbol.Found Then Return oSymbol
-        oSymbol.Dispose()
-        Return Nothing
+        Return oSymbol
     End Function
 
     ''' <summary>

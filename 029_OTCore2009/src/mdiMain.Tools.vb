@@ -22,6 +22,11 @@ Partial Public Class mdiMain
     ''' </summary>
     Private moToolBars As OTToolbars2009.CToolBars
 
+    ''' <summary>
+    ''' The focus list's positions, as the FOLIOfn account sets them.
+    ''' </summary>
+    Private ReadOnly moBrokerComm As New CBrokerComm
+
     Private Sub mnuToolsIDE_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuToolsIDE.Click
         OTVBA2009.CIDE.GetInstance().ShowIDE(modMain.goSecurity.AuthorizedPRO())
     End Sub
@@ -47,10 +52,10 @@ Partial Public Class mdiMain
     End Sub
 
     ''' <summary>
-    ''' The FOLIOfn account window, on the program's settings; the program has no focus list to hand it.
+    ''' The FOLIOfn account window, on the program's settings, its symbol object and the focus list's positions.
     ''' </summary>
     Private Sub mnuToolsFolioFN_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuToolsFolioFN.Click
-        Call New QualeZa.CFOLIOfnLib().ShowFolioManager(Nothing, Nothing, AppPath() & "\OT.otd")
+        Call New QualeZa.CFOLIOfnLib().ShowFolioManager(moBrokerComm, OTProcess2009.modMain.goDataSymbolObject, AppPath() & "\OT.otd")
     End Sub
 
     Private Sub mnuFileToolbar_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuFileToolbar.Click
