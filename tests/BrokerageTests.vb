@@ -51,17 +51,10 @@ Public Class BrokerageTests
         BradaTia.modUtilityMain.goBrokerManager = Nothing
     End Sub
 
-    Private Shared Function FreePort() As Integer
-        Dim oListener As New TcpListener(IPAddress.Loopback, 0)
-        oListener.Start()
-        FreePort = CType(oListener.LocalEndpoint, IPEndPoint).Port
-        oListener.Stop()
-    End Function
-
     <Fact>
     Public Sub ClientOrderReachesServerWhichRefusesItsKey()
         moManager.Initialize(Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, 0)
-        Dim nPort As Integer = FreePort()
+        Dim nPort As Integer = WebServicesTests.FreePort()
         moManager.StartTradeProcessorServer(nPort)
         ' The unregistered client sends as customer 0: the server knows it, so its key is what is checked.
         moManager.TradeProcessor.mcolUsers(0) = New CTradeProcessorUser With {.mnCustNum = 0, .mdClientAccountSize = 100000, .mfPercAllocation = 25, .mbAuthorizedStocks = True}
@@ -122,7 +115,7 @@ Public Class BrokerageTests
     <Fact>
     Public Sub UserAddedOnTheServerIsSavedWithItsRights()
         moManager.Initialize(Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, 0)
-        moManager.StartTradeProcessorServer(FreePort())
+        moManager.StartTradeProcessorServer(WebServicesTests.FreePort())
         Using frm As New frmTradeProcessorAddUser
             frm.txtCustNum.Text = "4711"
             frm.txtName.Text = "Copier"
@@ -167,7 +160,7 @@ Public Class BrokerageTests
         Assert.Null(moManager.TradeProcessor)
         Dim nForms As Integer = Application.OpenForms.Count
         moManager.EditTradeProcessorSettingsClient()
-        moManager.StartTradeProcessorServer(FreePort())
+        moManager.StartTradeProcessorServer(WebServicesTests.FreePort())
         moManager.EditTradeProcessorSettingsServer()
         Assert.Equal(nForms, Application.OpenForms.Count)
         Assert.False(moManager.OTUtility.TradeProcessorServerEnabled)

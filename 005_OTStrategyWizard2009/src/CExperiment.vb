@@ -227,7 +227,7 @@ Public Class CExperiment
             Dim nFTStart As Integer = oDP.NumRec - tSettings.nLenFT
             Do While oSignals.GetNextTrade(nNext, nEntry, nExit, nNext, nLastExit, fEntryValue, bLong)
                 If nEntry < nFTStart - tSettings.nLenBT OrElse (nTradeTypes And If(bLong, enuTradeTypes.enuLongs, enuTradeTypes.enuShorts)) = 0 Then Continue Do
-                acolTrades(If(nEntry >= nFTStart, 1, 0)).Add(New Single() {NextOpen(oDP, nEntry), NextOpen(oDP, nExit), If(bLong, 1, 0)})
+                acolTrades(If(nEntry >= nFTStart, 1, 0)).Add(New Single() {oDP.FillPrice(nEntry), oDP.FillPrice(nExit), If(bLong, 1, 0)})
             Loop
         Next
 
@@ -236,11 +236,6 @@ Public Class CExperiment
         Next
         oStatistics.CalculateDeviations()
         Return oStatistics
-    End Function
-
-    Private Shared Function NextOpen(ByVal oDP As CNSDPBase, ByVal nRec As Integer) As Single
-        If nRec + 1 < oDP.NumRec Then Return oDP.Open(nRec + 1)
-        Return oDP.Close(oDP.NumRec - 1)
     End Function
 
     ''' <summary>

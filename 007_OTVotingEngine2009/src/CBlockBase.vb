@@ -165,22 +165,17 @@ Public MustInherit Class CBlockBase
                 If (anSig(nRec) And enuSignals.enuSignalsExit) <> 0 OrElse nEntry = 3 - nPosition OrElse _
                    (fStopLossPct > 0 AndAlso fGainPct <= -fStopLossPct) OrElse (fProfitTargetPct > 0 AndAlso fGainPct >= fProfitTargetPct) Then
                     anTrades(nRec) = enuSignals.enuSignalsExit
-                    afProfits.Add((FillPrice(oDP, nRec) - fEntry) * If(nPosition = 1, 1, -1))
+                    afProfits.Add((oDP.FillPrice(nRec) - fEntry) * If(nPosition = 1, 1, -1))
                     nPosition = 0
                 End If
             End If
             If nPosition = 0 AndAlso (nEntry = 1 OrElse nEntry = 2) Then
                 anTrades(nRec) = anTrades(nRec) Or nEntry
                 nPosition = nEntry
-                fEntry = FillPrice(oDP, nRec)
+                fEntry = oDP.FillPrice(nRec)
             End If
         Next
         Return anTrades
-    End Function
-
-    Private Shared Function FillPrice(ByVal oDP As CNSDPBase, ByVal nRec As Integer) As Single
-        If nRec + 1 < oDP.NumRec Then Return oDP.Open(nRec + 1)
-        Return oDP.Close(nRec)
     End Function
 
     ''' <summary>

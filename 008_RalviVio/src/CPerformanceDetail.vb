@@ -35,8 +35,8 @@ Public Class CPerformanceDetail
         Do While oSignals.GetNextTrade(0, nEntry, nExit, nNextEntry, nLastExit, fEntry, bLong)
             Dim dEntry As Date = oDP.Date(FillRec(oDP, nEntry))
             If dEntry >= dStart.Date AndAlso dEntry < dEnd.Date.AddDays(1) Then
-                Dim dEntryPrice As Double = If(fEntry <> 0, fEntry, FillPrice(oDP, nEntry))
-                Dim dExitPrice As Double = FillPrice(oDP, nExit)
+                Dim dEntryPrice As Double = If(fEntry <> 0, fEntry, oDP.FillPrice(nEntry))
+                Dim dExitPrice As Double = oDP.FillPrice(nExit)
                 moTrades.Rows.Add(oDP.Symbol, sStrategy, If(bLong, TL("Long"), TL("Short")), dEntry, dEntryPrice, _
                                   oDP.Date(FillRec(oDP, nExit)), dExitPrice, If(bLong, 1, -1) * (dExitPrice - dEntryPrice))
             End If
@@ -48,11 +48,6 @@ Public Class CPerformanceDetail
     ''' </summary>
     Private Shared Function FillRec(ByVal oDP As CNSDPBase, ByVal nRec As Integer) As Integer
         Return Math.Min(nRec + 1, oDP.NumRec - 1)
-    End Function
-
-    Private Shared Function FillPrice(ByVal oDP As CNSDPBase, ByVal nRec As Integer) As Double
-        If nRec + 1 < oDP.NumRec Then Return oDP.Open(nRec + 1)
-        Return oDP.Close(nRec)
     End Function
 
     ''' <summary>

@@ -30,6 +30,14 @@ Public MustInherit Class CNSDPBase
     Public MustOverride ReadOnly Property Volume(ByVal nRec As Integer) As Single
     Public MustOverride ReadOnly Property OpenInt(ByVal nRec As Integer) As Single
     Public MustOverride ReadOnly Property [Date](ByVal nRec As Integer) As Date
+
+    ''' <summary>
+    ''' The price a signal on bar nRec is filled at: the next bar's open, or the close on the last bar.
+    ''' </summary>
+    Public Function FillPrice(ByVal nRec As Integer) As Single
+        If nRec + 1 < NumRec Then Return Open(nRec + 1)
+        Return Close(nRec)
+    End Function
     ''' <summary>
     ''' Trade bar offset of a record: its position on the trade period's bar clock.
     ''' </summary>
