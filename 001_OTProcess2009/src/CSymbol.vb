@@ -13,7 +13,7 @@ Imports System.Runtime.InteropServices
 Public Class CSymbol
     Implements INSSymbol
 
-    Friend Const SYMBOLSDATABASE As String = "\Database\Symbols.otd"
+    Public Const SYMBOLSDATABASE As String = "\Database\Symbols.otd"
     Private Const CREATE_TABLE As String = "CREATE TABLE Symbols (Symbol TEXT(20), Name TEXT(80), Country TEXT(10), Exchange TEXT(20), SymType SHORT, " & _
         "[Group] TEXT(40), Sector TEXT(40), SubGroup TEXT(40), [Index] TEXT(20), Commodity TEXT(20), PathName TEXT(255), TickSize DOUBLE, TypicalPrice SINGLE, Margin DOUBLE, PriceFactor DOUBLE, Updated DATETIME, " & _
         "Start DATETIME, [End] DATETIME, [Open] SINGLE, High SINGLE, Low SINGLE, [Close] SINGLE, Volume SINGLE)"

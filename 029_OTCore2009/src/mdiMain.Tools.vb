@@ -87,7 +87,7 @@ Partial Public Class mdiMain
 
     Public Shared Function ProfileSymbols() As String()
         Dim colSymbols As New List(Of String)
-        Dim sPath As String = AppPath() & "\Database\Symbols.otd"
+        Dim sPath As String = AppPath() & OTProcess2009.CSymbol.SYMBOLSDATABASE
         If Not IO.File.Exists(sPath.Replace("\"c, IO.Path.DirectorySeparatorChar)) Then Return colSymbols.ToArray()
         Dim oDB As DAO.Database = New DAO.DBEngine().OpenDatabase(sPath)
         Dim oRS As DAO.Recordset = oDB.OpenRecordset("SELECT [Symbol] FROM [Symbols] ORDER BY [Symbol]")
