@@ -58,6 +58,7 @@ Public Module modStart
         ObroVel.modMain.goDPMgr = New OTProcess2009.CDPMgr
         goOTProcessCallback.DPMgr = ObroVel.modMain.goDPMgr
         ObroVel.modMain.goIndiLib = New OTIndi2009.CIndicatorLib
+        OTLanguage2009._modIndicators._Initialize(ObroVel.modMain.goIndiLib)
         ObroVia.modMain.goProcess = New OTProcess2009.CProcessLib
         OTProcess2009.modMain.goSeasonality = New OTProcess2009.CSeasonality
         OTProcess2009.modMain.goSeasonality.Initialize()

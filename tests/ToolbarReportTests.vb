@@ -207,4 +207,20 @@ Public Class ToolbarReportTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ReportRunsASystemThatCallsTheIndicatorFunctions()
+        OTLanguage2009._modIndicators._Initialize(Nothing)
+        Using frmSetup As frmReportSetup = NewReportSetup()
+            SaveSystem("Averages", "Dim anSig(SymbolData.NumRec - 1) As Integer" & vbCrLf &
+                "anSig(Array.FindIndex(MovingAverageSimple(3), Function(f) f >= 13)) = enuSignals.Buy" & vbCrLf &
+                "anSig(Array.FindIndex(HighestHigh(3), Function(f) f >= 26)) = enuSignals.enuSignalsExit" & vbCrLf & "Return anSig")
+            frmSetup.dtpStart.Value = #3/2/2009#
+            frmSetup.dtpEnd.Value = #3/13/2009#
+            frmSetup.cmdOK.PerformClick()
+            ' The 3-bar average of the closes reaches 13 on bar 3, the 3-bar highest high 26 on bar 7:
+            ' long at bar 4's open, 14, out at bar 8's, 18.
+            Assert.Equal(New Object() {"Trend", 4.0, 1, 1, 0.0, 0.0}, OpenedReport(Nothing).Rows(0).ItemArray)
+        End Using
+    End Sub
+
 End Class

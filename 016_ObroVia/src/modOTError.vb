@@ -82,10 +82,11 @@ Public Module modOTError
     End Sub
 
     ''' <summary>
-    ''' Logs an exception with its own number, message and stack.
+    ''' Logs an exception with its own number, message and stack. It shows nothing, whatever the
+    ''' callers' Boolean: telling the user is CheckException's, as its bDisplay says.
     ''' </summary>
-    Public Sub LogException(ByVal ex As Exception, Optional ByVal bShow As Boolean = False)
-        LogError(ex, Err.Number, ex.Message, ex.StackTrace, bShow)
+    Public Sub LogException(ByVal ex As Exception, Optional ByVal bDisplay As Boolean = False)
+        LogError(ex, Err.Number, ex.Message, ex.StackTrace)
     End Sub
 
     ''' <summary>
