@@ -165,4 +165,27 @@ Public Class StartJoinsTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub AnOmniPilotScriptReadsTheOpenProfilesNameThroughWalkForward()
+        Dim oProfile As New CProfile With {.Name = "PilotProfile"}
+        Dim sScript As String = AppPath() & "\VBA\OmniPilot\Pilot.txt"
+        Dim sMark As String = Path.Combine(msData, "mark.txt")
+        Directory.CreateDirectory(AppPath() & "\VBA\OmniPilot")
+        File.WriteAllText(sScript, "#OmniPilot" & vbCrLf & "Public Sub Mark(ByVal sPath As String)" & vbCrLf &
+                          "    System.IO.File.WriteAllText(sPath, WalkForward.ProfileName)" & vbCrLf & "End Sub" & vbCrLf)
+        Start()
+        Try
+            oProfile.Save()
+            moMain.OpenProfile("PilotProfile")
+            moMain.mnuToolsOmniPilot.PerformClick()
+            Dim oPilot As Form = Application.OpenForms.OfType(Of OmniPilot2009.frmMain)().Single()
+            Assert.True(OmniPilot2009.modMain.goIDE.Invoke("_modPilot", "Mark", New Object() {sMark}))
+            oPilot.Close()
+            Assert.Equal("PilotProfile", File.ReadAllText(sMark))
+        Finally
+            File.Delete(sScript)
+            File.Delete(oProfile.ProfileDatabase.Replace("\"c, Path.DirectorySeparatorChar))
+        End Try
+    End Sub
+
 End Class

@@ -28,6 +28,12 @@ Public Class frmMain
     Friend WithEvents txtRuntimeErrors As TextBox
     Private mnRuntimeMessages As Integer
 
+    ''' <summary>
+    ''' The program's objects, handed to the scripts while the window is open.
+    ''' </summary>
+    Private moSignalWatch As IOTSignalWatch
+    Private moWalkForward As IOTWalkForward
+
     Public Sub New()
         mnuBuildCompileAll = New MenuItem("Compile &All", AddressOf mnuBuildCompileAll_Click, Shortcut.CtrlB)
         mnuBuildSettings = New MenuItem("Build &Settings...", AddressOf mnuBuildSettings_Click)
@@ -46,6 +52,22 @@ Public Class frmMain
         ClientSize = New Size(640, 240)
         Text = "OmniPilot"
         goIDE = New CIDEOuterloop(Me, Nothing, goScriptQueueControl, goScriptQueueOTEvents)
+    End Sub
+
+    ''' <summary>
+    ''' The window opening tells the scripts the program started, with its objects (no brokerage).
+    ''' </summary>
+    Protected Overrides Sub InitializeNSComponents()
+        moSignalWatch = CType(CreateObject("OT2009.CCtrlSignalWatch"), IOTSignalWatch)
+        moWalkForward = CType(CreateObject("OT2009.CCtrlWalkforward"), IOTWalkForward)
+        goOTEvents.RaiseOTStarted(moSignalWatch, moWalkForward, Nothing)
+    End Sub
+
+    ''' <summary>
+    ''' The window closing takes the program's objects back from the scripts, and leaves the program open.
+    ''' </summary>
+    Private Sub frmMain_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
+        goOTEvents.RaiseOTClosing(moSignalWatch, moWalkForward, Nothing, False)
     End Sub
 
     Protected Overrides Sub TranslateForm()
