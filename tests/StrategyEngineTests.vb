@@ -152,67 +152,9 @@ Public Class StrategyEngineTests
         End Try
     End Sub
 
-    Private Shared Function DailyBars(ByVal afBars(,) As Single) As CDP
-        Dim oTradePeriod As INSTradePeriodPC = goTradePeriodMgr.GetReference("IBM", "US", "", enuPeriodicity.Daily, 1, enuNSTimeZone.NSTIMEZONE_EXCHANGE, Nothing)
-        Dim oDP As New CDP
-        oDP.Initialize("IBM", "US", "", enuSymbolType.enuSymbolTypeStock, 0.01, enuPeriodicity.Daily, 1, oTradePeriod, Nothing, Nothing, Nothing)
-        Dim dDay As Date = #3/2/2009 9:30:00 AM#
-        For nBar As Integer = 0 To afBars.GetUpperBound(0)
-            oDP.AddBar(dDay, oTradePeriod.ConvertDateToTBO(dDay), afBars(nBar, 0), afBars(nBar, 1), afBars(nBar, 2), afBars(nBar, 3), 1000, 0, False)
-            dDay = dDay.AddDays(If(dDay.DayOfWeek = DayOfWeek.Friday, 3, 1))
-        Next
-        oDP.ProfitData = New CProfitData
-        Return oDP
-    End Function
-
-    Private Shared Function Order(ByVal nAction As IOrder.enuOrderAction, ByVal nType As IOrder.enuOrderType, ByVal nNextStep As Integer) As CTradeCondition
+    Friend Shared Function Order(ByVal nAction As IOrder.enuOrderAction, ByVal nType As IOrder.enuOrderType, ByVal nNextStep As Integer) As CTradeCondition
         Return New CTradeCondition With {.ConditionType = ITradeCondition.enuConditionType.Satisfy, .OrderAction = nAction, .OrderType = nType, .QuantityPercent = 100, .NextStep = nNextStep, .UseInitialOrderLevel = True}
     End Function
-
-    <Fact>
-    Public Sub TradePlanGivesOrdersWithEntryTargetAndStop()
-        ' Buy at the close; then sell at a limit 10% above the entry, or at a stop 5% below it.
-        Dim oEntry As New CTradeStep, oExit As New CTradeStep
-        oEntry.AddCondition(Order(IOrder.enuOrderAction.Buy, IOrder.enuOrderType.MarketOnClose, 1))
-        Dim oTarget As CTradeCondition = Order(IOrder.enuOrderAction.Sell, IOrder.enuOrderType.Limit, 0)
-        oTarget.LimitOffset = 10 : oTarget.LimitOffsetUnit = IOrder.enuOffsetUnit.enuOffsetUnitPercent : oTarget.LimitOffsetDirection = IOrder.enuOffsetDirection.enuAboveEntry
-        Dim oStop As CTradeCondition = Order(IOrder.enuOrderAction.Sell, IOrder.enuOrderType.Complex_ATR, 0)
-        oStop.StopOffset = 5 : oStop.StopOffsetUnit = IOrder.enuOffsetUnit.enuOffsetUnitPercent : oStop.StopOffsetDirection = IOrder.enuOffsetDirection.enuBelowEntry
-        oExit.AddCondition(oTarget)
-        oExit.AddCondition(oStop)
-        Dim oPlan As New CTradePlan
-        oPlan.AddStep(oEntry)
-        oPlan.AddStep(oExit)
-        Dim oTemplate As New CTradePlanTemplate With {.TemplateName = "Target and stop", .LongPlan = oPlan}
-
-        ' A strategy whose last block is a Trade Plans block, keeping the template in the strategy file.
-        Dim oTree As New CVotingTree(New CBlockTradePlans, "TradePlans", 1)
-        oTree.maoTree(0) = New CVotingTree(New CBlockSystemTesting, "Systems", 0)
-        OTVotingEngine2009.modMain.goVote.SaveTree("Alpha", oTree)
-        Using oConn As New CADOConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & AppPath() & "\Strategies\Alpha.ots")
-            Dim oUtils As New CTradePlanUtils
-            oUtils.CreateTradePlanTables("TradePlans", oConn)
-            oUtils.SaveTemplateData(oConn, oTemplate, "TradePlans")
-        End Using
-
-        ' Buy signals on bars 2 and 6: the first trade reaches its target, the second its stop.
-        Dim oDP As CDP = DailyBars(New Single(,) {{99, 100, 98, 99}, {99, 101, 98, 100}, {100, 101, 99, 100}, {101, 103, 100, 102}, {102, 105, 99, 104},
-                                                  {105, 112, 104, 110}, {110, 111, 108, 109}, {110, 111, 109, 110}, {109, 110, 103, 104}, {104, 105, 103, 104}})
-        Dim anSig(9) As Integer
-        anSig(2) = enuSignals.enuSignalsLong
-        anSig(6) = enuSignals.enuSignalsLong
-        Dim aoOrders() As COrderStrategy = Nothing
-
-        Dim nOrders As Integer = OTVotingEngine2009.modMain.goVote.ApplyTradePlan("Alpha", oDP, anSig, New TypeTradeCommissions, aoOrders)
-
-        Assert.Equal(2, nOrders)
-        Assert.Equal({3, 5}, {aoOrders(0).nEntryRec, aoOrders(0).nExitRec})
-        Assert.Equal(100.0F, aoOrders(0).fEntryValue)
-        Assert.Equal(110.0F, aoOrders(0).fExitValue, 3)
-        Assert.Equal({7, 8}, {aoOrders(1).nEntryRec, aoOrders(1).nExitRec})
-        Assert.Equal(109.0F, aoOrders(1).fEntryValue)
-        Assert.Equal(103.55F, aoOrders(1).fExitValue, 3)
-    End Sub
 
     <Fact>
     Public Sub TradePlanTemplateCompilesToAScript()

@@ -77,6 +77,60 @@ Public Class StrategyRunTests
     End Sub
 
     <Fact>
+    Public Sub StrategyRunTradesTheTradePlanOverTheDataManagersSeries()
+        Dim sDir As String = Path.Combine(Path.GetTempPath(), "StrategyRunTests_" & Guid.NewGuid().ToString("N"))
+        Dim oMain As OTCore2009.mdiMain = StartWithSymbol(sDir, "SRUN", {"2009-03-02 00:00:00,99,100,98,99,1000,0", "2009-03-03 00:00:00,99,101,98,100,1000,0",
+                "2009-03-04 00:00:00,100,101,99,100,1000,0", "2009-03-05 00:00:00,101,103,100,102,1000,0", "2009-03-06 00:00:00,102,105,99,104,1000,0",
+                "2009-03-09 00:00:00,105,112,104,110,1000,0", "2009-03-10 00:00:00,110,111,108,109,1000,0", "2009-03-11 00:00:00,110,111,109,110,1000,0",
+                "2009-03-12 00:00:00,109,111,103,111,1000,0", "2009-03-13 00:00:00,111,112,110,112,1000,0"}, "StrategyRun")
+        Try
+            ' A system buying after a close no higher than the last: bars 2 and 6.
+            SaveSystem("Flat", "Dim anSig(SymbolData.NumRec - 1) As Integer" & vbCrLf &
+                "For n As Integer = 1 To SymbolData.NumRec - 1" & vbCrLf &
+                "    If SymbolData.Close(n) <= SymbolData.Close(n - 1) Then anSig(n) = enuSignals.Buy" & vbCrLf &
+                "Next" & vbCrLf & "Return anSig")
+
+            ' Systems -> Trade Plans, the plan kept in the strategy file: buy at the close, then sell
+            ' at a limit 10% above the entry or at a stop 5% below it.
+            Dim oEntry As New CTradeStep, oExit As New CTradeStep, oPlan As New CTradePlan
+            oEntry.AddCondition(StrategyEngineTests.Order(IOrder.enuOrderAction.Buy, IOrder.enuOrderType.MarketOnClose, 1))
+            Dim oTarget As CTradeCondition = StrategyEngineTests.Order(IOrder.enuOrderAction.Sell, IOrder.enuOrderType.Limit, 0)
+            oTarget.LimitOffset = 10 : oTarget.LimitOffsetUnit = IOrder.enuOffsetUnit.enuOffsetUnitPercent : oTarget.LimitOffsetDirection = IOrder.enuOffsetDirection.enuAboveEntry
+            Dim oStop As CTradeCondition = StrategyEngineTests.Order(IOrder.enuOrderAction.Sell, IOrder.enuOrderType.Complex_ATR, 0)
+            oStop.StopOffset = 5 : oStop.StopOffsetUnit = IOrder.enuOffsetUnit.enuOffsetUnitPercent : oStop.StopOffsetDirection = IOrder.enuOffsetDirection.enuBelowEntry
+            oExit.AddCondition(oTarget)
+            oExit.AddCondition(oStop)
+            oPlan.AddStep(oEntry)
+            oPlan.AddStep(oExit)
+            Dim oSystems As New CBlockSystemTesting
+            oSystems.SetParameters(New SortedList From {{"MinTrades", 0}, {"MinWinPct", 0}})
+            Dim oTree As New CVotingTree(New CBlockTradePlans, "TradePlans", 1)
+            oTree.maoTree(0) = New CVotingTree(oSystems, "Systems", 0)
+            goVote.SaveTree("Planned", oTree)
+            Using oConn As New CADOConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & CStrategyManager.StrategiesPath() & "Planned.ots")
+                Dim oUtils As New CTradePlanUtils
+                oUtils.CreateTradePlanTables("TradePlans", oConn)
+                oUtils.SaveTemplateData(oConn, New CTradePlanTemplate With {.TemplateName = "Target and stop", .LongPlan = oPlan}, "TradePlans")
+            End Using
+
+            Dim oDP As CNSDPBase = Nothing, fNet As Single
+            Dim oSignals As CSignalsExBase = RalviVio.modMain.goReportingEngineLib.RunStrategy("Planned", "SRUN", enuPeriodicity.Daily, 1, oDP)
+            ' Bought at the signal bars' closes (100, 109) on bars 3 and 7; the first sold at its
+            ' limit 110 (100 + 10%) on bar 5 (high 112), the second at its stop 103.55 (109 - 5%) on
+            ' bar 8 (low 103): the run's trades go from the signal bars to the exits' bars.
+            Assert.Equal({New Integer() {2, 5}, New Integer() {6, 8}}, Trades(oSignals, oDP, fNet))
+            Dim anSig(9) As Integer, aoOrders() As COrderStrategy = Nothing
+            anSig(2) = enuSignals.enuSignalsLong
+            anSig(6) = enuSignals.enuSignalsLong
+            Assert.Equal(2, goVote.ApplyTradePlan("Planned", oDP, anSig, New TypeTradeCommissions, aoOrders))
+            Assert.Equal({3, 5, 7, 8}, {aoOrders(0).nEntryRec, aoOrders(0).nExitRec, aoOrders(1).nEntryRec, aoOrders(1).nExitRec})
+            Assert.Equal({100.0F, 110.0F, 109.0F, 103.55F}, {aoOrders(0).fEntryValue, aoOrders(0).fExitValue, aoOrders(1).fEntryValue, aoOrders(1).fExitValue})
+        Finally
+            Finish(oMain, sDir)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub VoteConfirmFilterAndOrdersRules()
         Dim oTradePeriod As INSTradePeriodPC = goTradePeriodMgr.GetReference("SRUN", "US", "", enuPeriodicity.Daily, 1, enuNSTimeZone.NSTIMEZONE_EXCHANGE, Nothing)
         Dim oDP As New CDP

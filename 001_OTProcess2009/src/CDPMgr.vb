@@ -155,7 +155,8 @@ Public Class CDPMgr
 
     ''' <summary>
     ''' Gives the series the symbol's identity, trade period, COT and seasonality data (goCOTData and
-    ''' goSeasonality, where the program has them) and this manager.
+    ''' goSeasonality, where the program has them), this manager and the profit data of the symbol's
+    ''' record (as CRTData gives its series).
     ''' </summary>
     Friend Sub InitializeDP(ByVal oDP As CDP, ByVal oSymbol As CSymbol, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short)
         Dim oCOT As CCOTCommodityData = Nothing
@@ -167,6 +168,7 @@ Public Class CDPMgr
                        GetTradePeriod(oSymbol.Symbol, oSymbol.Country, oSymbol.Exchange, nPeriodicity, nCompression), Me, oCOT, oSeason)
         oDP.Name = oSymbol.GetString("Name")
         oDP.Group = oSymbol.GetString("Group")
+        CRTData.SetDPWithProfitDataNET(False, oDP, oSymbol.SymType, oDP.TradePeriodPC, Me)
     End Sub
 
     ''' <summary>

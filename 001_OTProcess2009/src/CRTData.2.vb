@@ -205,7 +205,7 @@ Partial Public Class CRTData
     ''' Gives the series the profit data of its symbol's record (price factor, leverage, pip, spread,
     ''' margin) unless it has its own; the symbol list holds no earnings or analysts' estimates.
     ''' </summary>
-    Private Sub SetDPWithProfitDataNET(ByVal bSaved As Boolean, ByVal oDP As CDP, ByVal nSymbolType As enuSymbolType, ByVal oTradePeriodPC As INSTradePeriodPC, ByVal oDPMgr As IOTDPMgr)
+    Friend Shared Sub SetDPWithProfitDataNET(ByVal bSaved As Boolean, ByVal oDP As CDP, ByVal nSymbolType As enuSymbolType, ByVal oTradePeriodPC As INSTradePeriodPC, ByVal oDPMgr As IOTDPMgr)
         Dim oSymbol As INSSymbol
 
         If oDP.ProfitData IsNot Nothing Then Exit Sub
