@@ -294,6 +294,41 @@ Public Class WebServicesTests
 
     <Fact>
     Public Sub FolioAccountFromTheToolsMenuShowsTheSampleUsersHoldings()
+        DemoFromTheToolsMenu(Sub() Assert.Equal("IBM,MSFT", Shown(moFolioView.grdHoldings, "Symbol")))
+    End Sub
+
+    <Fact>
+    Public Sub FolioTargetTypedIntoTheHoldingsGridIsKeptAndRebalanced()
+        DemoFromTheToolsMenu(Sub()
+                                 Dim oGrid As DataGridView = moFolioView.grdHoldings
+                                 TypeTarget(oGrid, "0")
+                                 Assert.Equal("A target must be above 0 and at most 100.", moFolioView.lblStatus.Text)
+                                 TypeTarget(oGrid, "20")
+                                 Assert.Equal("20,12.5", Shown(oGrid, "Target %"))
+                                 moFolioView.cmdRebalance.PerformClick()
+
+                                 ' IBM's $1000 up to 20 % of the account's $8000 ($6000 cash, IBM and MSFT $1000 each); MSFT stays at its 12.5 %.
+                                 Dim oOrder As WSFOLIOfn.instrumentOrderStatus = ServiceOrders().Single().instrumentOrders.Single()
+                                 Assert.Equal("IBM", oOrder.symbol)
+                                 Assert.Equal(WSFOLIOfn.orderIntention.BUY_TO_OPEN, oOrder.intention)
+                                 Assert.Equal(600D, oOrder.amount)
+                             End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' Types sTarget into the first holding's Target % cell and commits it as the grid does on Enter.
+    ''' </summary>
+    Private Shared Sub TypeTarget(ByVal oGrid As DataGridView, ByVal sTarget As String)
+        oGrid.CurrentCell = oGrid.Rows(0).Cells("Target %")
+        oGrid.BeginEdit(True)
+        oGrid.EditingControl.Text = sTarget
+        oGrid.EndEdit()
+    End Sub
+
+    ''' <summary>
+    ''' The program started, Tools > FOLIOfn Account opened on the sample data's stand-in, logged in as demo, then fnCheck.
+    ''' </summary>
+    Private Sub DemoFromTheToolsMenu(ByVal fnCheck As Action)
         File.Copy(Path.Combine(BradaTia.modAppUtils.AppPath(), "..", "..", "..", "stubs", "FolioServer", "folio.xml"), Path.Combine(msData, "folio.xml"))
         Dim nPort As Integer = FreePort()
         moServer = FolioServer.modServer.Start(nPort, Path.Combine(msData, "folio.xml"))
@@ -306,7 +341,7 @@ Public Class WebServicesTests
             moFolioView.txtUserID.Text = "demo"
             moFolioView.txtPassword.Text = "demo"
             moFolioView.cmdLogin.PerformClick()
-            Assert.Equal("IBM,MSFT", Shown(moFolioView.grdHoldings, "Symbol"))
+            fnCheck()
         Finally
             oMain.Dispose()
             OT2009.modStart.Shutdown()

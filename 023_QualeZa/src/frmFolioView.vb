@@ -123,9 +123,9 @@ Public Class frmFolioView
   End Sub
 
   ''' <summary>
-  ''' A target edited in the holdings grid is checked and kept as the holding's target.
+  ''' A target edited in the holdings grid is checked and kept as the holding's target once the grid has ended the edit.
   ''' </summary>
-  Private Sub grdHoldings_CellValueChanged(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles grdHoldings.CellValueChanged
+  Private Sub grdHoldings_CellEndEdit(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles grdHoldings.CellEndEdit
     If e.RowIndex < 0 OrElse CType(grdHoldings, DataGridView).Columns(e.ColumnIndex).Name <> "Target %" Then Return
     Dim oHolding As DataRowView = grdHoldings.Rows(e.RowIndex).DataBoundItem
     If Not moFolio.UpdateTargetPercentage(oHolding.Item("Account Number"), oHolding.Item("Folio Number"), oHolding.Item("Symbol"), CSng(oHolding.Item("Target %"))) Then
