@@ -316,13 +316,14 @@ Public Class WebServicesTests
     End Sub
 
     ''' <summary>
-    ''' Types sTarget into the first holding's Target % cell and commits it as the grid does on Enter.
+    ''' Types sTarget into the first holding's Target % cell and presses Enter.
     ''' </summary>
     Private Shared Sub TypeTarget(ByVal oGrid As DataGridView, ByVal sTarget As String)
         oGrid.CurrentCell = oGrid.Rows(0).Cells("Target %")
         oGrid.BeginEdit(True)
         oGrid.EditingControl.Text = sTarget
-        oGrid.EndEdit()
+        GetType(DataGridView).GetMethod("ProcessDialogKey", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(oGrid, New Object() {Keys.Enter})
+        Application.DoEvents()
     End Sub
 
     ''' <summary>

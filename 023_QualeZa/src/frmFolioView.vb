@@ -123,14 +123,17 @@ Public Class frmFolioView
   End Sub
 
   ''' <summary>
-  ''' A target edited in the holdings grid is checked and kept as the holding's target once the grid has ended the edit.
+  ''' A target edited in the holdings grid is checked and kept as the holding's target once the grid has
+  ''' ended the edit and the key that ended it (keeping it resets the grid's rows).
   ''' </summary>
-  Private Sub grdHoldings_CellEndEdit(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles grdHoldings.CellEndEdit
+  Private Sub grdHoldings_CellValueChanged(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles grdHoldings.CellValueChanged
     If e.RowIndex < 0 OrElse CType(grdHoldings, DataGridView).Columns(e.ColumnIndex).Name <> "Target %" Then Return
     Dim oHolding As DataRowView = grdHoldings.Rows(e.RowIndex).DataBoundItem
-    If Not moFolio.UpdateTargetPercentage(oHolding.Item("Account Number"), oHolding.Item("Folio Number"), oHolding.Item("Symbol"), CSng(oHolding.Item("Target %"))) Then
-      ShowError(TL("A target must be above 0 and at most 100."))
-    End If
+    BeginInvoke(New MethodInvoker(Sub()
+                                    If Not moFolio.UpdateTargetPercentage(oHolding.Item("Account Number"), oHolding.Item("Folio Number"), oHolding.Item("Symbol"), CSng(oHolding.Item("Target %"))) Then
+                                      ShowError(TL("A target must be above 0 and at most 100."))
+                                    End If
+                                  End Sub))
   End Sub
 
   ''' <summary>
