@@ -35,12 +35,7 @@ Public Class StartJoinsTests
     ''' The web service's stand-in on the files given (name, text, ...), then the program started.
     ''' </summary>
     Private Function Start(ByVal ParamArray asFiles() As String) As mdiMain
-        For i As Integer = 0 To asFiles.Length - 1 Step 2
-            File.WriteAllText(Path.Combine(msData, asFiles(i)), asFiles(i + 1))
-        Next
-        Dim nPort As Integer = WebServicesTests.FreePort()
-        moServer = OTWebServer.modServer.Start(nPort, msData)
-        WebServicesTests.SetServiceAddress("OTWebService", nPort)
+        moServer = WebServicesTests.StartWebServer(msData, asFiles)
         moMain = OT2009.modStart.Startup()
         moMain.Show()
         Return moMain

@@ -58,15 +58,33 @@ Public Class WebServicesTests
     End Sub
 
     ''' <summary>
+    ''' The web service's stand-in on the data files given (name, text, ...) in sDir, the program's
+    ''' OTWeb.ini pointed at it.
+    ''' </summary>
+    Friend Shared Function StartWebServer(ByVal sDir As String, ByVal asFiles() As String) As HttpListener
+        For i As Integer = 0 To asFiles.Length - 1 Step 2
+            File.WriteAllText(Path.Combine(sDir, asFiles(i)), asFiles(i + 1))
+        Next
+        Dim nPort As Integer = FreePort()
+        StartWebServer = OTWebServer.modServer.Start(nPort, sDir)
+        SetServiceAddress("OTWebService", nPort)
+    End Function
+
+    ''' <summary>
+    ''' The FOLIOfn stand-in on msData's folio.xml, the program's OTWeb.ini pointed at it, no positions saved.
+    ''' </summary>
+    Private Sub StartFolioServer()
+        Dim nPort As Integer = FreePort()
+        moServer = FolioServer.modServer.Start(nPort, Path.Combine(msData, "folio.xml"))
+        SetServiceAddress("FolioService", nPort)
+        ClearSavedPositions()
+    End Sub
+
+    ''' <summary>
     ''' The web service's stand-in on its data files, and the program's CWebComm pointed at it.
     ''' </summary>
     Private Function StartWebComm(ByVal ParamArray asFiles() As String) As CWebComm
-        For i As Integer = 0 To asFiles.Length - 1 Step 2
-            File.WriteAllText(Path.Combine(msData, asFiles(i)), asFiles(i + 1))
-        Next
-        Dim nPort As Integer = FreePort()
-        moServer = OTWebServer.modServer.Start(nPort, msData)
-        SetServiceAddress("OTWebService", nPort)
+        moServer = StartWebServer(msData, asFiles)
         moWebComm = New CWebComm()
         Return moWebComm
     End Function
@@ -186,10 +204,7 @@ Public Class WebServicesTests
             "<folio><folioName>Growth</folioName><folioNumber>F1</folioNumber><accountNumber>A1</accountNumber><holdings>" & _
             "<holding symbol=""IBM"" companyName=""IBM Corp"" quantity=""10"" costBasis=""900"" price=""100"" weight=""50"" />" & _
             "<holding symbol=""MSFT"" companyName=""Microsoft"" quantity=""20"" costBasis=""1200"" price=""50"" weight=""50"" /></holdings></folio></folioData>")
-        Dim nPort As Integer = FreePort()
-        moServer = FolioServer.modServer.Start(nPort, Path.Combine(msData, "folio.xml"))
-        SetServiceAddress("FolioService", nPort)
-        ClearSavedPositions()
+        StartFolioServer()
         Dim sIni As String = Path.Combine(msData, "ot.otd")
         Dim oIni As New BradaTia.CIni(sIni, "FolioFN")
         oIni.SaveData("FolioFN Options", "ConnectionTimeout", 3)
@@ -331,10 +346,7 @@ Public Class WebServicesTests
     ''' </summary>
     Private Sub DemoFromTheToolsMenu(ByVal fnCheck As Action)
         File.Copy(Path.Combine(BradaTia.modAppUtils.AppPath(), "..", "..", "..", "stubs", "FolioServer", "folio.xml"), Path.Combine(msData, "folio.xml"))
-        Dim nPort As Integer = FreePort()
-        moServer = FolioServer.modServer.Start(nPort, Path.Combine(msData, "folio.xml"))
-        SetServiceAddress("FolioService", nPort)
-        ClearSavedPositions()
+        StartFolioServer()
         Dim oMain As OTCore2009.mdiMain = OT2009.modStart.Startup()
         Try
             oMain.mnuToolsFolioFN.PerformClick()
