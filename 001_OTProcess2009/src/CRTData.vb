@@ -110,10 +110,12 @@ Partial Public Class CRTData
             ' Unknown, or when an Intraday request has reached compression 1.
             Do While nNumExtraRecs = 0 And nLowerPeriodicity <> enuPeriodicity.Unknown And Not (nPeriodicity = enuPeriodicity.Intraday And nLowerCompression = 1)
                 If nPeriodicity = enuPeriodicity.EndOfWeek Then
+                    If nLowerPeriodicity = enuPeriodicity.EndOfDay Then Exit Do
                     nLowerPeriodicity = enuPeriodicity.EndOfDay
                 Else
                     ' Stops when the computed compression equals the requested one, so the
                     ' first pass never reloads the series that already came back empty.
+                    If nLowerCompression = 1 Then Exit Do
                     nLowerCompression = CalcLowerCompression(nLowerCompression)
                     If nLowerCompression = nCompression Then Exit Do
                 End If
@@ -652,6 +654,11 @@ Partial Public Class CRTData
                     If dDPStartDate > dStartDate Then
                         goDataSymbolObject.SetField("Updated", dDPStartDate)
                     ElseIf (dDPStartDate = dStartDate) Then
+                        fDPOpen = .oDP.Open(nNumRecs - 1)
+                        fDPHigh = .oDP.High(nNumRecs - 1)
+                        fDPLow = .oDP.Low(nNumRecs - 1)
+                        fDPClose = .oDP.Close(nNumRecs - 1)
+                        fDPVolume = .oDP.Volume(nNumRecs - 1)
                         If (fDPOpen <> goDataSymbolObject.GetFieldSingle("Open") Or _
                             fDPHigh <> goDataSymbolObject.GetFieldSingle("High") Or _
                             fDPLow <> goDataSymbolObject.GetFieldSingle("Low") Or _
