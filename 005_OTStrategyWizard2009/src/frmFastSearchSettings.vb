@@ -204,6 +204,27 @@ Friend Class frmFastSearchSettings
             End If
             Exit Function
         End If
+
+        If IsNumeric(txtMinTrades.Text) = False Then
+            If bSilent = False Then
+                MsgBox(TL("The 'Min. Number of Trades' value needs to be a numeric value!"), MsgBoxStyle.OkOnly + MsgBoxStyle.Exclamation, "Strategy Wizard")
+            End If
+            Exit Function
+        End If
+
+        If IsNumeric(txtMaxDrawDown.Text) = False Then
+            If bSilent = False Then
+                MsgBox(TL("The 'Max. Draw Down' value needs to be a numeric value!"), MsgBoxStyle.OkOnly + MsgBoxStyle.Exclamation, "Strategy Wizard")
+            End If
+            Exit Function
+        End If
+
+        If IsNumeric(txtMaxDeviation.Text) = False Then
+            If bSilent = False Then
+                MsgBox(TL("The 'Max FT/BT Deviation' value needs to be a numeric value!"), MsgBoxStyle.OkOnly + MsgBoxStyle.Exclamation, "Strategy Wizard")
+            End If
+            Exit Function
+        End If
         ValidateUI = True
 
     End Function
