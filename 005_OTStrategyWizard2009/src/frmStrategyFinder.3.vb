@@ -178,7 +178,7 @@ Partial Friend Class frmStrategyFinder
         If oParam2.fIncrement <> 0 AndAlso 1 + ((oParam2.fMax - oParam2.fMin) / oParam2.fIncrement) < Integer.MaxValue Then
             nCol = 1 + CInt((oParam2.fMax - oParam2.fMin) / oParam2.fIncrement)
         Else
-            nCol = 0
+            nCol = 1
         End If
 
         ' Don't allow overly large grids, to avoid crashes.
@@ -576,7 +576,7 @@ Partial Friend Class frmStrategyFinder
             SaveFileDialog1.FileName = ""
             SaveFileDialog1.Filter = "Results files (*.otd)|*.otd"
             SaveFileDialog1.AddExtension = True
-            SaveFileDialog1.DefaultExt = ".otr"
+            SaveFileDialog1.DefaultExt = ".otd"
             SaveFileDialog1.CheckPathExists = True
             SaveFileDialog1.Title = TL("Select the file to save the results to.")
 
