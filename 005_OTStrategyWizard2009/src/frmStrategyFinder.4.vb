@@ -374,10 +374,10 @@ Partial Friend Class frmStrategyFinder
              dblMinute = Math.Floor(dblSecond / 60)
              dblHour = Math.Floor(dblMinute / 60)
 
-             ' Conversion to Integer rounds to the nearest whole number rather than truncating.
+             ' The seconds are floored before conversion to Integer, so they never round up to 60.
              ' For 3725 seconds this gives 62 minutes and 1 hour, then 2 minutes and 5 seconds,
              ' shown as "1 hour, 2 minutes and 5 seconds per strategy."
-             Dim nCalSeconds As Integer = CType(dblSecond Mod 60, Integer)
+             Dim nCalSeconds As Integer = CType(Math.Floor(dblSecond Mod 60), Integer)
              Dim nCalMinutes As Integer = CType(dblMinute Mod 60, Integer)
 
              If dblHour > 0 Then sTimeElapsed = TL(dblHour & " hour" & (CType(IIf(dblHour = 1, "", "s"), String)) & ", ")
@@ -400,7 +400,7 @@ Partial Friend Class frmStrategyFinder
 
                 ' For 3000 minutes left this gives 50 hours, 2 days, 2 leftover hours and 0
                 ' minutes, shown as "2 days, 2 hours and 0 minutes remaining."
-                nCalMinutes = CType(dblSecond Mod 60, Integer)
+                nCalMinutes = CType(Math.Floor(dblSecond Mod 60), Integer)
                 dblDay = dblMinute Mod 24
 
                 If dblHour > 0 Then sRemainingTime = TL(dblHour & " day" & (CType(IIf(dblHour = 1, "", "s"), String)) & ", ")
