@@ -23,12 +23,13 @@ Imports ObroVia
     Public Sub SetPCDChartZone(ByVal anZones() As enuPCDChartZone)
         Dim sErrSource As String = String.Empty ' Assume the error source is unknown
         Try
-            ' Resizes the zone array to the input's length and copies the values, so later changes
-            ' to the caller's array do not show here. A Nothing input throws.
+            ' Resizes the zone array to the input's length, never below the allocated capacity, and
+            ' copies the values, so later changes to the caller's array do not show here. A Nothing
+            ' input throws.
             If manZone Is Nothing Then
-                ReDim manZone(anZones.Length - 1)
+                ReDim manZone(Math.Max(anZones.Length, mnNumAlloc) - 1)
             ElseIf manZone.Length <> anZones.Length Then
-                ReDim manZone(anZones.Length - 1)
+                ReDim manZone(Math.Max(anZones.Length, mnNumAlloc) - 1)
             End If
             Array.Copy(anZones, manZone, anZones.Length)
         Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sErrSource)
