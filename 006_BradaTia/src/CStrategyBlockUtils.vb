@@ -102,7 +102,7 @@ Public Class CStrategyBlockUtils
             IntRangeCheck(nEndFT, -1, nLastRec)
             IntRangeCheck(nBegFT, 0, nEndFT + 1)
             IntRangeCheck(nEndRec, -1, nBegFT)
-            IntRangeCheck(nBegBT, 0, nBegFT)
+            IntRangeCheck(nBegBT, 0, nEndRec + 1)
 
             nLenBT = nEndRec - nBegBT + 1
             nLenFT = nEndFT - nBegFT + 1
@@ -273,7 +273,7 @@ Public Class CStrategyBlockUtils
             ' must map.
             If nBeg < 0 Then nBeg = 0
 
-            nEnd = ConvertRecord(CType(oDPFrom, COTDPBase), CType(oDPTo, COTDPBase), nStartRec + nNumRec - 1, False, False)
+            nEnd = ConvertRecord(CType(oDPFrom, COTDPBase), CType(oDPTo, COTDPBase), nStartRec + nNumRec - 1, False, True)
             If nEnd < 0 Then Return False
 
             nStartRec = nBeg
@@ -397,6 +397,7 @@ _checkdates:
                      Err.Description,
                      ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strSource,
                      False)
+            Return -1
         End Try
 
     End Function
