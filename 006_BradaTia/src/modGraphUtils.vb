@@ -119,10 +119,10 @@ Public Function PointOnSegmentEx(ByRef tyP As TypePoint, _
             PointOnSegmentEx = (tyP.dX = tyP1.dX) And (tyP.dY = tyP1.dY)
             
         Else
-            dMin = System.Math.Min(CSng(tyP1.dX), CSng(tyP2.dX))
-            dMax = System.Math.Max(CSng(tyP1.dX), CSng(tyP2.dX))
-            dLow = System.Math.Min(CSng(tyP1.dY), CSng(tyP2.dY))
-            dHigh = System.Math.Max(CSng(tyP1.dY), CSng(tyP2.dY))
+            dMin = System.Math.Min(tyP1.dX, tyP2.dX)
+            dMax = System.Math.Max(tyP1.dX, tyP2.dX)
+            dLow = System.Math.Min(tyP1.dY, tyP2.dY)
+            dHigh = System.Math.Max(tyP1.dY, tyP2.dY)
             
             If ((tyP.dX >= dMin - dTolerance) And (tyP.dX <= dMax + dTolerance) And _
                 (tyP.dY >= dLow - dTolerance) And (tyP.dY <= dHigh + dTolerance)) Then
@@ -579,7 +579,7 @@ Public Function IntersectLineRect(ByRef tyP1 As TypePoint, ByRef tyP2 As TypePoi
             fMinDif = FLT_CEIL
             For iI = 0 To 3
                 If (bIntersect(iI)) Then
-                    fDif = DisTypePoints(tyP1, tyPR(iI))
+                    fDif = DisTypePoints(tyP1, tyIP(iI))
                     If (fDif < fMinDif) Then
                         fMinDif = fDif
                         tyPI1.dX = tyIP(iI).dX
@@ -602,7 +602,7 @@ Public Function IntersectLineRect(ByRef tyP1 As TypePoint, ByRef tyP2 As TypePoi
                 ' The second end must use a different edge from the first, unless only one edge
                 ' was crossed.
                 If (bIntersect(iI)) And ((nIntersect = 1) Or (iI <> iMinVertex)) Then
-                    fDif = DisTypePoints(tyP2, tyPR(iI))
+                    fDif = DisTypePoints(tyP2, tyIP(iI))
                     If (fDif < fMinDif) Then
                         fMinDif = fDif
                         tyPI2.dX = tyIP(iI).dX
