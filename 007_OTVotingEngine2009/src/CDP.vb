@@ -104,6 +104,11 @@ Imports OTGraph2009
     Private madDate() As Date
     Private mafOpenInt() As Single
     Private malTBO() As Integer
+    ''' <summary>
+    ''' Open interest of the incoming bars while AddBarsToDP runs AdjustData, so it is compacted
+    ''' with the other arrays. Nothing at other times.
+    ''' </summary>
+    Private mafAdjustOpenInt() As Single
 
     'Calculations cache
     Private mbDirty As Boolean
@@ -723,6 +728,7 @@ Imports OTGraph2009
         Catch ex As System.Exception When _
         modOTError.FilterNativeException(Marshal.GetExceptionPointers, sTrace)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sTrace)
+            Return -1
         End Try
 
     End Function
@@ -738,6 +744,7 @@ Imports OTGraph2009
         Catch ex As System.Exception When _
         modOTError.FilterNativeException(Marshal.GetExceptionPointers, sTrace)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sTrace)
+            Return -1
         End Try
 
     End Function
@@ -2570,7 +2577,9 @@ Imports OTGraph2009
                 ReDim alTBO(nNumBars - 1)
 
                 ' AdjustData cleans the bars in place and may lower nNumBars, even to 0.
+                mafAdjustOpenInt = afOpenInt
                 Call AdjustData(nNumBars, afOpen, afHigh, afLow, afClose, afVolume, adDate, alTBO)
+                mafAdjustOpenInt = Nothing
 
                 If nNumBars <= 0 Then Exit Function
 
@@ -2733,6 +2742,7 @@ Imports OTGraph2009
                                 If afLow(lBar) < afLow(lBarNew - 1) Then afLow(lBarNew - 1) = afLow(lBar)
                                 afVolume(lBarNew - 1) = afVolume(lBarNew - 1) + afVolume(lBar)
                                 afClose(lBarNew - 1) = afClose(lBar)
+                                If Not mafAdjustOpenInt Is Nothing Then mafAdjustOpenInt(lBarNew - 1) = mafAdjustOpenInt(lBar)
                                 ' don't process bar as it is now merged
                                 bOK = False
                             ElseIf lTBOTemp <= alTBO(lBarNew - 1) Then
@@ -2751,6 +2761,7 @@ Imports OTGraph2009
                             afLow(lBarNew) = afLow(lBar)
                             afClose(lBarNew) = afClose(lBar)
                             afVolume(lBarNew) = afVolume(lBar)
+                            If Not mafAdjustOpenInt Is Nothing Then mafAdjustOpenInt(lBarNew) = mafAdjustOpenInt(lBar)
 
                             lBarNew = lBarNew + 1
                         End If
@@ -3177,7 +3188,11 @@ Imports OTGraph2009
                             fHigh = oDP2.High(lDP2Rec) * fWeight2 / oDP1.High(lDP1Rec) * fWeight1
                             fLow = oDP2.Low(lDP2Rec) * fWeight2 / oDP1.Low(lDP1Rec) * fWeight1
                             fClose = oDP2.Close(lDP2Rec) * fWeight2 / oDP1.Close(lDP1Rec) * fWeight1
-                            fVolume = oDP2.Volume(lDP2Rec) * fWeight2 / oDP1.Volume(lDP1Rec) * fWeight1
+                            If oDP1.Volume(lDP1Rec) <> 0 Then
+                                fVolume = oDP2.Volume(lDP2Rec) * fWeight2 / oDP1.Volume(lDP1Rec) * fWeight1
+                            Else
+                                fVolume = 0
+                            End If
                         End If
                 End Select
 
