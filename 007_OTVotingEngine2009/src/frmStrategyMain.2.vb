@@ -70,7 +70,10 @@ Friend Partial Class frmStrategyMain : Inherits ObroVia.frmBase
 		'	Draw a line between each control
 		' '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
 
-		If mbPaintFlowChart = False Then Exit Sub
+		If mbPaintFlowChart = False Then
+			penBlack.Dispose()
+			Exit Sub
+		End If
 
         Try
             oGraphic = pnlFlowChart.CreateGraphics
@@ -84,6 +87,7 @@ Friend Partial Class frmStrategyMain : Inherits ObroVia.frmBase
                             DrawParentBlockConnection(ctlBlock, oGraphic, penBlack)
                         End If
 
+                        penBlack.Dispose()
                         penBlack = New Pen(Color.Black)
 
                         Call SetOffsets(ctlBlock, lLeft, lTop, lWidth)
@@ -206,6 +210,7 @@ Friend Partial Class frmStrategyMain : Inherits ObroVia.frmBase
 
 
 		goMouse.Busy()
+		Try
 		abyData = oData.GetData("System.Byte[]")
 		oMs = New System.IO.MemoryStream(abyData)
 		oBlock = CType(oBF.Deserialize(oMs), ObroVia.CStrategyBlockBase)
@@ -225,8 +230,10 @@ Friend Partial Class frmStrategyMain : Inherits ObroVia.frmBase
 			End If
 			UpdateBlockDescription(oBlock.UniqueID, oBlock.Description())
 		End If
+		Finally
 		goMouse.Done()
 		goProcess.ProcessMajor = ""
+		End Try
 	End Sub
 
 	Private Function DragAddBlock(ByVal oBlock As ObroVia.CStrategyBlockBase, ByVal sLastChildBlockID As String, ByVal sLastParentBlockID As String) As String
