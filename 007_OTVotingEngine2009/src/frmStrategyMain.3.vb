@@ -221,6 +221,13 @@ Partial Friend Class frmStrategyMain
             End If
         Next i
 
+        'the measuring pass does not keep the block, so release it and its fonts
+        If bDetermineSize Then
+            oBlock.lblType.Font.Dispose()
+            oBlock.lblDescription.Font.Dispose()
+            oBlock.Dispose()
+        End If
+
     End Sub
 
     Private Sub GetVerticalSize(ByVal oTree As CVotingTree, ByRef nSize As Integer)
@@ -400,6 +407,7 @@ Partial Friend Class frmStrategyMain
             If Not ValidChildConnection() Then Exit Sub
 
             'Set the pen properties.
+            oPen.Dispose()
             oPen = New Pen(Color.Black, 2)
 
             'now check to make sure that we are not generating an error from a cross-tree connection
@@ -477,6 +485,7 @@ Partial Friend Class frmStrategyMain
             'in other words, if the child has children and those children contain the child block being dragged, then exit immediately
             If Not ValidParentConnection() Then Exit Sub
             'set the pen properties
+            oPen.Dispose()
             oPen = New Pen(Color.Black, 2)
             'get the vertical parent of the block
             sBlockID = DetermineVerticalParent()
@@ -1100,10 +1109,10 @@ Partial Friend Class frmStrategyMain
                         'if this is the first vertical parent to blocks in its tree, then select this as the parent
                         'or if it is closer to our reference position
                         If nPosDifference = 0 Then nPosDifference = mnX - mnOffsetX + nLeft - oControl.Left
-                        ' nPosDifference is set by the first qualifying block only. A later block
-                        ' is taken when it is no farther than that first distance, so among such
-                        ' candidates the last in control order wins.
+                        ' nPosDifference is lowered to each nearer block's distance, so the closest
+                        ' qualifying block wins; among equally close ones the last in control order.
                         If mnX - mnOffsetX + nLeft - oControl.Left <= nPosDifference Then
+                            nPosDifference = mnX - mnOffsetX + nLeft - oControl.Left
                             sVertParentID = oControl.Name
                             ' The reported position is half a spacing left of the block, the same
                             ' edge used in the candidate test. If nothing qualifies, nLeftPos
