@@ -42,6 +42,7 @@ Partial Friend Class frmStrategyMain
                         ' matches must be as close or closer.
                         If nMinimum = 0 Then nMinimum = ctl.Left + ctl.Width - (mnX - mnOffsetX + nOffsetX)
                         If ctl.Left + ctl.Width - (mnX - mnOffsetX + nOffsetX) <= nMinimum Then
+                            nMinimum = ctl.Left + ctl.Width - (mnX - mnOffsetX + nOffsetX)
                             sBlockReturn = ctl.Name
                             nRightPos = ctl.Left + ctl.Width + (mnSpacingX \ 2)
                         End If
