@@ -556,6 +556,7 @@ Partial Friend Class frmStrategyMain
                                        acompressions, sAnalyzeSettings)
 
             oFrmReportSetup.ShowDialog()
+            oFrmReportSetup.Dispose()
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strError)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strError, True)
