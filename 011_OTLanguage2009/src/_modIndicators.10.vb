@@ -368,7 +368,7 @@ Partial Public Module _modIndicators
 
         Try
 
-            Maximum = Maximum(SymbolData.ArrClose(), nDaysBack)
+            Maximum = Maximum(SymbolData.ArrHigh(), nDaysBack)
 
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sNativeErr)
 
@@ -417,7 +417,7 @@ Partial Public Module _modIndicators
 
         Try
 
-            Minimum = Minimum(SymbolData.ArrClose(), nDaysBack)
+            Minimum = Minimum(SymbolData.ArrLow(), nDaysBack)
 
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sNativeErr)
 
