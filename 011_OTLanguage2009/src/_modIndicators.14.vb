@@ -184,7 +184,7 @@ Partial Public Module _modIndicators
     Public Function R2V(ByVal nPeriods As Integer) As Single()
         Dim sNativeInfo As String = String.Empty
         Try
-            Return PluginData("R2V Ratio", False, New Single() {nPeriods})
+            Return PluginData("R2V Ratio", True, New Single() {nPeriods})
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
