@@ -55,7 +55,7 @@ Imports BradaTia
             sPath = sDatabasePath.Replace("\\", "\")
 
             If StrComp(msPath, sPath, CompareMethod.Text) = 0 Then
-                If Not (moVendorDB Is Nothing) Then
+                If Not (moVendorDB Is Nothing) AndAlso mbDBInitialized Then
                     Exit Sub
                 End If
             End If
