@@ -138,7 +138,7 @@ Partial Public Class frmIDE
                 ' is clamped: in a 10-line document, entering 25 puts the caret on line index 9,
                 ' and entering -3 puts it on index 0.
                 iNewLineNumber = CInt(sNewLineNumber) - 1
-                If CSng(sNewLineNumber) < 0 Then
+                If iNewLineNumber < 0 Then
                     iNewLineNumber = 0
                 ElseIf CSng(sNewLineNumber) > iTotalNumberOfLines - 1 Then
                     iNewLineNumber = iTotalNumberOfLines - 1
@@ -161,6 +161,7 @@ Partial Public Class frmIDE
             Dim sParentDirectory As String
             ' A top-level node is itself the project folder, while a file node takes its parent
             ' folder as the project.
+            If TreeView1.SelectedNode Is Nothing Then Exit Sub
             If TreeView1.SelectedNode.Parent Is Nothing Then
                 sParentDirectory = TreeView1.SelectedNode.Text
             Else
