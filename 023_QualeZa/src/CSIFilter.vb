@@ -69,12 +69,12 @@ Friend Class CSOAPInputFilter
     If Not oNode Is Nothing Then
       For Each oChildNode In oNode
         Select Case True
-          Case StrComp(oNode.LocalName, "Text", CompareMethod.Text) = 0
-            sError = oNode.InnerText + vbCrLf
-          Case StrComp(oNode.LocalName, "ValidationError", CompareMethod.Text) = 0
-            sError = sError + oNode.InnerText + vbCrLf
-          Case StrComp(oNode.LocalName, "message", CompareMethod.Text) = 0
-            sError = sError + oNode.InnerText + vbCrLf
+          Case StrComp(oChildNode.LocalName, "Text", CompareMethod.Text) = 0
+            sError = oChildNode.InnerText + vbCrLf
+          Case StrComp(oChildNode.LocalName, "ValidationError", CompareMethod.Text) = 0
+            sError = sError + oChildNode.InnerText + vbCrLf
+          Case StrComp(oChildNode.LocalName, "message", CompareMethod.Text) = 0
+            sError = sError + oChildNode.InnerText + vbCrLf
         End Select
 
         CheckNodeForError(oChildNode, sError)
@@ -127,7 +127,8 @@ Friend Class CSOAPOutputFilter
     Dim oChildNode As xmlNode
 
     If Not oNode Is Nothing Then
-      For Each oChildNode In oNode
+      For i As Integer = oNode.ChildNodes.Count - 1 To 0 Step -1
+        oChildNode = oNode.ChildNodes(i)
         Select Case True
           Case StrComp(oChildNode.LocalName, "quantity", CompareMethod.Text) = 0
             oNode.RemoveChild(oChildNode)
