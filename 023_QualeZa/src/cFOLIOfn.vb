@@ -154,8 +154,9 @@ Friend Class CFOLIOfn
 		mnConnectionTimeout = moINI.LoadData(OPTIONS_SECT, INI_ITEM_CONN_TIMEOUT, 10)
 
 		'Pull user preferences and default settings
-		msUserID = moINI.LoadData(FOLIOFN_SECT, INI_ITEM_USERID, "")
-		msPassword = moINI.LoadData(FOLIOFN_SECT, INI_ITEM_PASSWORD, "")
+		msUserID = moINI.LoadData(sUniqueID, INI_ITEM_USERID, "")
+		msPassword = moINI.LoadData(sUniqueID, INI_ITEM_PASSWORD, "")
+		mbSaveLogin = moINI.LoadData(OPTIONS_SECT, INI_ITEM_SAVE_LOGIN, False)
 		mbAutoLogin = moINI.LoadData(OPTIONS_SECT, INI_ITEM_AUTO_LOGIN, False)
 		mfDefaultTarget = moINI.LoadData(OPTIONS_SECT, INI_ITEM_ALL_PERC, 3.0F)
 		mbPollingEnabled = moINI.LoadData(OPTIONS_SECT, INI_ITEM_POLLING, False)
@@ -542,6 +543,7 @@ Friend Class CFOLIOfn
 
 		'Get our updated account information
 		oAcctResponse = moFOLIOfnWS.GetAccount(oAcctRequest)
+		If oAcctResponse Is Nothing Then Return False
 
 		'Check for data
 		If oAcctResponse.account Is Nothing Then Return False
@@ -551,7 +553,7 @@ Friend Class CFOLIOfn
 		For Each oAcct In oAcctResponse.account
 			If StrComp(oAcct.accountNumber, sAccountNumber, CompareMethod.Text) = 0 Then Exit For
 		Next
-		If oAcct Is Nothing Then Return False
+		If oAcct Is Nothing OrElse StrComp(oAcct.accountNumber, sAccountNumber, CompareMethod.Text) <> 0 Then Return False
 
 		'Update values on accounts grid
 		oView.RowFilter = "[Account Number] = '" & modDBUtils.SQLFixup(sAccountNumber) & "'"
@@ -617,6 +619,7 @@ Friend Class CFOLIOfn
 
 		'Get our updated folio information
 		oAcctResponse = moFOLIOfnWS.GetAccount(oAcctRequest)
+		If oAcctResponse Is Nothing Then Return False
 
 		'Check for data
 		If oAcctResponse.account Is Nothing Then Return False
@@ -626,7 +629,7 @@ Friend Class CFOLIOfn
 		For Each oAcct In oAcctResponse.account
 			If StrComp(oAcct.accountNumber, sAccountNumber, CompareMethod.Text) = 0 Then Exit For
 		Next
-		If oAcct Is Nothing Then Return False
+		If oAcct Is Nothing OrElse StrComp(oAcct.accountNumber, sAccountNumber, CompareMethod.Text) <> 0 Then Return False
 
 		'Check for needed data
 		If oAcct.folios.folioNumber Is Nothing Then Return False
@@ -643,7 +646,7 @@ Friend Class CFOLIOfn
 			' the folio number the service reports.
 			If StrComp(oFolio.folioName, sFolioName, CompareMethod.Text) = 0 Then Exit For
 		Next
-		If oFolio Is Nothing Then Return False
+		If oFolio Is Nothing OrElse StrComp(oFolio.folioName, sFolioName, CompareMethod.Text) <> 0 Then Return False
 
 		'Update values on folio info grid
 		oFolioView.RowFilter = "[Account Number] = '" & modDBUtils.SQLFixup(sAccountNumber) & "' AND [Folio Name] = '" & modDBUtils.SQLFixup(sFolioName) & "'"
@@ -1074,7 +1077,7 @@ Friend Class CFOLIOfn
 					' to be visited.
 					oFolioView(0).Item("Target %") = fTarget
 
-					UpdatePosition(sAccountNumber, sFolioNumber, sSymbol, nAction, fTarget, True)
+					UpdatePosition(sAccountNumber, sFolioNumber, sSymbol, enuFolioActions.enuNoAction, fTarget, True)
 
 				End If
 
@@ -2360,6 +2363,7 @@ Friend Class CFOLIOfn
 
 		'Get our updated order status
 		oOrderStatusResponse = moFOLIOfnWS.GetFolioOrderStatus(oOrderStatusRequest)
+		If oOrderStatusResponse Is Nothing Then Return enuFolioOrderStatus.enuOrdersNone
 
 		'Check for data
 		If Not oOrderStatusResponse.folioOrders Is Nothing Then
@@ -2730,7 +2734,7 @@ Friend Class CFOLIOfn
 
 		'Concat avg total cash to overall list
 		For nCounter = 0 To mdtFolioInfo.Rows.Count - 1
-			mdtFolioInfo.Rows(nCounter).Item("Asset %") = ActualAllocation(sAccountNumber, CStr(mdtFolioInfo.Rows(nCounter).Item("Folio Number")))
+			If StrComp(CStr(mdtFolioInfo.Rows(nCounter).Item("Account Number")), sAccountNumber, CompareMethod.Text) = 0 Then mdtFolioInfo.Rows(nCounter).Item("Asset %") = ActualAllocation(sAccountNumber, CStr(mdtFolioInfo.Rows(nCounter).Item("Folio Number")))
 		Next
 
 	End Sub
@@ -3106,6 +3110,7 @@ Friend Class CFOLIOfn
 	Private Sub SetupDatabase()
 
 		'Open portfolio positions database
+		If Not moDatabase Is Nothing Then moDatabase.Close()
 		moDatabase = goDBEngine.OpenDatabase(modAppUtils.AppPath & POSITIONS_DB, False, False)
 
 		'Setup QueryDefs in case they do not already exist
