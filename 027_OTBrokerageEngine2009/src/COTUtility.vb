@@ -69,6 +69,9 @@ Public Class COTUtility
         moOTAlertNotify = Nothing
         moOTOrderNotify = Nothing
         moOTOrderNotificationNotify = Nothing
+        For Each oSymbol As INSSymbol In mcolSymbolObjects.Values
+            oSymbol.Dispose()
+        Next
         mcolSymbolObjects = Nothing
         mcolPositionFLValues = Nothing
         moDataManager = Nothing
@@ -368,7 +371,6 @@ Public Class COTUtility
             oSymbol = moSignalWatch.GetSymbol(sSymbol, sCountry)
             'Unavailable objects cannot be kept in memory for reuse as these may become available at any time
             If oSymbol IsNot Nothing Then
-                oSymbol.Dispose()
                 mcolSymbolObjects.Add(sKey, oSymbol)
             End If
         End If
