@@ -117,7 +117,7 @@ Friend Class CTradeProcessorServer
 
         Dim odp As CNSDPBase = moDataManager.GetDP(oPosition.Symbol, oPosition.Country, oPosition.Exchange, oPosition.SymbolType, oPosition.Periodicity, oPosition.Compression)
         If odp Is Nothing Then Exit Sub
-        If odp.NumRec < 0 Then Exit Sub
+        If odp.NumRec <= 0 Then Exit Sub
 
         Dim nBar As Integer = odp.FindRecordByDate(oPosition.EntryDate)
         If nBar < 0 Then nBar = odp.NumRec - 1
@@ -277,6 +277,7 @@ Friend Class CTradeProcessorServer
 
             tOrderDetails.sAccountName = sAccountName
             tOrderDetails.fQuantity = CalculateSize(oInfo, oOrder)
+            tOrderDetails.nShowQuantity = CInt(tOrderDetails.fQuantity)
 
             LogOrder(oInfo, oOrder, tOrderDetails.fQuantity)
 
@@ -432,7 +433,7 @@ Friend Class CTradeProcessorServer
                                 SQLFixup(oOrder.Symbol) & "', '" & _
                                 SQLFixup(oOrder.Exchange) & "', " & _
                                 oOrder.SymbolType & ", " & _
-                                fClientQuantity & ", " & _
+                                NumericToUS(fClientQuantity) & ", " & _
                                 NumericToUS(oOrder.ExecutionPrice) & ", '" & _
                                 SQLFixup(oOrder.Token) & "', '" & _
                                 SQLFixup(sDescription) & "', " & _
@@ -514,7 +515,6 @@ Friend Class CTradeProcessorServer
         sSection = "TradeProcessor_" & nCustNum.ToString
 
         If Not oIni.IsExistSection(sSection) Then
-            oIni.Dispose()
             Return Nothing
         End If
 
