@@ -669,8 +669,8 @@ Friend Class CTradeProcessorWorker
         Finally
             moLock.ReleaseWriterLock()
         End Try
-        LogTP(oEvent.oInfo, oEvent.oOrder, "Queued")
         moSignalEvent.Set()
+        LogTP(oEvent.oInfo, oEvent.oOrder, "Queued")
     End Sub
 
     Private Function Dequeue() As CEventInfo
