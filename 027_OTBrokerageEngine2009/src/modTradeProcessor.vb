@@ -201,6 +201,7 @@ Public Class CTradeProcessorNotifyOrder
             End If
         Catch ex As Exception When ObroVia.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeInfo)
             ObroVia.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeInfo, False)
+            bAccepted = False
         End Try
     End Sub
 
