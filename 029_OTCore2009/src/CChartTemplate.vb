@@ -136,6 +136,7 @@ Partial Public Class CChartTemplate
                 CPlottableUtil.SavePlottable(oPlottable, bSaveParameters, bSaveLineStyles, moIni, "TradePlan_" & oPlottable.Name & "_0")
 
             Case Else
+                moIni.SwitchToMemory()
                 Exit Sub
 
         End Select
@@ -178,7 +179,7 @@ Partial Public Class CChartTemplate
         'Is it a project dll?
         For i = 0 To masProjectDLLs.Length - 1
             If (sProgID.ToUpper.StartsWith(masProjectDLLs(i).ToUpper)) Then
-                sProgID = sProgID.Replace(masProjectDLLs(i), "OTIndi2009.")
+                sProgID = "OTIndi2009." & sProgID.Substring(masProjectDLLs(i).Length)
                 Return True
             End If
         Next
@@ -186,7 +187,7 @@ Partial Public Class CChartTemplate
         'Is it a systemsdll
         For i = 0 To masSystemDLLs.Length - 1
             If (sProgID.ToUpper.StartsWith(masSystemDLLs(i).ToUpper)) Then
-                sProgID = sProgID.Replace(masSystemDLLs(i), "OTSystems2009.")
+                sProgID = "OTSystems2009." & sProgID.Substring(masSystemDLLs(i).Length)
                 Return True
             End If
         Next
@@ -613,13 +614,12 @@ Partial Public Class CChartTemplate
             Return True
         End If
 
-        For Each oPlot As CPlotTemplate In mcolPlots.Values
-            Dim i As Integer
-            For i = 0 To colPlots.Count - 1
-                If Not (oPlot.PlotArea = colPlots(i).PlotArea) Or Not (oPlot.Type = colPlots(i).Type) Or Not (oPlot.ProgID = colPlots(i).ProgID) Then
-                    Return True
-                End If
-            Next
+        Dim i As Integer
+        For i = 0 To colPlots.Count - 1
+            Dim oPlot As CPlotTemplate = mcolPlots(i)
+            If Not (oPlot.PlotArea = colPlots(i).PlotArea) Or Not (oPlot.Type = colPlots(i).Type) Or Not (oPlot.ProgID = colPlots(i).ProgID) Then
+                Return True
+            End If
         Next
 
         Return False
