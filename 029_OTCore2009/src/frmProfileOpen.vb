@@ -25,6 +25,7 @@ Public Class frmProfileOpen
 
             'add all the profiles to the list
             Dim files() As String = Directory.GetFiles(AppPath & "\Profiles\", "*.otp", SearchOption.TopDirectoryOnly)
+            cmbProfiles.Items.Clear()
 
             For n As Integer = 0 To files.Length - 1
                 ' The "*.otp" search pattern can also match longer extensions that start with
