@@ -103,6 +103,6 @@ Friend Class CDrawSettingsTrendline
 
     '----------------------------------------- UpdateStructLen -----------------------------------------
     Friend Sub UpdateStructLen()
-        mnStructLen = CShort(mnStructLen - 1 + sTemplate.Length)
+        mnStructLen = CShort(ToBytes().Length)
     End Sub
 End Class
