@@ -355,7 +355,7 @@ Imports ObroVia.modOTError
 		Get
 			Dim sNativeInfo As String = String.Empty
 			Try
-				IsClonable = mbIsEditable
+				IsClonable = mbIsClonable
 			Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
 				LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
 			End Try
