@@ -256,6 +256,10 @@ Public Class CCriteriaRuleLibrary
 
             oCriteriaRule = FindRuleByName(sOldName)
 
+            ' Kept so the existing rule can be restored if the table update fails.
+            Dim oSavedCriteriaRule As New CCriteriaRule("")
+            oCriteriaRule.CopyTo(oSavedCriteriaRule, True)
+
             ' The new values are copied into the existing object rather than replacing it, so
             ' references already held to that rule see the update.
             oNewCriteriaRule.CopyTo(oCriteriaRule, True)
@@ -279,7 +283,7 @@ Public Class CCriteriaRuleLibrary
                     , modDBUtils.SQLFixup(sOldName))
                 bSuccess = goSymbolListManager.UpdateDBWithListInfo(sSQLStatement, enuListType.enuSystemList)
                 If bSuccess = False Then
-                    oCriteriaRule.Name = ""
+                    oSavedCriteriaRule.CopyTo(oCriteriaRule, True)
                     Return False
                 End If
             End If
@@ -380,6 +384,8 @@ Public Class CCriteriaRuleLibrary
 
                 bSuccess = goSymbolListManager.UpdateDBWithListInfo(sSQLStatement, enuListType.enuSystemList)
                 If bSuccess = False Then
+                    goSymbolListManager.RenameSavedCriteriaRule(sNewName, sOldName)
+                    oCriteriaRule.Name = sOldName
                     Return False
                 End If
             End If
@@ -432,15 +438,6 @@ Public Class CCriteriaRuleLibrary
                     End If
                 End If
 
-                ' Renaming to an empty name detaches the rule from the saved lists held by the
-                ' symbol list manager.
-                goSymbolListManager.RenameSavedCriteriaRule(sRuleName, "")
-
-
-                ' Removal comes before DeleteNamedFormula below. NamedFormulaDeleted then finds no
-                ' rule and does not call back into DeleteRule.
-                moCriteriaLibrary.Remove(oCriteriaRule)
-
                 ' We only update the DB when this is an actual rule.  it doesn't make sense for techical formula to be updates ( in there own table )
                 ' They are not created here.
                 If oCriteriaRule.IsTechnicalRule = False Then
@@ -450,6 +447,15 @@ Public Class CCriteriaRuleLibrary
                         Return False
                     End If
                 End If
+
+                ' Renaming to an empty name detaches the rule from the saved lists held by the
+                ' symbol list manager.
+                goSymbolListManager.RenameSavedCriteriaRule(sRuleName, "")
+
+
+                ' Removal comes before DeleteNamedFormula below. NamedFormulaDeleted then finds no
+                ' rule and does not call back into DeleteRule.
+                moCriteriaLibrary.Remove(oCriteriaRule)
             End If
 
             ' This runs even when no rule with this name was found, so a named formula with no
@@ -770,7 +776,8 @@ Public Class CCriteriaRuleLibrary
     Private Function NameFixupNeeded(ByVal sCurrentName As String, ByRef sNewName As String) As Boolean
 
         ' A valid name needs no change and leaves sNewName untouched. When True is returned,
-        ' sNewName holds the name with every character outside A-Z, a-z and 0-9 removed.
+        ' sNewName holds the name with every character outside A-Z, a-z and 0-9 removed, or a new
+        ' unique name when the stripped name is still not valid.
         If moNamedFormulaMgr.IsValidName(sCurrentName) Then
             Return False
         End If
@@ -779,9 +786,9 @@ Public Class CCriteriaRuleLibrary
         sNewName = System.Text.RegularExpressions.Regex.Replace(sCurrentName, "[^A-Za-z0-9]", "")
 
         ' see if it's now valid.
-        If moNamedFormulaMgr.IsValidName(sCurrentName) Then
+        If moNamedFormulaMgr.IsValidName(sNewName) = False Then
             sNewName = FindNewRuleName("NewCriteria")
-            Return False
+            Return True
         End If
 
         Return True
