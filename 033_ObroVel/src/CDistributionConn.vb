@@ -95,7 +95,13 @@ Friend Class CDistributionConn
     moConnection.KeepAlive = True
     moConnection.ConnectTimeout = 60
     moConnection.Connect()
-    Login()
+    Try
+      Login()
+    Catch
+      moConnection.Disconnect()
+      moConnection = Nothing
+      Throw
+    End Try
 
     ' Always True: every failure surfaces as an exception from the resolve, connect or login
     ' steps.
@@ -110,12 +116,14 @@ Friend Class CDistributionConn
     ' AbortConnect returns True only if a connect thread existed, and then no logout is sent.
     ' Logout only queues its message, and the pause gives the queue time to go out before the
     ' socket closes.
-    If Not AbortConnect() Then Logout() : Thread.Sleep(250)
+    Try
+      If Not AbortConnect() Then Logout() : Thread.Sleep(250)
+    Finally
+      moConnection.Disconnect()
+      moConnection = Nothing
 
-    moConnection.Disconnect()
-    moConnection = Nothing
-
-    mbConnected = False
+      mbConnected = False
+    End Try
   End Sub
 
   ''' <summary>
@@ -195,15 +203,15 @@ Friend Class CDistributionConn
       moHistThread.StopThread()
     End If
 
-    DirectCast(oResult, CNSAsyncResult).CheckForError()
-    oHistResult = DirectCast(oResult, CHistoryResult)
-
     If moHistThread IsNot Nothing Then
       CThreadPool.RemoveThread(moHistThread)
       moHistThread = Nothing
     End If
 
     moHistResult = Nothing
+
+    DirectCast(oResult, CNSAsyncResult).CheckForError()
+    oHistResult = DirectCast(oResult, CHistoryResult)
   End Sub
 
   Public Sub AbortGetHistory()
@@ -236,13 +244,13 @@ Friend Class CDistributionConn
       moQuoteThread.StopThread()
     End If
 
-    DirectCast(oResult, CNSAsyncResult).CheckForError()
-    oQuoteResult = DirectCast(oResult, CQuoteResult)
     If moQuoteThread IsNot Nothing Then
       CThreadPool.RemoveThread(moQuoteThread)
       moQuoteThread = Nothing
     End If
     moQuoteResult = Nothing
+    DirectCast(oResult, CNSAsyncResult).CheckForError()
+    oQuoteResult = DirectCast(oResult, CQuoteResult)
   End Sub
 
   Public Sub AbortGetQuote()
@@ -299,15 +307,16 @@ Friend Class CDistributionConn
       End While
     End If
 
-    DirectCast(oResult, CNSAsyncResult).CheckForError()
-
-    oDownloadResult = DirectCast(oResult, CDownloadQuoteFilesResult)
     If moDownloadThread IsNot Nothing Then
       CThreadPool.RemoveThread(moDownloadThread)
       moDownloadThread = Nothing
     End If
 
     moDownloadResult = Nothing
+
+    DirectCast(oResult, CNSAsyncResult).CheckForError()
+
+    oDownloadResult = DirectCast(oResult, CDownloadQuoteFilesResult)
   End Sub
 
   Public Sub AbortDownloadQuoteFiles()
