@@ -90,8 +90,11 @@ Public Class CEODNSData
         If Not mbConnected Then Exit Sub
         Try
             ' The distribution link is closed before the gateway link.
-            moDistrConn.Disconnect()
-            moGateConn.Disconnect()
+            Try
+                moDistrConn.Disconnect()
+            Finally
+                moGateConn.Disconnect()
+            End Try
             mbConnected = False
             mbCanceled = False
             msStatusMessage = ""
@@ -440,6 +443,7 @@ Public Class CEODNSData
             LogException(ex, True)
             ' Aborting drops the pending gateway connect, so the next login retry starts fresh.
             moGateConn.AbortConnect()
+            moGateConn.Disconnect()
             SetStatusMsg(ex.Message)
             CheckException _
                      (ex _
@@ -465,6 +469,7 @@ Public Class CEODNSData
         Catch ex As Exception
             LogException(ex, True)
             moDistrConn.AbortConnect()
+            moGateConn.Disconnect()
             SetStatusMsg(ex.Message)
             CheckException _
                      (ex _
