@@ -378,6 +378,7 @@ UpdateChangeChecks:
                         mbSuspendRangeChangeEvent = False
                         mbAllowTextChangeEvent = True
                         mbLoadingCriteriaRule = False
+                        Me.ctlRangeFinderTool.ResumeLayout()
                         Exit Sub
 
                     End If
@@ -1007,7 +1008,7 @@ UpdateChangeChecks:
                     OrElse iGroupStartOffset = sTextBefore.Length - 3) _
                     AndAlso (iGroupEndOffset < 0 _
                     OrElse iGroupEndOffset = 3) _
-                    AndAlso sTextBefore.IndexOf(sDecimalSeparator) >= 0) Then
+                    AndAlso sTextAfter.IndexOf(sDecimalSeparator) < 0) Then
                     Return True
                 End If
 
