@@ -265,6 +265,8 @@ Partial Friend Class frmStrategyMain
                 RemoveHandler oBlock.MouseDown, AddressOf BlockMouseDown
                 RemoveHandler oBlock.MouseMove, AddressOf BlockMouseMove
                 RemoveHandler oBlock.DeleteBlock, AddressOf DeleteBlock
+                ' The block may be the one whose event led here, so it is released once that event ends.
+                BeginInvoke(New MethodInvoker(AddressOf oBlock.Dispose))
             Else
                 nCount += 1
             End If
