@@ -45,13 +45,17 @@ Public Class LanguageTests
         Next
     End Sub
 
-    ''' <summary>SMA(2) of the closes 9, 11, 12, 11: -, 10, 11.5, 11.5; the array form agrees.</summary>
+    ''' <summary>SMA(2) of the closes 9, 11, 12, 11: -, 10, 11.5, 11.5; the array form agrees. Maximum(2) and
+    ''' Minimum(2) read the highs and the lows; Chande(2) of the closes covers the last bar.</summary>
     <Fact>
     Public Sub IndicatorOnSymbolEqualsItsArrayForm()
         Dim oSeries As CDP = DailyBars()
         Start(oSeries)
         AssertSeries({0, 10, 11.5, 11.5}, _modIndicators.MovingAverageSimple(2))
         AssertSeries(_modIndicators.MovingAverageSimple(2), _modIndicators.MovingAverageSimple(oSeries.ArrClose(), 2))
+        AssertSeries({0, 12, 13, 13}, _modIndicators.Maximum(2))
+        AssertSeries({0, 8, 9, 10}, _modIndicators.Minimum(2))
+        AssertSeries({0, 0, 100, 0}, _modIndicators.ChandeMomentumOscillator(2))
         Assert.False(_modMain._GetVBAFailure())
     End Sub
 
