@@ -94,6 +94,10 @@ Public Class BradaTiaTests
         Assert.Equal(2, oSignals.NumberOfSignals)
         Assert.True(oSignals.GetNextTrade(0, nEntry, nExit, nNextEntry, nLastExit, fEntry, bLong))
         Assert.Equal({5, 8, True}, New Object() {nEntry, nExit, bLong})
+        ' Zones set for the two signals leave room for more.
+        oSignals.SetPCDChartZone({enuPCDChartZone.PriceChart, enuPCDChartZone.PriceChart})
+        oSignals.AddSignalToPlot(enuSignals.Buy, 9, 1, enuPCDChartZone.enuChartZoneVolumePlot)
+        Assert.Equal(3, oSignals.NumberOfSignals)
     End Sub
 
     <Fact>
@@ -129,6 +133,15 @@ Public Class BradaTiaTests
         tSettings.bFloatingForwadTest = True
         Assert.True(CStrategyBlockUtils.GetOptimizationIntervals(oDaily, tSettings, nBegBT, nLenBT, nBegFT, nLenFT))
         Assert.Equal({1, 4, 5, 5}, {nBegBT, nLenBT, nBegFT, nLenFT})
+
+        ' A back test ending before the data is empty; the fixed forward test keeps its dates.
+        tSettings.dBTFixedStartDate = oDaily.Date(2)
+        tSettings.dBTFixedEndDate = #1/1/2009#
+        tSettings.bFloatingForwadTest = False
+        tSettings.dFTFixedStartDate = oDaily.Date(5)
+        tSettings.dFTFixedEndDate = oDaily.Date(8)
+        Assert.True(CStrategyBlockUtils.GetOptimizationIntervals(oDaily, tSettings, nBegBT, nLenBT, nBegFT, nLenFT))
+        Assert.Equal({0, 0, 5, 4}, {nBegBT, nLenBT, nBegFT, nLenFT})
     End Sub
 
     <Fact>
@@ -143,6 +156,10 @@ Public Class BradaTiaTests
         Assert.Equal(5, CStrategyBlockUtils.ConvertRecord(oWeekly, oDaily, 1, False, False))
         Assert.Equal(9, CStrategyBlockUtils.ConvertRecord(oWeekly, oDaily, 1, False, True))
         Assert.Equal(-1, CStrategyBlockUtils.ConvertRecord(oWeekly, oDaily, 2, False, False))
+        ' Both weeks are all ten days.
+        Dim nStart As Integer = 0, nNum As Integer = 2
+        Assert.True(CStrategyBlockUtils.AdjustInterval(oWeekly, oDaily, nStart, nNum))
+        Assert.Equal({0, 10}, {nStart, nNum})
     End Sub
 
     <Fact>
@@ -162,6 +179,11 @@ Public Class BradaTiaTests
         Assert.False(IntersectLineLine(Pt(0, 0), Pt(1, 1), Pt(0, 4), Pt(4, 0), tyIP))
         Assert.True(IntersectRayRay(Pt(0, 0), Pt(1, 1), Pt(0, 4), Pt(4, 0), tyIP))
         Assert.Equal({2.0, 2.0}, {tyIP.dX, tyIP.dY})
+
+        ' A line clipped to a rectangle: the first end is the crossing nearer the line's first point.
+        Dim tyA, tyB As TypePoint
+        Assert.True(IntersectLineRect(Pt(1, -5), Pt(3, 15), Pt(0, 0), Pt(100, 10), tyA, tyB))
+        Assert.Equal({1.5, 0.0, 2.5, 10.0}, {tyA.dX, tyA.dY, tyB.dX, tyB.dY})
     End Sub
 
     Private Shared Function Pt(ByVal dX As Double, ByVal dY As Double) As TypePoint

@@ -129,6 +129,13 @@ Public Class BrokerageTests
         moManager.TradeProcessor.LoadAllUsers()
         Dim oUser As CTradeProcessorUser = moManager.TradeProcessor.mcolUsers(4711)
         Assert.Equal({"Copier", "50000", "50", "False", "True"}, {oUser.msName, CStr(oUser.mdClientAccountSize), CStr(oUser.mfPercAllocation), CStr(oUser.mbAuthorizedStocks), CStr(oUser.mbAuthorizedFutures)})
+        Using oIni As New BradaTia.CIni(CDBUtils.BrokerageDBPath, CDBUtils.INITableName)
+            oIni.SaveData("TradeProcessor", "NumUsers", 2)
+            oIni.SaveData("TradeProcessor", "User_0", 999)
+            oIni.SaveData("TradeProcessor", "User_1", 4711)
+        End Using
+        moManager.TradeProcessor.LoadAllUsers()
+        Assert.True(moManager.TradeProcessor.mcolUsers.ContainsKey(4711))
         Using frm As New frmTradeProcessorServer
             frm.Show()
             Assert.Equal("4711", frm.lvwUsers.Items(0).Text)

@@ -317,6 +317,7 @@ Public Class MainWindowTests
                 Assert.Equal("Close > Open", oArea.Rule(0))
                 Assert.Equal("Current", oArea.Symbol(0))
                 Assert.Equal(Color.Green.ToArgb(), oArea.Color(0).ToArgb())
+                oTemplate.SetPlots(colPlots)
                 Assert.False(oTemplate.Dirty)
             End Using
 
@@ -324,12 +325,15 @@ Public Class MainWindowTests
                 oOld.SaveData("Template", "Version", 1)
                 oOld.SaveData("Plot_0", "ProgID", "OTIndi2008.CWILLR")
                 oOld.SaveData("Plot_1", "ProgID", "NSGMMA2008.CGMMA")
+                oOld.SaveData("Plot_2", "ProgID", "otindi2008.CWILLR")
+                oOld.SaveData("Plot_3", "ProgID", "nssystems2008.CSys")
+                oOld.SaveData("Plots", "NumPlots", 4)
             End Using
             Using oTemplate As New CChartTemplate(sPath)
                 Dim colPlots As New CPlotTemplateCollectionCore
                 oTemplate.Load()
                 oTemplate.GetPlots(colPlots)
-                Assert.Equal(New String() {"OTGMMA2009.CGMMA", "OTIndi2009.CWILLR"}, colPlots.Values.Cast(Of CPlotTemplate)().Select(Function(o) o.ProgID).OrderBy(Function(s) s).ToArray())
+                Assert.Equal(New String() {"OTGMMA2009.CGMMA", "OTIndi2009.CWILLR", "OTIndi2009.CWILLR", "OTSystems2009.CSys"}, colPlots.Values.Cast(Of CPlotTemplate)().Select(Function(o) o.ProgID).OrderBy(Function(s) s).ToArray())
                 Assert.True(oTemplate.Dirty)
             End Using
         Finally

@@ -42,6 +42,18 @@ Public Class PriceSeriesTests
         Assert.Equal(15.0F, oDP.ArrHigh()(3))
     End Sub
 
+    ''' <summary>
+    ''' Two incoming bars of one day merge into one, which keeps the later bar's open interest.
+    ''' </summary>
+    <Fact>
+    Public Sub BarsOfOneDayMergeWithTheirOpenInterest()
+        Dim oDP As CDP = NewDP(enuPeriodicity.Daily)
+        oDP.AddBarsToDP(4, {10, 10, 11, 12}, {11, 11, 12, 13}, {9, 9, 10, 11}, {10, 10, 11, 12}, {100, 100, 100, 100}, {mdDay0, mdDay0, mdDay0.AddDays(1), mdDay0.AddDays(2)}, {1, 2, 3, 4})
+
+        Assert.Equal(3, oDP.NumRec)
+        Assert.Equal(New Single() {2, 3, 4}, New Single() {oDP.OpenInt(0), oDP.OpenInt(1), oDP.OpenInt(2)})
+    End Sub
+
     <Fact>
     Public Sub TicksBecomeBarsOfTheCompression()
         Dim oDP As CDP = NewDP(enuPeriodicity.Intraday, 5)
@@ -94,6 +106,9 @@ Public Class PriceSeriesTests
         Assert.Equal(12.0F, oSpread.Close(0))
         Assert.Equal(600.0F, oSpread.Volume(0))
         Assert.Equal("AAA-BBB", oSpread.Symbol)
+        ' B / A (operator 6) over a week in which A traded nothing has no volume.
+        oDP1.AddBar(mdDay0.AddDays(35), 5, 115, 117, 113, 116, 0, 0, True)
+        Assert.Equal(0.0F, CDP.CreateSpreadDP(oDP1, oDP2, "BBB/AAA", enuSymbolType.Spread, enuPeriodicity.Weekly, 6, 1, 1, Nothing).Volume(4))
     End Sub
 
     <Fact>

@@ -109,8 +109,13 @@ Public Class ProcessTests
             Dim oRTData As IOTRTData = Nothing
             goOTProcessCallback = New CProcessCallback(New CSecurity) With {.DPMgr = oMgr}
             goDataServer = goOTProcessCallback
+            ' A symbol already updated to its last bar, with that bar's prices, keeps that date when the series loads.
+            Dim oSymbol As CSymbol = New CSymbol().GetConfirmSymbol("PTA", "US", "NYSE", enuSymbolType.enuSymbolTypeStock, tSymbol, False)
+            oSymbol.SetField("Updated", oDP.Date(2)) : oSymbol.SetField("Open", 11.5F) : oSymbol.SetField("High", 13.0F)
+            oSymbol.SetField("Low", 11.0F) : oSymbol.SetField("Close", 12.5F) : oSymbol.SetField("Volume", 300.0F)
             Assert.Equal(3, oMgr.GetDataReference("PTA", "US", "NYSE", enuSymbolType.enuSymbolTypeStock, tSymbol, enuPeriodicity.Daily, 1, False, oRTData).NumRec)
             oMgr.FreeDataReference(oRTData)
+            Assert.Equal(oDP.Date(2), goDataSymbolObject.GetFieldDate("Updated"))
             ' Its weekly series is the daily bars in one week, with the symbol's profit data.
             Dim oWeekly As CDP = oMgr.GetDataReference("PTA", "US", "NYSE", enuSymbolType.enuSymbolTypeStock, tSymbol, enuPeriodicity.Weekly, 1, False, oRTData)
             Assert.Equal(1, oWeekly.NumRec)

@@ -265,6 +265,12 @@ Public Class StrategyFinderTests
                 oForm.c1cOutput3D.Draw(g, New Rectangle(0, 0, 400, 300))
                 Assert.NotEqual(Color.White.ToArgb(), oBitmap.GetPixel(200, 150).ToArgb())
             End Using
+            oForm.Experiment(1).fMin = 10
+            oForm.Experiment(1).fMax = 10
+            oForm.Experiment(1).fIncrement = 0
+            oForm.Experiment.SaveExperiment(True)
+            oForm.cmdRun.PerformClick()
+            Assert.Equal(1, oForm.c1cOutput3D.ChartGroups(0).ChartData.SetGrid.Values.GetLength(1))
         Finally
             oForm.Close()
         End Try
