@@ -196,14 +196,14 @@ Public Class WebServicesTests
     ''' <summary>
     ''' The FOLIOfn service's stand-in on a user (ann, pw1) whose account A1 holds $6000 cash and folio F1
     ''' (Growth) of IBM and MSFT, $1000 each; the account window opened as the program opens it,
-    ''' and the login tried with sPassword.
+    ''' and the login tried with sPassword. sAccount and sFolio are added to the user's accounts and to the folios.
     ''' </summary>
-    Private Function LogIn(ByVal sPassword As String) As frmFolioView
+    Private Function LogIn(ByVal sPassword As String, Optional ByVal sAccount As String = "", Optional ByVal sFolio As String = "") As frmFolioView
         File.WriteAllText(Path.Combine(msData, "folio.xml"), "<folioData xmlns=""http://foliofn.com/ws""><user loginId=""ann"" password=""pw1"">" & _
-            "<account accountNumber=""A1"" accountName=""Ann""><cash>6000</cash><folios><folioNumber>F1</folioNumber></folios></account></user>" & _
+            "<account accountNumber=""A1"" accountName=""Ann""><cash>6000</cash><folios><folioNumber>F1</folioNumber></folios></account>" & sAccount & "</user>" & _
             "<folio><folioName>Growth</folioName><folioNumber>F1</folioNumber><accountNumber>A1</accountNumber><holdings>" & _
             "<holding symbol=""IBM"" companyName=""IBM Corp"" quantity=""10"" costBasis=""900"" price=""100"" weight=""50"" />" & _
-            "<holding symbol=""MSFT"" companyName=""Microsoft"" quantity=""20"" costBasis=""1200"" price=""50"" weight=""50"" /></holdings></folio></folioData>")
+            "<holding symbol=""MSFT"" companyName=""Microsoft"" quantity=""20"" costBasis=""1200"" price=""50"" weight=""50"" /></holdings></folio>" & sFolio & "</folioData>")
         StartFolioServer()
         Dim sIni As String = Path.Combine(msData, "ot.otd")
         Dim oIni As New BradaTia.CIni(sIni, "FolioFN")
@@ -253,10 +253,19 @@ Public Class WebServicesTests
         Dim oView As frmFolioView = LogIn("wrong")
         Assert.Contains("Login Failure", oView.lblStatus.Text)
         Assert.Null(oView.grdAccounts.DataSource)
+
+        ' A fault whose message comes in parts is reported once.
+        Dim sError As String = Nothing
+        Dim oFault As New Microsoft.Web.Services3.SoapEnvelope
+        oFault.LoadXml("<Envelope><Body><Fault><message><a>Folio </a><b>closed</b></message></Fault></Body></Envelope>")
+        Call New CFOLIOfnAssertion("ann", "pw1", Sub(s) sError = s).CreateClientInputFilter(Nothing).ProcessMessage(oFault)
+        Assert.Equal("Folio closed" & vbCrLf, sError)
     End Sub
 
     <Fact>
     Public Sub FolioViewShowsAccountsFoliosAndHoldings()
+        Dim oIni As New BradaTia.CIni(Path.Combine(msData, "ot.otd"), "FolioFN")
+        oIni.SaveData("FolioFN Options", "SaveLogin", True)
         Dim oView As frmFolioView = LogIn("pw1")
         Assert.Equal("A1", Shown(oView.grdAccounts, "Account Number"))
         Assert.Equal("8000", Shown(oView.grdAccounts, "Total Value"))
@@ -264,6 +273,18 @@ Public Class WebServicesTests
         Assert.Equal("IBM,MSFT", Shown(oView.grdHoldings, "Symbol"))
         Assert.Equal("12.5,12.5", Shown(oView.grdHoldings, "Current %"))
         Assert.Contains("SetPositionInFL(IBM,", moFocusList.Calls(0))
+        Assert.Equal("pw1", oIni.LoadData("FolioFN", "Password", ""))
+        oIni.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' With a second account A2 ($1000 cash, folio F2 of IBM $1000), folio F1 holds 25 % of A1's $8000.
+    ''' </summary>
+    <Fact>
+    Public Sub FolioShareIsTakenOfItsOwnAccount()
+        Dim oView As frmFolioView = LogIn("pw1", "<account accountNumber=""A2"" accountName=""Bob""><cash>1000</cash><folios><folioNumber>F2</folioNumber></folios></account>", _
+            "<folio><folioName>Income</folioName><folioNumber>F2</folioNumber><accountNumber>A2</accountNumber><holdings><holding symbol=""IBM"" quantity=""10"" price=""100"" /></holdings></folio>")
+        Assert.Equal("25", Shown(oView.grdFolios, "Asset %"))
     End Sub
 
     <Fact>
