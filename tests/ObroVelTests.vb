@@ -131,6 +131,14 @@ Public Class ObroVelTests
             oForm.ctlRange.FieldShortName = "PE"
             oForm.ctlRange.UpperValue = 20
             oForm.ctlRange.LowerValue = 5.5D
+            ' The group separator may be typed inside a whole number.
+            Dim oBox As TextBox = oForm.ctlRange.GetType().GetProperty("txtUpperValue", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(oForm.ctlRange)
+            Dim sText As String = oBox.Text
+            oBox.Text = "1234" : oBox.SelectionStart = 1
+            Dim oKey As New KeyPressEventArgs(Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberGroupSeparator(0))
+            GetType(TextBox).GetMethod("OnKeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(oBox, {oKey})
+            Assert.False(oKey.Handled)
+            oBox.Text = sText
             oForm.cmdOK.PerformClick()
             Assert.Equal(DialogResult.OK, oForm.DialogResult)
         End Using
