@@ -39,46 +39,46 @@ Public MustInherit Class CIndicatorLibBase
 #Region "Moving averages, highs and lows"
 
   Public Function indSimpleMovAvg(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afInput() As Single, ByVal nPeriods As Integer, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nPeriods}, afInput) Then Return False
-    afOutput = Sma(afInput, nStart, e, nPeriods) : Return True
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nPeriods}, afInput) Then Return False
+    afOutput = Sma(afInput, nStart, nEnd, nPeriods) : Return True
   End Function
 
   ''' <summary>Seeded with the first bar's value: EMA = EMA + 2 / (nPeriods + 1) * (value - EMA).</summary>
   Public Function indExpMovAvg(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afInput() As Single, ByVal nPeriods As Integer, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nPeriods}, afInput) Then Return False
-    afOutput = Ema(afInput, nStart, e, nPeriods) : Return True
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nPeriods}, afInput) Then Return False
+    afOutput = Ema(afInput, nStart, nEnd, nPeriods) : Return True
   End Function
 
   Public Function indWeightedMovAvg(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afInput() As Single, ByVal nPeriods As Integer, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nPeriods}, afInput) Then Return False
-    afOutput = Win(afInput, nStart, e, nPeriods, Function(x, i0, i1) Enumerable.Range(i0, i1 - i0 + 1).Sum(Function(i) CDbl(x(i)) * (i - i0 + 1)) / ((i1 - i0 + 1) * (i1 - i0 + 2) / 2))
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nPeriods}, afInput) Then Return False
+    afOutput = Win(afInput, nStart, nEnd, nPeriods, Function(x, i0, i1) Enumerable.Range(i0, i1 - i0 + 1).Sum(Function(i) CDbl(x(i)) * (i - i0 + 1)) / ((i1 - i0 + 1) * (i1 - i0 + 2) / 2))
     Return True
   End Function
 
   ''' <summary>A simple average of a simple average, each over (nPeriods + 2) \ 2 bars.</summary>
   Public Function indTriangularMovingAverage(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afInput() As Single, ByVal nPeriods As Integer, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer, n As Integer = (nPeriods + 2) \ 2
-    If Bad(nStart, nCount, e, {nPeriods}, afInput) Then Return False
-    afOutput = Sma(Sma(afInput, nStart, e, n), nStart + n - 1, e, n) : Return True
+    Dim nEnd As Integer, n As Integer = (nPeriods + 2) \ 2
+    If Bad(nStart, nCount, nEnd, {nPeriods}, afInput) Then Return False
+    afOutput = Sma(Sma(afInput, nStart, nEnd, n), nStart + n - 1, nEnd, n) : Return True
   End Function
 
   ''' <summary>EMA of value + (value - value (nPeriods - 1) \ 2 bars ago).</summary>
   Public Function indZeroLagExponentialMovingAverage(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afInput() As Single, ByVal nPeriods As Integer, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer, nLag As Integer = (nPeriods - 1) \ 2
-    If Bad(nStart, nCount, e, {nPeriods}, afInput) Then Return False
-    afOutput = Ema(Each1(afInput.Length, nStart + nLag, e, Function(i) 2 * afInput(i) - afInput(i - nLag)), nStart + nLag, e, nPeriods) : Return True
+    Dim nEnd As Integer, nLag As Integer = (nPeriods - 1) \ 2
+    If Bad(nStart, nCount, nEnd, {nPeriods}, afInput) Then Return False
+    afOutput = Ema(Each1(afInput.Length, nStart + nLag, nEnd, Function(i) 2 * afInput(i) - afInput(i - nLag)), nStart + nLag, nEnd, nPeriods) : Return True
   End Function
 
   ''' <summary>Kaufman's adaptive average: efficiency ratio over nEffPeriods scales the smoothing between the fast and slow constants.</summary>
   Public Function indMovingAverageAdaptive(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afInput() As Single, ByVal nFastPeriods As Integer, ByVal nSlowPeriods As Integer, ByVal nEffPeriods As Integer, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nFastPeriods, nSlowPeriods, nEffPeriods}, afInput) Then Return False
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nFastPeriods, nSlowPeriods, nEffPeriods}, afInput) Then Return False
     Dim fFast As Double = 2 / (nFastPeriods + 1), fSlow As Double = 2 / (nSlowPeriods + 1), d As Double = 0
     afOutput = New Single(afInput.Length - 1) {}
-    For i As Integer = nStart + nEffPeriods To e
+    For i As Integer = nStart + nEffPeriods To nEnd
       Dim fVol As Double = 0
       For j As Integer = i - nEffPeriods + 1 To i : fVol += Abs(afInput(j) - afInput(j - 1)) : Next
       Dim fSC As Double = (Q(Abs(afInput(i) - afInput(i - nEffPeriods)), fVol) * (fFast - fSlow) + fSlow) ^ 2
@@ -88,15 +88,15 @@ Public MustInherit Class CIndicatorLibBase
   End Function
 
   Public Function indHighestHigh(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afInput() As Single, ByVal nPeriods As Integer, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nPeriods}, afInput) Then Return False
-    afOutput = Win(afInput, nStart, e, nPeriods, AddressOf Hi) : Return True
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nPeriods}, afInput) Then Return False
+    afOutput = Win(afInput, nStart, nEnd, nPeriods, AddressOf Hi) : Return True
   End Function
 
   Public Function indLowestLow(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afInput() As Single, ByVal nPeriods As Integer, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nPeriods}, afInput) Then Return False
-    afOutput = Win(afInput, nStart, e, nPeriods, AddressOf Lo) : Return True
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nPeriods}, afInput) Then Return False
+    afOutput = Win(afInput, nStart, nEnd, nPeriods, AddressOf Lo) : Return True
   End Function
 
   ''' <summary>The highest value of the last nDaysBack bars, or Nothing on failure.</summary>
@@ -112,20 +112,20 @@ Public MustInherit Class CIndicatorLibBase
 
   ''' <summary>Upper band the highest high, lower band the lowest low of nPeriods bars, both moved nOffset bars forward.</summary>
   Public Function indDonchianChannels(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal nPeriods As Integer, ByVal nOffset As Integer, ByRef afUpper() As Single, ByRef afLower() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nPeriods}, afHigh, afLow) Then Return False
-    afUpper = Shift(Win(afHigh, nStart, e, nPeriods, AddressOf Hi), nStart + nPeriods - 1, e, nOffset)
-    afLower = Shift(Win(afLow, nStart, e, nPeriods, AddressOf Lo), nStart + nPeriods - 1, e, nOffset)
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nPeriods}, afHigh, afLow) Then Return False
+    afUpper = Shift(Win(afHigh, nStart, nEnd, nPeriods, AddressOf Hi), nStart + nPeriods - 1, nEnd, nOffset)
+    afLower = Shift(Win(afLow, nStart, nEnd, nPeriods, AddressOf Lo), nStart + nPeriods - 1, nEnd, nOffset)
     Return True
   End Function
 
   ''' <summary>Average of the highs plus fPctAbove percent and of the lows minus fPctBelow percent, moved nOffset bars forward.</summary>
   Public Function indMovingAverageEnvelope(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal nPeriods As Integer, ByVal nOffset As Integer, ByVal fPctAbove As Single, ByVal fPctBelow As Single, ByRef afUpper() As Single, ByRef afLower() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nPeriods}, afHigh, afLow) Then Return False
-    Dim afH() As Single = Sma(afHigh, nStart, e, nPeriods), afL() As Single = Sma(afLow, nStart, e, nPeriods), n0 As Integer = nStart + nPeriods - 1
-    afUpper = Shift(Each1(afHigh.Length, n0, e, Function(i) afH(i) * (1 + fPctAbove / 100)), n0, e, nOffset)
-    afLower = Shift(Each1(afHigh.Length, n0, e, Function(i) afL(i) * (1 - fPctBelow / 100)), n0, e, nOffset)
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nPeriods}, afHigh, afLow) Then Return False
+    Dim afH() As Single = Sma(afHigh, nStart, nEnd, nPeriods), afL() As Single = Sma(afLow, nStart, nEnd, nPeriods), n0 As Integer = nStart + nPeriods - 1
+    afUpper = Shift(Each1(afHigh.Length, n0, nEnd, Function(i) afH(i) * (1 + fPctAbove / 100)), n0, nEnd, nOffset)
+    afLower = Shift(Each1(afHigh.Length, n0, nEnd, Function(i) afL(i) * (1 - fPctBelow / 100)), n0, nEnd, nOffset)
     Return True
   End Function
 
@@ -136,16 +136,16 @@ Public MustInherit Class CIndicatorLibBase
 
   ''' <summary>The middle of the highest and lowest value of nPeriods bars.</summary>
   Public Function indMidPoint(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal nPeriods As Integer, ByVal afInput() As Single, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nEnd - nStart + 1, e, {nPeriods}, afInput) Then Return False
-    afOutput = Win(afInput, nStart, e, nPeriods, Function(x, i0, i1) (Hi(x, i0, i1) + Lo(x, i0, i1)) / 2) : Return True
+    Dim nLast As Integer
+    If Bad(nStart, nEnd - nStart + 1, nLast, {nPeriods}, afInput) Then Return False
+    afOutput = Win(afInput, nStart, nLast, nPeriods, Function(x, i0, i1) (Hi(x, i0, i1) + Lo(x, i0, i1)) / 2) : Return True
   End Function
 
   ''' <summary>The average of all bars from the start up to each bar.</summary>
   Public Function indRunningAveragePrice(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afInput() As Single, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {}, afInput) Then Return False
-    afOutput = Each1(afInput.Length, nStart, e, Function(i) Mean(afInput, nStart, i)) : Return True
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {}, afInput) Then Return False
+    afOutput = Each1(afInput.Length, nStart, nEnd, Function(i) Mean(afInput, nStart, i)) : Return True
   End Function
 
 #End Region
@@ -154,17 +154,17 @@ Public MustInherit Class CIndicatorLibBase
 
   ''' <summary>Wilder's RSI: 100 - 100 / (1 + average gain / average loss), both Wilder-smoothed over nPeriods changes.</summary>
   Public Function indRelStrengthIndex(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afInput() As Single, ByVal nPeriods As Integer, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nPeriods}, afInput) Then Return False
-    Dim afUp() As Single = Wild(Each1(afInput.Length, nStart + 1, e, Function(i) Max(afInput(i) - afInput(i - 1), 0)), nStart + 1, e, nPeriods)
-    Dim afDn() As Single = Wild(Each1(afInput.Length, nStart + 1, e, Function(i) Max(afInput(i - 1) - afInput(i), 0)), nStart + 1, e, nPeriods)
-    afOutput = Each1(afInput.Length, nStart + nPeriods, e, Function(i) If(afDn(i) = 0, 100, 100 - 100 / (1 + afUp(i) / afDn(i)))) : Return True
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nPeriods}, afInput) Then Return False
+    Dim afUp() As Single = Wild(Each1(afInput.Length, nStart + 1, nEnd, Function(i) Max(afInput(i) - afInput(i - 1), 0)), nStart + 1, nEnd, nPeriods)
+    Dim afDn() As Single = Wild(Each1(afInput.Length, nStart + 1, nEnd, Function(i) Max(afInput(i - 1) - afInput(i), 0)), nStart + 1, nEnd, nPeriods)
+    afOutput = Each1(afInput.Length, nStart + nPeriods, nEnd, Function(i) If(afDn(i) = 0, 100, 100 - 100 / (1 + afUp(i) / afDn(i)))) : Return True
   End Function
 
   Public Function indMACD(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afInput() As Single, ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nPeriods1, nPeriods2}, afInput) Then Return False
-    afOutput = Diff(Ema(afInput, nStart, e, nPeriods1), Ema(afInput, nStart, e, nPeriods2), nStart, e) : Return True
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nPeriods1, nPeriods2}, afInput) Then Return False
+    afOutput = Diff(Ema(afInput, nStart, nEnd, nPeriods1), Ema(afInput, nStart, nEnd, nPeriods2), nStart, nEnd) : Return True
   End Function
 
   ''' <summary>MACD less its nPeriods3 EMA.</summary>
@@ -176,9 +176,9 @@ Public MustInherit Class CIndicatorLibBase
 
   ''' <summary>Difference of the nPeriods1 and nPeriods2 simple averages.</summary>
   Public Function indPriceOscillator(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afInput() As Single, ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nPeriods1, nPeriods2}, afInput) Then Return False
-    afOutput = Diff(Sma(afInput, nStart, e, nPeriods1), Sma(afInput, nStart, e, nPeriods2), nStart + Max(nPeriods1, nPeriods2) - 1, e) : Return True
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nPeriods1, nPeriods2}, afInput) Then Return False
+    afOutput = Diff(Sma(afInput, nStart, nEnd, nPeriods1), Sma(afInput, nStart, nEnd, nPeriods2), nStart + Max(nPeriods1, nPeriods2) - 1, nEnd) : Return True
   End Function
 
   ''' <summary>Difference of the nPeriods1 and nPeriods2 simple averages of volume.</summary>
@@ -188,99 +188,99 @@ Public MustInherit Class CIndicatorLibBase
 
   ''' <summary>100 * (EMA(nPeriods1) - EMA(nPeriods2)) / EMA(nPeriods2) of volume.</summary>
   Public Function indPercentageVolumeOscillator(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afVolume() As Single, ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nPeriods1, nPeriods2}, afVolume) Then Return False
-    Dim afF() As Single = Ema(afVolume, nStart, e, nPeriods1), afS() As Single = Ema(afVolume, nStart, e, nPeriods2)
-    afOutput = Each1(afVolume.Length, nStart, e, Function(i) 100 * Q(afF(i) - afS(i), afS(i))) : Return True
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nPeriods1, nPeriods2}, afVolume) Then Return False
+    Dim afF() As Single = Ema(afVolume, nStart, nEnd, nPeriods1), afS() As Single = Ema(afVolume, nStart, nEnd, nPeriods2)
+    afOutput = Each1(afVolume.Length, nStart, nEnd, Function(i) 100 * Q(afF(i) - afS(i), afS(i))) : Return True
   End Function
 
   ''' <summary>Value less the value nPeriods bars before.</summary>
   Public Function indMomentum(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afInput() As Single, ByVal nPeriods As Integer, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nPeriods}, afInput) Then Return False
-    afOutput = Each1(afInput.Length, nStart + nPeriods, e, Function(i) afInput(i) - afInput(i - nPeriods)) : Return True
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nPeriods}, afInput) Then Return False
+    afOutput = Each1(afInput.Length, nStart + nPeriods, nEnd, Function(i) afInput(i) - afInput(i - nPeriods)) : Return True
   End Function
 
   ''' <summary>Percent change over nPeriods bars.</summary>
   Public Function indPriceRateOfChange(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afInput() As Single, ByVal nPeriods As Integer, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nPeriods}, afInput) Then Return False
-    afOutput = Each1(afInput.Length, nStart + nPeriods, e, Function(i) 100 * Q(afInput(i) - afInput(i - nPeriods), afInput(i - nPeriods))) : Return True
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nPeriods}, afInput) Then Return False
+    afOutput = Each1(afInput.Length, nStart + nPeriods, nEnd, Function(i) 100 * Q(afInput(i) - afInput(i - nPeriods), afInput(i - nPeriods))) : Return True
   End Function
 
   ''' <summary>Chande: 100 * (sum of gains - sum of losses) / (sum of gains + sum of losses) over nPeriods changes.</summary>
   Public Function indChandeMomentumOscillator(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal nPeriods As Integer, ByVal afInput() As Single, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nEnd - nStart + 1, e, {nPeriods}, afInput) Then Return False
-    Dim afChg() As Single = Each1(afInput.Length, nStart + 1, e, Function(i) afInput(i) - afInput(i - 1))
-    afOutput = Win(afChg, nStart + 1, e, nPeriods, Function(x, i0, i1) 100 * Q(Tot(x, i0, i1), Enumerable.Range(i0, i1 - i0 + 1).Sum(Function(i) Abs(x(i))))) : Return True
+    Dim nLast As Integer
+    If Bad(nStart, nEnd - nStart + 1, nLast, {nPeriods}, afInput) Then Return False
+    Dim afChg() As Single = Each1(afInput.Length, nStart + 1, nLast, Function(i) afInput(i) - afInput(i - 1))
+    afOutput = Win(afChg, nStart + 1, nLast, nPeriods, Function(x, i0, i1) 100 * Q(Tot(x, i0, i1), Enumerable.Range(i0, i1 - i0 + 1).Sum(Function(i) Abs(x(i))))) : Return True
   End Function
 
   ''' <summary>Value (nPeriods \ 2 + 1) bars before less the nPeriods simple average.</summary>
   Public Function indDetrendedPriceOscillator(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afInput() As Single, ByVal nPeriods As Integer, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer, nBack As Integer = nPeriods \ 2 + 1
-    If Bad(nStart, nCount, e, {nPeriods}, afInput) Then Return False
-    Dim afMA() As Single = Sma(afInput, nStart, e, nPeriods)
-    afOutput = Each1(afInput.Length, nStart + Max(nPeriods - 1, nBack), e, Function(i) afInput(i - nBack) - afMA(i)) : Return True
+    Dim nEnd As Integer, nBack As Integer = nPeriods \ 2 + 1
+    If Bad(nStart, nCount, nEnd, {nPeriods}, afInput) Then Return False
+    Dim afMA() As Single = Sma(afInput, nStart, nEnd, nPeriods)
+    afOutput = Each1(afInput.Length, nStart + Max(nPeriods - 1, nBack), nEnd, Function(i) afInput(i - nBack) - afMA(i)) : Return True
   End Function
 
   ''' <summary>Aroon over nPeriods + 1 bars: up and down are 100 * (nPeriods - bars since the highest / lowest) / nPeriods, the oscillator up less down.</summary>
   Public Function indAroonOscillator(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afInput() As Single, ByVal nPeriods As Integer, ByRef afUp() As Single, ByRef afDown() As Single, ByRef afOscillator() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nPeriods}, afInput) Then Return False
-    afUp = Win(afInput, nStart, e, nPeriods + 1, Function(x, i0, i1) 100 * (nPeriods - i1 + Enumerable.Range(i0, i1 - i0 + 1).Last(Function(i) x(i) = Hi(x, i0, i1))) / nPeriods)
-    afDown = Win(afInput, nStart, e, nPeriods + 1, Function(x, i0, i1) 100 * (nPeriods - i1 + Enumerable.Range(i0, i1 - i0 + 1).Last(Function(i) x(i) = Lo(x, i0, i1))) / nPeriods)
-    afOscillator = Diff(afUp, afDown, nStart + nPeriods, e) : Return True
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nPeriods}, afInput) Then Return False
+    afUp = Win(afInput, nStart, nEnd, nPeriods + 1, Function(x, i0, i1) 100 * (nPeriods - i1 + Enumerable.Range(i0, i1 - i0 + 1).Last(Function(i) x(i) = Hi(x, i0, i1))) / nPeriods)
+    afDown = Win(afInput, nStart, nEnd, nPeriods + 1, Function(x, i0, i1) 100 * (nPeriods - i1 + Enumerable.Range(i0, i1 - i0 + 1).Last(Function(i) x(i) = Lo(x, i0, i1))) / nPeriods)
+    afOscillator = Diff(afUp, afDown, nStart + nPeriods, nEnd) : Return True
   End Function
 
   ''' <summary>TRIX: percent change of the triple-smoothed EMA.</summary>
   Public Function indTrix(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afInput() As Single, ByVal nPeriods As Integer, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nPeriods}, afInput) Then Return False
-    Dim afT() As Single = Ema(Ema(Ema(afInput, nStart, e, nPeriods), nStart, e, nPeriods), nStart, e, nPeriods)
-    afOutput = Each1(afInput.Length, nStart + 1, e, Function(i) 100 * Q(afT(i) - afT(i - 1), afT(i - 1))) : Return True
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nPeriods}, afInput) Then Return False
+    Dim afT() As Single = Ema(Ema(Ema(afInput, nStart, nEnd, nPeriods), nStart, nEnd, nPeriods), nStart, nEnd, nPeriods)
+    afOutput = Each1(afInput.Length, nStart + 1, nEnd, Function(i) 100 * Q(afT(i) - afT(i - 1), afT(i - 1))) : Return True
   End Function
 
   ''' <summary>Change of the triple-smoothed EMA from the bar before, in price units.</summary>
   Public Function indTrixMomentum(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afInput() As Single, ByVal nPeriods As Integer, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nPeriods}, afInput) Then Return False
-    Dim afT() As Single = Ema(Ema(Ema(afInput, nStart, e, nPeriods), nStart, e, nPeriods), nStart, e, nPeriods)
-    afOutput = Each1(afInput.Length, nStart + 1, e, Function(i) afT(i) - afT(i - 1)) : Return True
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nPeriods}, afInput) Then Return False
+    Dim afT() As Single = Ema(Ema(Ema(afInput, nStart, nEnd, nPeriods), nStart, nEnd, nPeriods), nStart, nEnd, nPeriods)
+    afOutput = Each1(afInput.Length, nStart + 1, nEnd, Function(i) afT(i) - afT(i - 1)) : Return True
   End Function
 
   ''' <summary>Trend intensity: of the deviations from the nPeriods1 average over the last nPeriods2 bars, the share above it, in percent.</summary>
   Public Function indTrendIntensityIndex(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afInput() As Single, ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nPeriods1, nPeriods2}, afInput) Then Return False
-    Dim afDev() As Single = Diff(afInput, Sma(afInput, nStart, e, nPeriods1), nStart + nPeriods1 - 1, e)
-    afOutput = Win(afDev, nStart + nPeriods1 - 1, e, nPeriods2, Function(x, i0, i1) 100 * Q(Enumerable.Range(i0, i1 - i0 + 1).Sum(Function(i) Max(x(i), 0)), Enumerable.Range(i0, i1 - i0 + 1).Sum(Function(i) Abs(x(i)))))
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nPeriods1, nPeriods2}, afInput) Then Return False
+    Dim afDev() As Single = Diff(afInput, Sma(afInput, nStart, nEnd, nPeriods1), nStart + nPeriods1 - 1, nEnd)
+    afOutput = Win(afDev, nStart + nPeriods1 - 1, nEnd, nPeriods2, Function(x, i0, i1) 100 * Q(Enumerable.Range(i0, i1 - i0 + 1).Sum(Function(i) Max(x(i), 0)), Enumerable.Range(i0, i1 - i0 + 1).Sum(Function(i) Abs(x(i)))))
     Return True
   End Function
 
   ''' <summary>Vertical horizontal filter: (highest - lowest) / sum of absolute changes over nPeriods.</summary>
   Public Function indVerticalHorizontalFilter(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afInput() As Single, ByVal nPeriods As Integer, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nPeriods}, afInput) Then Return False
-    Dim afChg() As Single = Each1(afInput.Length, nStart + 1, e, Function(i) Abs(afInput(i) - afInput(i - 1)))
-    afOutput = Each1(afInput.Length, nStart + nPeriods, e, Function(i) Q(Hi(afInput, i - nPeriods + 1, i) - Lo(afInput, i - nPeriods + 1, i), Tot(afChg, i - nPeriods + 1, i)))
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nPeriods}, afInput) Then Return False
+    Dim afChg() As Single = Each1(afInput.Length, nStart + 1, nEnd, Function(i) Abs(afInput(i) - afInput(i - 1)))
+    afOutput = Each1(afInput.Length, nStart + nPeriods, nEnd, Function(i) Q(Hi(afInput, i - nPeriods + 1, i) - Lo(afInput, i - nPeriods + 1, i), Tot(afChg, i - nPeriods + 1, i)))
     Return True
   End Function
 
   ''' <summary>Number of times the value crossed its nPeriods simple average within the last nLookBack bars.</summary>
   Public Function indMACrossOverCount(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afInput() As Single, ByVal nPeriods As Integer, ByVal nLookBack As Integer, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nPeriods, nLookBack}, afInput) Then Return False
-    Dim afMA() As Single = Sma(afInput, nStart, e, nPeriods)
-    Dim afX() As Single = Each1(afInput.Length, nStart + nPeriods, e, Function(i) If((afInput(i) > afMA(i)) <> (afInput(i - 1) > afMA(i - 1)), 1, 0))
-    afOutput = Win(afX, nStart + nPeriods, e, nLookBack, AddressOf Tot) : Return True
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nPeriods, nLookBack}, afInput) Then Return False
+    Dim afMA() As Single = Sma(afInput, nStart, nEnd, nPeriods)
+    Dim afX() As Single = Each1(afInput.Length, nStart + nPeriods, nEnd, Function(i) If((afInput(i) > afMA(i)) <> (afInput(i - 1) > afMA(i - 1)), 1, 0))
+    afOutput = Win(afX, nStart + nPeriods, nEnd, nLookBack, AddressOf Tot) : Return True
   End Function
 
   ''' <summary>Dorsey's relative volatility index: RSI-like ratio of the nStdDevPeriods standard deviation on up and down bars, Wilder-smoothed over nPeriods.</summary>
   Public Function indRelativeVolatilityIndex(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afInput() As Single, ByVal nPeriods As Integer, ByVal nStdDevPeriods As Integer, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nPeriods, nStdDevPeriods}, afInput) Then Return False
-    afOutput = Rvi(afInput, nStart, e, nPeriods, nStdDevPeriods) : Return True
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nPeriods, nStdDevPeriods}, afInput) Then Return False
+    afOutput = Rvi(afInput, nStart, nEnd, nPeriods, nStdDevPeriods) : Return True
   End Function
 
 #End Region
@@ -289,130 +289,130 @@ Public MustInherit Class CIndicatorLibBase
 
   ''' <summary>Population standard deviation over nPeriods.</summary>
   Public Function indStdDev(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afInput() As Single, ByVal nPeriods As Integer, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nPeriods}, afInput) Then Return False
-    afOutput = Win(afInput, nStart, e, nPeriods, AddressOf SDev) : Return True
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nPeriods}, afInput) Then Return False
+    afOutput = Win(afInput, nStart, nEnd, nPeriods, AddressOf SDev) : Return True
   End Function
 
   ''' <summary>Upper and lower bands fDeviations standard deviations from the nPeriods simple average (middle).</summary>
   Public Function indBollingerBands(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afInput() As Single, ByVal nPeriods As Integer, ByVal fDeviations As Single, ByRef afUpper() As Single, ByRef afStdDev() As Single, ByRef afMiddle() As Single, ByRef afLower() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nPeriods}, afInput) Then Return False
-    Dim afM() As Single = Sma(afInput, nStart, e, nPeriods), afSD() As Single = Win(afInput, nStart, e, nPeriods, AddressOf SDev), n0 As Integer = nStart + nPeriods - 1
-    afUpper = Each1(afInput.Length, n0, e, Function(i) afM(i) + fDeviations * afSD(i))
-    afLower = Each1(afInput.Length, n0, e, Function(i) afM(i) - fDeviations * afSD(i))
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nPeriods}, afInput) Then Return False
+    Dim afM() As Single = Sma(afInput, nStart, nEnd, nPeriods), afSD() As Single = Win(afInput, nStart, nEnd, nPeriods, AddressOf SDev), n0 As Integer = nStart + nPeriods - 1
+    afUpper = Each1(afInput.Length, n0, nEnd, Function(i) afM(i) + fDeviations * afSD(i))
+    afLower = Each1(afInput.Length, n0, nEnd, Function(i) afM(i) - fDeviations * afSD(i))
     afMiddle = afM : afStdDev = afSD : Return True
   End Function
 
   Public Function indSummation(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal nPeriods As Integer, ByVal afInput() As Single, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nEnd - nStart + 1, e, {nPeriods}, afInput) Then Return False
-    afOutput = Win(afInput, nStart, e, nPeriods, AddressOf Tot) : Return True
+    Dim nLast As Integer
+    If Bad(nStart, nEnd - nStart + 1, nLast, {nPeriods}, afInput) Then Return False
+    afOutput = Win(afInput, nStart, nLast, nPeriods, AddressOf Tot) : Return True
   End Function
 
   ''' <summary>The most frequent value of nPeriods bars; of equally frequent values nType 0 takes the lowest, any other the highest.</summary>
   Public Function indMode(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal nPeriods As Integer, ByVal nType As Integer, ByVal afInput() As Single, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nEnd - nStart + 1, e, {nPeriods}, afInput) Then Return False
-    afOutput = Win(afInput, nStart, e, nPeriods, Function(x, i0, i1) x.Skip(i0).Take(i1 - i0 + 1).GroupBy(Function(f) f).OrderByDescending(Function(g) g.Count()).ThenBy(Function(g) If(nType = 0, g.Key, -g.Key)).First().Key)
+    Dim nLast As Integer
+    If Bad(nStart, nEnd - nStart + 1, nLast, {nPeriods}, afInput) Then Return False
+    afOutput = Win(afInput, nStart, nLast, nPeriods, Function(x, i0, i1) x.Skip(i0).Take(i1 - i0 + 1).GroupBy(Function(f) f).OrderByDescending(Function(g) g.Count()).ThenBy(Function(g) If(nType = 0, g.Key, -g.Key)).First().Key)
     Return True
   End Function
 
   Public Function indCoVariance(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afInput1() As Single, ByVal afInput2() As Single, ByVal nPeriods As Integer, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nPeriods}, afInput1, afInput2) Then Return False
-    afOutput = Win(afInput1, nStart, e, nPeriods, Function(x, i0, i1) Cov(x, afInput2, i0, i1)) : Return True
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nPeriods}, afInput1, afInput2) Then Return False
+    afOutput = Win(afInput1, nStart, nEnd, nPeriods, Function(x, i0, i1) Cov(x, afInput2, i0, i1)) : Return True
   End Function
 
   ''' <summary>Pearson correlation over nPeriods.</summary>
   Public Function indCorrelation(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afInput1() As Single, ByVal afInput2() As Single, ByVal nPeriods As Integer, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nPeriods}, afInput1, afInput2) Then Return False
-    afOutput = Win(afInput1, nStart, e, nPeriods, Function(x, i0, i1) Corr(x, afInput2, i0, i1)) : Return True
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nPeriods}, afInput1, afInput2) Then Return False
+    afOutput = Win(afInput1, nStart, nEnd, nPeriods, Function(x, i0, i1) Corr(x, afInput2, i0, i1)) : Return True
   End Function
 
   ''' <summary>Correlation of the bar-to-bar returns (prices brought to one scale) over nPeriods.</summary>
   Public Function indCorrelationNormalized(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afInput1() As Single, ByVal afInput2() As Single, ByVal nPeriods As Integer, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nPeriods}, afInput1, afInput2) Then Return False
-    Dim afR2() As Single = Ret(afInput2, nStart, e)
-    afOutput = Win(Ret(afInput1, nStart, e), nStart + 1, e, nPeriods, Function(x, i0, i1) Corr(x, afR2, i0, i1)) : Return True
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nPeriods}, afInput1, afInput2) Then Return False
+    Dim afR2() As Single = Ret(afInput2, nStart, nEnd)
+    afOutput = Win(Ret(afInput1, nStart, nEnd), nStart + 1, nEnd, nPeriods, Function(x, i0, i1) Corr(x, afR2, i0, i1)) : Return True
   End Function
 
   ''' <summary>Beta against the reference series: covariance of the returns / variance of the reference's returns over nPeriods.</summary>
   Public Function indBeta(ByVal nStart As Integer, ByVal nCount As Integer, ByVal nPeriods As Integer, ByVal afInput() As Single, ByVal afReference() As Single, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nPeriods}, afInput, afReference) Then Return False
-    Dim afRR() As Single = Ret(afReference, nStart, e)
-    afOutput = Win(Ret(afInput, nStart, e), nStart + 1, e, nPeriods, Function(x, i0, i1) Q(Cov(x, afRR, i0, i1), Cov(afRR, afRR, i0, i1))) : Return True
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nPeriods}, afInput, afReference) Then Return False
+    Dim afRR() As Single = Ret(afReference, nStart, nEnd)
+    afOutput = Win(Ret(afInput, nStart, nEnd), nStart + 1, nEnd, nPeriods, Function(x, i0, i1) Q(Cov(x, afRR, i0, i1), Cov(afRR, afRR, i0, i1))) : Return True
   End Function
 
   ''' <summary>Performance over nPeriods bars against the reference's: their ratio in price units, else its excess in percent.</summary>
   Public Function indRelativeStrength(ByVal nStart As Integer, ByVal nCount As Integer, ByVal nPeriods As Integer, ByVal nUnit As enuUnitType, ByVal afInput() As Single, ByVal afReference() As Single, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nPeriods}, afInput, afReference) Then Return False
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nPeriods}, afInput, afReference) Then Return False
     Dim dScale As Double = If(nUnit = enuUnitType.enuUnitPrice, 1, 100), dLess As Double = If(nUnit = enuUnitType.enuUnitPrice, 0, 1)
-    afOutput = Each1(afInput.Length, nStart + nPeriods, e, Function(i) (Q(Q(afInput(i), afInput(i - nPeriods)), Q(afReference(i), afReference(i - nPeriods))) - dLess) * dScale)
+    afOutput = Each1(afInput.Length, nStart + nPeriods, nEnd, Function(i) (Q(Q(afInput(i), afInput(i - nPeriods)), Q(afReference(i), afReference(i - nPeriods))) - dLess) * dScale)
     Return True
   End Function
 
   ''' <summary>Least-squares line of the last nPeriods bars, its value at each bar (the moving end point).</summary>
   Public Function indLinearRegressionCurve(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afInput() As Single, ByVal nPeriods As Integer, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nPeriods}, afInput) Then Return False
-    afOutput = Win(afInput, nStart, e, nPeriods, Function(x, i0, i1) Lr(x, i0, i1, 0)) : Return True
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nPeriods}, afInput) Then Return False
+    afOutput = Win(afInput, nStart, nEnd, nPeriods, Function(x, i0, i1) Lr(x, i0, i1, 0)) : Return True
   End Function
 
   ''' <summary>The straight least-squares line through the last nPeriods bars of the range; bars before it stay 0.</summary>
   Public Function indLinearRegressionLine(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afInput() As Single, ByVal nPeriods As Integer, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nPeriods}, afInput) Then Return False
-    Dim n0 As Integer = e - nPeriods + 1
-    afOutput = If(n0 < nStart, New Single(afInput.Length - 1) {}, Each1(afInput.Length, n0, e, Function(i) Lr(afInput, n0, e, 2) + Lr(afInput, n0, e, 1) * (i - n0)))
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nPeriods}, afInput) Then Return False
+    Dim n0 As Integer = nEnd - nPeriods + 1
+    afOutput = If(n0 < nStart, New Single(afInput.Length - 1) {}, Each1(afInput.Length, n0, nEnd, Function(i) Lr(afInput, n0, nEnd, 2) + Lr(afInput, n0, nEnd, 1) * (i - n0)))
     Return True
   End Function
 
   ''' <summary>Slope of the nPeriods least-squares line, and its value at the window's first bar (intercept).</summary>
   Public Function indLinearRegressionSlope(ByVal nStart As Integer, ByVal nCount As Integer, ByVal nPeriods As Integer, ByVal afInput() As Single, ByRef afSlope() As Single, ByRef afIntercept() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nPeriods}, afInput) Then Return False
-    afSlope = Win(afInput, nStart, e, nPeriods, Function(x, i0, i1) Lr(x, i0, i1, 1))
-    afIntercept = Win(afInput, nStart, e, nPeriods, Function(x, i0, i1) Lr(x, i0, i1, 2)) : Return True
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nPeriods}, afInput) Then Return False
+    afSlope = Win(afInput, nStart, nEnd, nPeriods, Function(x, i0, i1) Lr(x, i0, i1, 1))
+    afIntercept = Win(afInput, nStart, nEnd, nPeriods, Function(x, i0, i1) Lr(x, i0, i1, 2)) : Return True
   End Function
 
   ''' <summary>Slope's nMAPeriods1 simple average less its nMAPeriods2 simple average.</summary>
   Public Function indLinearRegressionSlopeHistogram(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afInput() As Single, ByVal nPeriods As Integer, ByVal nMAPeriods1 As Integer, ByVal nMAPeriods2 As Integer, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nPeriods, nMAPeriods1, nMAPeriods2}, afInput) Then Return False
-    Dim afS() As Single = Win(afInput, nStart, e, nPeriods, Function(x, i0, i1) Lr(x, i0, i1, 1)), n0 As Integer = nStart + nPeriods - 1
-    afOutput = Diff(Sma(afS, n0, e, nMAPeriods1), Sma(afS, n0, e, nMAPeriods2), n0 + Max(nMAPeriods1, nMAPeriods2) - 1, e) : Return True
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nPeriods, nMAPeriods1, nMAPeriods2}, afInput) Then Return False
+    Dim afS() As Single = Win(afInput, nStart, nEnd, nPeriods, Function(x, i0, i1) Lr(x, i0, i1, 1)), n0 As Integer = nStart + nPeriods - 1
+    afOutput = Diff(Sma(afS, n0, nEnd, nMAPeriods1), Sma(afS, n0, nEnd, nMAPeriods2), n0 + Max(nMAPeriods1, nMAPeriods2) - 1, nEnd) : Return True
   End Function
 
   ''' <summary>The nPeriods least-squares line carried one bar ahead.</summary>
   Public Function indTimeSeriesForecast(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal nPeriods As Integer, ByVal afInput() As Single, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nEnd - nStart + 1, e, {nPeriods}, afInput) Then Return False
-    afOutput = Win(afInput, nStart, e, nPeriods, Function(x, i0, i1) Lr(x, i0, i1, 3)) : Return True
+    Dim nLast As Integer
+    If Bad(nStart, nEnd - nStart + 1, nLast, {nPeriods}, afInput) Then Return False
+    afOutput = Win(afInput, nStart, nLast, nPeriods, Function(x, i0, i1) Lr(x, i0, i1, 3)) : Return True
   End Function
 
   ''' <summary>Chande's forecast oscillator: 100 * (value - the bar before's forecast) / value, and its nPeriods2 EMA as trigger.</summary>
   Public Function indForecastOscillator(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer, ByVal afInput() As Single, ByRef afOscillator() As Single, ByRef afTrigger() As Single) As Boolean
-    Dim e As Integer, afTSF() As Single = Nothing
-    If Bad(nStart, nEnd - nStart + 1, e, {nPeriods1, nPeriods2}, afInput) OrElse Not indTimeSeriesForecast(nStart, nEnd, nPeriods1, afInput, afTSF) Then Return False
-    afOscillator = Each1(afInput.Length, nStart + nPeriods1, e, Function(i) 100 * Q(afInput(i) - afTSF(i - 1), afInput(i)))
-    afTrigger = Ema(afOscillator, nStart + nPeriods1, e, nPeriods2) : Return True
+    Dim nLast As Integer, afTSF() As Single = Nothing
+    If Bad(nStart, nEnd - nStart + 1, nLast, {nPeriods1, nPeriods2}, afInput) OrElse Not indTimeSeriesForecast(nStart, nEnd, nPeriods1, afInput, afTSF) Then Return False
+    afOscillator = Each1(afInput.Length, nStart + nPeriods1, nLast, Function(i) 100 * Q(afInput(i) - afTSF(i - 1), afInput(i)))
+    afTrigger = Ema(afOscillator, nStart + nPeriods1, nLast, nPeriods2) : Return True
   End Function
 
   ''' <summary>Middle: nSmoothingPeriods average of the nLRPeriods regression end point; bands two smoothed standard errors away; all moved nOffset bars forward.</summary>
   Public Function indStandardErrorBands(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afInput() As Single, ByVal nLRPeriods As Integer, ByVal nSmoothingPeriods As Integer, ByVal nOffset As Integer, ByRef afLower() As Single, ByRef afMiddle() As Single, ByRef afUpper() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nLRPeriods, nSmoothingPeriods}, afInput) Then Return False
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nLRPeriods, nSmoothingPeriods}, afInput) Then Return False
     Dim n0 As Integer = nStart + nLRPeriods - 1, n1 As Integer = n0 + nSmoothingPeriods - 1
-    Dim afM() As Single = Sma(Win(afInput, nStart, e, nLRPeriods, Function(x, i0, i1) Lr(x, i0, i1, 0)), n0, e, nSmoothingPeriods)
-    Dim afSE() As Single = Sma(Win(afInput, nStart, e, nLRPeriods, Function(x, i0, i1) Lr(x, i0, i1, 4)), n0, e, nSmoothingPeriods)
-    afMiddle = Shift(afM, n1, e, nOffset)
-    afUpper = Shift(Each1(afInput.Length, n1, e, Function(i) afM(i) + 2 * afSE(i)), n1, e, nOffset)
-    afLower = Shift(Each1(afInput.Length, n1, e, Function(i) afM(i) - 2 * afSE(i)), n1, e, nOffset)
+    Dim afM() As Single = Sma(Win(afInput, nStart, nEnd, nLRPeriods, Function(x, i0, i1) Lr(x, i0, i1, 0)), n0, nEnd, nSmoothingPeriods)
+    Dim afSE() As Single = Sma(Win(afInput, nStart, nEnd, nLRPeriods, Function(x, i0, i1) Lr(x, i0, i1, 4)), n0, nEnd, nSmoothingPeriods)
+    afMiddle = Shift(afM, n1, nEnd, nOffset)
+    afUpper = Shift(Each1(afInput.Length, n1, nEnd, Function(i) afM(i) + 2 * afSE(i)), n1, nEnd, nOffset)
+    afLower = Shift(Each1(afInput.Length, n1, nEnd, Function(i) afM(i) - 2 * afSE(i)), n1, nEnd, nOffset)
     Return True
   End Function
 
@@ -421,161 +421,161 @@ Public MustInherit Class CIndicatorLibBase
 #Region "High, low, close and volume"
 
   Public Function indMedianPrice(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {}, afHigh, afLow) Then Return False
-    afOutput = Each1(afHigh.Length, nStart, e, Function(i) (afHigh(i) + afLow(i)) / 2) : Return True
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {}, afHigh, afLow) Then Return False
+    afOutput = Each1(afHigh.Length, nStart, nEnd, Function(i) (afHigh(i) + afLow(i)) / 2) : Return True
   End Function
 
   Public Function indTypicalPrice(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {}, afHigh, afLow, afClose) Then Return False
-    afOutput = Each1(afHigh.Length, nStart, e, Function(i) (afHigh(i) + afLow(i) + afClose(i)) / 3) : Return True
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {}, afHigh, afLow, afClose) Then Return False
+    afOutput = Each1(afHigh.Length, nStart, nEnd, Function(i) (afHigh(i) + afLow(i) + afClose(i)) / 3) : Return True
   End Function
 
   ''' <summary>(High + Low + 2 * Close) / 4.</summary>
   Public Function indWeightedClose(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {}, afHigh, afLow, afClose) Then Return False
-    afOutput = Each1(afHigh.Length, nStart, e, Function(i) (afHigh(i) + afLow(i) + 2 * afClose(i)) / 4) : Return True
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {}, afHigh, afLow, afClose) Then Return False
+    afOutput = Each1(afHigh.Length, nStart, nEnd, Function(i) (afHigh(i) + afLow(i) + 2 * afClose(i)) / 4) : Return True
   End Function
 
   ''' <summary>High - Low.</summary>
   Public Function indTradingRange(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {}, afHigh, afLow) Then Return False
-    afOutput = Each1(afHigh.Length, nStart, e, Function(i) afHigh(i) - afLow(i)) : Return True
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {}, afHigh, afLow) Then Return False
+    afOutput = Each1(afHigh.Length, nStart, nEnd, Function(i) afHigh(i) - afLow(i)) : Return True
   End Function
 
   ''' <summary>The range stretched to the close before (true range).</summary>
   Public Function indTradingRangeToClose(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {}, afHigh, afLow, afClose) Then Return False
-    afOutput = Tr(afHigh, afLow, afClose, nStart, e) : Return True
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {}, afHigh, afLow, afClose) Then Return False
+    afOutput = Tr(afHigh, afLow, afClose, nStart, nEnd) : Return True
   End Function
 
   ''' <summary>Wilder's average true range over nPeriods.</summary>
   Public Function indWildersVolatility(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nPeriods As Integer, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nPeriods}, afHigh, afLow, afClose) Then Return False
-    afOutput = Wild(Tr(afHigh, afLow, afClose, nStart, e), nStart, e, nPeriods) : Return True
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nPeriods}, afHigh, afLow, afClose) Then Return False
+    afOutput = Wild(Tr(afHigh, afLow, afClose, nStart, nEnd), nStart, nEnd, nPeriods) : Return True
   End Function
 
   ''' <summary>True range / the average true range of the bar before.</summary>
   Public Function indVolatilityRatio(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nPeriods As Integer, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nPeriods}, afHigh, afLow, afClose) Then Return False
-    Dim afTR() As Single = Tr(afHigh, afLow, afClose, nStart, e), afATR() As Single = Wild(afTR, nStart, e, nPeriods)
-    afOutput = Each1(afHigh.Length, nStart + nPeriods, e, Function(i) Q(afTR(i), afATR(i - 1))) : Return True
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nPeriods}, afHigh, afLow, afClose) Then Return False
+    Dim afTR() As Single = Tr(afHigh, afLow, afClose, nStart, nEnd), afATR() As Single = Wild(afTR, nStart, nEnd, nPeriods)
+    afOutput = Each1(afHigh.Length, nStart + nPeriods, nEnd, Function(i) Q(afTR(i), afATR(i - 1))) : Return True
   End Function
 
   ''' <summary>100 * average true range (nPeriods1) / simple average of the close (nPeriods2).</summary>
   Public Function indVolatilityPriceRatio(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nPeriods1, nPeriods2}, afHigh, afLow, afClose) Then Return False
-    Dim afATR() As Single = Wild(Tr(afHigh, afLow, afClose, nStart, e), nStart, e, nPeriods1), afMA() As Single = Sma(afClose, nStart, e, nPeriods2)
-    afOutput = Each1(afHigh.Length, nStart + Max(nPeriods1, nPeriods2) - 1, e, Function(i) 100 * Q(afATR(i), afMA(i))) : Return True
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nPeriods1, nPeriods2}, afHigh, afLow, afClose) Then Return False
+    Dim afATR() As Single = Wild(Tr(afHigh, afLow, afClose, nStart, nEnd), nStart, nEnd, nPeriods1), afMA() As Single = Sma(afClose, nStart, nEnd, nPeriods2)
+    afOutput = Each1(afHigh.Length, nStart + Max(nPeriods1, nPeriods2) - 1, nEnd, Function(i) 100 * Q(afATR(i), afMA(i))) : Return True
   End Function
 
   ''' <summary>The bar's move from open to close in average true ranges (nPeriods1, bar before), averaged over nPeriods2.</summary>
   Public Function indVolatilityBreakout(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afOpen() As Single, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nPeriods1, nPeriods2}, afOpen, afHigh, afLow, afClose) Then Return False
-    Dim afATR() As Single = Wild(Tr(afHigh, afLow, afClose, nStart, e), nStart, e, nPeriods1)
-    afOutput = Sma(Each1(afOpen.Length, nStart + nPeriods1, e, Function(i) Q(afClose(i) - afOpen(i), afATR(i - 1))), nStart + nPeriods1, e, nPeriods2) : Return True
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nPeriods1, nPeriods2}, afOpen, afHigh, afLow, afClose) Then Return False
+    Dim afATR() As Single = Wild(Tr(afHigh, afLow, afClose, nStart, nEnd), nStart, nEnd, nPeriods1)
+    afOutput = Sma(Each1(afOpen.Length, nStart + nPeriods1, nEnd, Function(i) Q(afClose(i) - afOpen(i), afATR(i - 1))), nStart + nPeriods1, nEnd, nPeriods2) : Return True
   End Function
 
   ''' <summary>Bands fRange average true ranges (nPeriods, bar before) above and below the close before, which is the middle.</summary>
   Public Function indVolatilityBreakoutRange(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nPeriods As Integer, ByVal fRange As Single, ByRef afUpper() As Single, ByRef afLower() As Single, ByRef afMiddle() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nPeriods}, afHigh, afLow, afClose) Then Return False
-    Dim afATR() As Single = Wild(Tr(afHigh, afLow, afClose, nStart, e), nStart, e, nPeriods), n0 As Integer = nStart + nPeriods
-    afUpper = Each1(afHigh.Length, n0, e, Function(i) afClose(i - 1) + fRange * afATR(i - 1))
-    afLower = Each1(afHigh.Length, n0, e, Function(i) afClose(i - 1) - fRange * afATR(i - 1))
-    afMiddle = Each1(afHigh.Length, n0, e, Function(i) afClose(i - 1)) : Return True
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nPeriods}, afHigh, afLow, afClose) Then Return False
+    Dim afATR() As Single = Wild(Tr(afHigh, afLow, afClose, nStart, nEnd), nStart, nEnd, nPeriods), n0 As Integer = nStart + nPeriods
+    afUpper = Each1(afHigh.Length, n0, nEnd, Function(i) afClose(i - 1) + fRange * afATR(i - 1))
+    afLower = Each1(afHigh.Length, n0, nEnd, Function(i) afClose(i - 1) - fRange * afATR(i - 1))
+    afMiddle = Each1(afHigh.Length, n0, nEnd, Function(i) afClose(i - 1)) : Return True
   End Function
 
   ''' <summary>Keltner: middle the simple average of the typical price, bands one average range (High - Low) above and below.</summary>
   Public Function indKeltnerChannel(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nPeriods As Integer, ByRef afUpper() As Single, ByRef afLower() As Single) As Boolean
-    Dim e As Integer, afTP() As Single = Nothing, afRange() As Single = Nothing
-    If Bad(nStart, nCount, e, {nPeriods}, afHigh, afLow, afClose) Then Return False
+    Dim nEnd As Integer, afTP() As Single = Nothing, afRange() As Single = Nothing
+    If Bad(nStart, nCount, nEnd, {nPeriods}, afHigh, afLow, afClose) Then Return False
     indTypicalPrice(nStart, nCount, afHigh, afLow, afClose, afTP) : indTradingRange(nStart, nCount, afHigh, afLow, afRange)
-    Dim afM() As Single = Sma(afTP, nStart, e, nPeriods), afR() As Single = Sma(afRange, nStart, e, nPeriods)
-    afUpper = Each1(afHigh.Length, nStart + nPeriods - 1, e, Function(i) afM(i) + afR(i))
-    afLower = Each1(afHigh.Length, nStart + nPeriods - 1, e, Function(i) afM(i) - afR(i)) : Return True
+    Dim afM() As Single = Sma(afTP, nStart, nEnd, nPeriods), afR() As Single = Sma(afRange, nStart, nEnd, nPeriods)
+    afUpper = Each1(afHigh.Length, nStart + nPeriods - 1, nEnd, Function(i) afM(i) + afR(i))
+    afLower = Each1(afHigh.Length, nStart + nPeriods - 1, nEnd, Function(i) afM(i) - afR(i)) : Return True
   End Function
 
   ''' <summary>Williams %R: -100 * (highest high - close) / (highest high - lowest low) over nPeriods.</summary>
   Public Function indWillR(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nPeriods As Integer, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nPeriods}, afHigh, afLow, afClose) Then Return False
-    afOutput = Each1(afHigh.Length, nStart + nPeriods - 1, e, Function(i) -100 * Q(Hi(afHigh, i - nPeriods + 1, i) - afClose(i), Hi(afHigh, i - nPeriods + 1, i) - Lo(afLow, i - nPeriods + 1, i)))
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nPeriods}, afHigh, afLow, afClose) Then Return False
+    afOutput = Each1(afHigh.Length, nStart + nPeriods - 1, nEnd, Function(i) -100 * Q(Hi(afHigh, i - nPeriods + 1, i) - afClose(i), Hi(afHigh, i - nPeriods + 1, i) - Lo(afLow, i - nPeriods + 1, i)))
     Return True
   End Function
 
   ''' <summary>%K: 100 * (close - lowest low) / (highest high - lowest low) over nKPeriods, averaged over nKSlowingPeriods; %D its nDPeriods average.</summary>
   Public Function indStochastic(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nKPeriods As Integer, ByVal nKSlowingPeriods As Integer, ByVal nDPeriods As Integer, ByRef afPercK() As Single, ByRef afPercD() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nKPeriods, nKSlowingPeriods, nDPeriods}, afHigh, afLow, afClose) Then Return False
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nKPeriods, nKSlowingPeriods, nDPeriods}, afHigh, afLow, afClose) Then Return False
     Dim n0 As Integer = nStart + nKPeriods - 1
-    Dim afFast() As Single = Each1(afHigh.Length, n0, e, Function(i) 100 * Q(afClose(i) - Lo(afLow, i - nKPeriods + 1, i), Hi(afHigh, i - nKPeriods + 1, i) - Lo(afLow, i - nKPeriods + 1, i)))
-    afPercK = Sma(afFast, n0, e, nKSlowingPeriods)
-    afPercD = Sma(afPercK, n0 + nKSlowingPeriods - 1, e, nDPeriods) : Return True
+    Dim afFast() As Single = Each1(afHigh.Length, n0, nEnd, Function(i) 100 * Q(afClose(i) - Lo(afLow, i - nKPeriods + 1, i), Hi(afHigh, i - nKPeriods + 1, i) - Lo(afLow, i - nKPeriods + 1, i)))
+    afPercK = Sma(afFast, n0, nEnd, nKSlowingPeriods)
+    afPercD = Sma(afPercK, n0 + nKSlowingPeriods - 1, nEnd, nDPeriods) : Return True
   End Function
 
   ''' <summary>Lambert's CCI: (typical price - its average) / (0.015 * mean deviation) over nPeriods.</summary>
   Public Function indCCI(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nPeriods As Integer, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer, afTP() As Single = Nothing
-    If Bad(nStart, nCount, e, {nPeriods}, afHigh, afLow, afClose) Then Return False
+    Dim nEnd As Integer, afTP() As Single = Nothing
+    If Bad(nStart, nCount, nEnd, {nPeriods}, afHigh, afLow, afClose) Then Return False
     indTypicalPrice(nStart, nCount, afHigh, afLow, afClose, afTP)
-    afOutput = Win(afTP, nStart, e, nPeriods, Function(x, i0, i1) Q(x(i1) - Mean(x, i0, i1), 0.015 * Enumerable.Range(i0, i1 - i0 + 1).Average(Function(i) Abs(x(i) - Mean(x, i0, i1)))))
+    afOutput = Win(afTP, nStart, nEnd, nPeriods, Function(x, i0, i1) Q(x(i1) - Mean(x, i0, i1), 0.015 * Enumerable.Range(i0, i1 - i0 + 1).Average(Function(i) Abs(x(i) - Mean(x, i0, i1)))))
     Return True
   End Function
 
   ''' <summary>Trading channel index as its callers describe it: SMA = nPeriods1 average of the typical price,
   ''' MD = mean of |typical price - SMA| over nPeriods2 bars, TCI = (close - SMA) / (0.015 * MD).</summary>
   Public Function indTradingChannelIndex(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer, afTP() As Single = Nothing
-    If Bad(nStart, nCount, e, {nPeriods1, nPeriods2}, afHigh, afLow, afClose) Then Return False
+    Dim nEnd As Integer, afTP() As Single = Nothing
+    If Bad(nStart, nCount, nEnd, {nPeriods1, nPeriods2}, afHigh, afLow, afClose) Then Return False
     indTypicalPrice(nStart, nCount, afHigh, afLow, afClose, afTP)
     Dim nFirst As Integer = nStart + nPeriods1 - 1
-    Dim afSMA() As Single = Sma(afTP, nStart, e, nPeriods1)
-    Dim afMD() As Single = Win(Each1(afHigh.Length, nFirst, e, Function(i) Abs(afTP(i) - afSMA(i))), nFirst, e, nPeriods2, AddressOf Mean)
-    afOutput = Each1(afHigh.Length, nFirst + nPeriods2 - 1, e, Function(i) Q(afClose(i) - afSMA(i), 0.015 * afMD(i))) : Return True
+    Dim afSMA() As Single = Sma(afTP, nStart, nEnd, nPeriods1)
+    Dim afMD() As Single = Win(Each1(afHigh.Length, nFirst, nEnd, Function(i) Abs(afTP(i) - afSMA(i))), nFirst, nEnd, nPeriods2, AddressOf Mean)
+    afOutput = Each1(afHigh.Length, nFirst + nPeriods2 - 1, nEnd, Function(i) Q(afClose(i) - afSMA(i), 0.015 * afMD(i))) : Return True
   End Function
 
   ''' <summary>Choppiness: 100 * log10(sum of true ranges / (highest high - lowest low)) / log10(nPeriods).</summary>
   Public Function indChoppiness(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nPeriods As Integer, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nPeriods}, afHigh, afLow, afClose) Then Return False
-    Dim afTR() As Single = Tr(afHigh, afLow, afClose, nStart, e)
-    afOutput = Each1(afHigh.Length, nStart + nPeriods - 1, e, Function(i) 100 * Q(Log10(Q(Tot(afTR, i - nPeriods + 1, i), Hi(afHigh, i - nPeriods + 1, i) - Lo(afLow, i - nPeriods + 1, i))), Log10(nPeriods)))
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nPeriods}, afHigh, afLow, afClose) Then Return False
+    Dim afTR() As Single = Tr(afHigh, afLow, afClose, nStart, nEnd)
+    afOutput = Each1(afHigh.Length, nStart + nPeriods - 1, nEnd, Function(i) 100 * Q(Log10(Q(Tot(afTR, i - nPeriods + 1, i), Hi(afHigh, i - nPeriods + 1, i) - Lo(afLow, i - nPeriods + 1, i))), Log10(nPeriods)))
     Return True
   End Function
 
   ''' <summary>Ultimate oscillator: buying pressure / true range summed over three periods, weighted 4:2:1.</summary>
   Public Function indUltimateOscillator(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer, ByVal nPeriods3 As Integer, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nPeriods1, nPeriods2, nPeriods3}, afHigh, afLow, afClose) Then Return False
-    Dim afBP() As Single = Each1(afHigh.Length, nStart + 1, e, Function(i) afClose(i) - Min(afLow(i), afClose(i - 1))), afTR() As Single = Tr(afHigh, afLow, afClose, nStart, e)
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nPeriods1, nPeriods2, nPeriods3}, afHigh, afLow, afClose) Then Return False
+    Dim afBP() As Single = Each1(afHigh.Length, nStart + 1, nEnd, Function(i) afClose(i) - Min(afLow(i), afClose(i - 1))), afTR() As Single = Tr(afHigh, afLow, afClose, nStart, nEnd)
     Dim A As Func(Of Integer, Integer, Double) = Function(i, n) Q(Tot(afBP, i - n + 1, i), Tot(afTR, i - n + 1, i))
-    afOutput = Each1(afHigh.Length, nStart + Max(nPeriods1, Max(nPeriods2, nPeriods3)), e, Function(i) 100 * (4 * A(i, nPeriods1) + 2 * A(i, nPeriods2) + A(i, nPeriods3)) / 7)
+    afOutput = Each1(afHigh.Length, nStart + Max(nPeriods1, Max(nPeriods2, nPeriods3)), nEnd, Function(i) 100 * (4 * A(i, nPeriods1) + 2 * A(i, nPeriods2) + A(i, nPeriods3)) / 7)
     Return True
   End Function
 
   ''' <summary>Directional movement (Wilder): +DI, -DI, ADX (Wilder average of DX) and ADXR (ADX averaged with ADX nPeriods bars before).</summary>
   Public Function indADX(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nPeriods As Integer, ByRef afADX() As Single, ByRef afADXR() As Single, ByRef afPlusDI() As Single, ByRef afMinusDI() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nPeriods}, afHigh, afLow, afClose) Then Return False
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nPeriods}, afHigh, afLow, afClose) Then Return False
     Dim n As Integer = afHigh.Length, s1 As Integer = nStart + 1
-    Dim afTR() As Single = Wild(Tr(afHigh, afLow, afClose, nStart, e), s1, e, nPeriods)
-    Dim afP() As Single = Wild(Each1(n, s1, e, Function(i) If(afHigh(i) - afHigh(i - 1) > Max(afLow(i - 1) - afLow(i), 0), afHigh(i) - afHigh(i - 1), 0)), s1, e, nPeriods)
-    Dim afM() As Single = Wild(Each1(n, s1, e, Function(i) If(afLow(i - 1) - afLow(i) > Max(afHigh(i) - afHigh(i - 1), 0), afLow(i - 1) - afLow(i), 0)), s1, e, nPeriods)
-    afPlusDI = Each1(n, nStart + nPeriods, e, Function(i) 100 * Q(afP(i), afTR(i)))
-    afMinusDI = Each1(n, nStart + nPeriods, e, Function(i) 100 * Q(afM(i), afTR(i)))
+    Dim afTR() As Single = Wild(Tr(afHigh, afLow, afClose, nStart, nEnd), s1, nEnd, nPeriods)
+    Dim afP() As Single = Wild(Each1(n, s1, nEnd, Function(i) If(afHigh(i) - afHigh(i - 1) > Max(afLow(i - 1) - afLow(i), 0), afHigh(i) - afHigh(i - 1), 0)), s1, nEnd, nPeriods)
+    Dim afM() As Single = Wild(Each1(n, s1, nEnd, Function(i) If(afLow(i - 1) - afLow(i) > Max(afHigh(i) - afHigh(i - 1), 0), afLow(i - 1) - afLow(i), 0)), s1, nEnd, nPeriods)
+    afPlusDI = Each1(n, nStart + nPeriods, nEnd, Function(i) 100 * Q(afP(i), afTR(i)))
+    afMinusDI = Each1(n, nStart + nPeriods, nEnd, Function(i) 100 * Q(afM(i), afTR(i)))
     Dim afPD() As Single = afPlusDI, afMD() As Single = afMinusDI
-    afADX = Wild(Each1(n, nStart + nPeriods, e, Function(i) 100 * Q(Abs(afPD(i) - afMD(i)), afPD(i) + afMD(i))), nStart + nPeriods, e, nPeriods)
+    afADX = Wild(Each1(n, nStart + nPeriods, nEnd, Function(i) 100 * Q(Abs(afPD(i) - afMD(i)), afPD(i) + afMD(i))), nStart + nPeriods, nEnd, nPeriods)
     Dim afA() As Single = afADX
-    afADXR = Each1(n, nStart + 3 * nPeriods - 1, e, Function(i) (afA(i) + afA(i - nPeriods)) / 2) : Return True
+    afADXR = Each1(n, nStart + 3 * nPeriods - 1, nEnd, Function(i) (afA(i) + afA(i - nPeriods)) / 2) : Return True
   End Function
 
   Public Function indDirectionalIndexPlus(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal nPeriods As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByRef afOutput() As Single) As Boolean
@@ -599,24 +599,24 @@ Public MustInherit Class CIndicatorLibBase
 
   ''' <summary>Random walk index over nLBMin to nLBMax bars: (high - low k bars before) / (average true range * sqrt(k)), the largest; low the mirror; third output high less low.</summary>
   Public Function indRandomWalk(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nLBMin As Integer, ByVal nLBMax As Integer, ByRef afRWIHigh() As Single, ByRef afRWILow() As Single, ByRef afRWIDiff() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nLBMin, nLBMax - nLBMin + 1}, afHigh, afLow, afClose) Then Return False
-    Dim afTR() As Single = Tr(afHigh, afLow, afClose, nStart, e)
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nLBMin, nLBMax - nLBMin + 1}, afHigh, afLow, afClose) Then Return False
+    Dim afTR() As Single = Tr(afHigh, afLow, afClose, nStart, nEnd)
     Dim R As Func(Of Integer, Boolean, Double) = Function(i, bHigh) Enumerable.Range(nLBMin, Min(nLBMax, i - nStart) - nLBMin + 1).Max(Function(k) _
       Q(If(bHigh, afHigh(i) - afLow(i - k), afHigh(i - k) - afLow(i)), Mean(afTR, i - k + 1, i) * Sqrt(k)))
-    afRWIHigh = Each1(afHigh.Length, nStart + nLBMin, e, Function(i) R(i, True))
-    afRWILow = Each1(afHigh.Length, nStart + nLBMin, e, Function(i) R(i, False))
+    afRWIHigh = Each1(afHigh.Length, nStart + nLBMin, nEnd, Function(i) R(i, True))
+    afRWILow = Each1(afHigh.Length, nStart + nLBMin, nEnd, Function(i) R(i, False))
     Dim afH() As Single = afRWIHigh, afL() As Single = afRWILow
-    afRWIDiff = Diff(afH, afL, nStart, e) : Return True
+    afRWIDiff = Diff(afH, afL, nStart, nEnd) : Return True
   End Function
 
   ''' <summary>Parabolic SAR (Wilder), starting long at the first bar's low; fSARStep the acceleration step, fSARMax its limit.</summary>
   Public Function indParabolicSAR(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal fSARStep As Single, ByVal fSARMax As Single, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {}, afHigh, afLow, afClose) OrElse fSARStep <= 0 Then Return False
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {}, afHigh, afLow, afClose) OrElse fSARStep <= 0 Then Return False
     Dim bLong As Boolean = True, dSAR As Double, dEP As Double, dAF As Double = fSARStep
     afOutput = New Single(afHigh.Length - 1) {}
-    For i As Integer = nStart To e
+    For i As Integer = nStart To nEnd
       If i = nStart Then
         dSAR = afLow(i) : dEP = afHigh(i)
       Else
@@ -636,28 +636,28 @@ Public MustInherit Class CIndicatorLibBase
 
   ''' <summary>Wilder's accumulation swing index: swing index 50 * (C - Cp + (C - O) / 2 + (Cp - Op) / 4) / R * K / limit move, summed over nPeriods.</summary>
   Public Function indAccumulationSwingIndex(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afOpen() As Single, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nPeriods As Integer, ByVal fLimitMove As Single, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nPeriods}, afOpen, afHigh, afLow, afClose) OrElse fLimitMove <= 0 Then Return False
-    Dim afSI() As Single = Each1(afOpen.Length, nStart + 1, e, Function(i)
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nPeriods}, afOpen, afHigh, afLow, afClose) OrElse fLimitMove <= 0 Then Return False
+    Dim afSI() As Single = Each1(afOpen.Length, nStart + 1, nEnd, Function(i)
       Dim k1 As Double = Abs(afHigh(i) - afClose(i - 1)), k2 As Double = Abs(afLow(i) - afClose(i - 1)), k3 As Double = afHigh(i) - afLow(i), dCO As Double = Abs(afClose(i - 1) - afOpen(i - 1)) / 4
       Dim r As Double = If(k1 >= k2 AndAlso k1 >= k3, k1 - k2 / 2 + dCO, If(k2 >= k1 AndAlso k2 >= k3, k2 - k1 / 2 + dCO, k3 + dCO))
       Return 50 * Q(afClose(i) - afClose(i - 1) + (afClose(i) - afOpen(i)) / 2 + (afClose(i - 1) - afOpen(i - 1)) / 4, r) * Max(k1, k2) / fLimitMove
     End Function)
-    afOutput = Win(afSI, nStart + 1, e, nPeriods, AddressOf Tot) : Return True
+    afOutput = Win(afSI, nStart + 1, nEnd, nPeriods, AddressOf Tot) : Return True
   End Function
 
   ''' <summary>Balance of power: (close - open) / (high - low), averaged over nPeriods.</summary>
   Public Function indBalanceOfPower(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afOpen() As Single, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nPeriods As Integer, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nPeriods}, afOpen, afHigh, afLow, afClose) Then Return False
-    afOutput = Sma(Each1(afOpen.Length, nStart, e, Function(i) Q(afClose(i) - afOpen(i), afHigh(i) - afLow(i))), nStart, e, nPeriods) : Return True
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nPeriods}, afOpen, afHigh, afLow, afClose) Then Return False
+    afOutput = Sma(Each1(afOpen.Length, nStart, nEnd, Function(i) Q(afClose(i) - afOpen(i), afHigh(i) - afLow(i))), nStart, nEnd, nPeriods) : Return True
   End Function
 
   ''' <summary>Elder's bull power: high less the nPeriods EMA of the close.</summary>
   Public Function indBullPower(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afHigh() As Single, ByVal afClose() As Single, ByVal nPeriods As Integer, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nPeriods}, afHigh, afClose) Then Return False
-    afOutput = Diff(afHigh, Ema(afClose, nStart, e, nPeriods), nStart, e) : Return True
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nPeriods}, afHigh, afClose) Then Return False
+    afOutput = Diff(afHigh, Ema(afClose, nStart, nEnd, nPeriods), nStart, nEnd) : Return True
   End Function
 
   ''' <summary>Elder's bear power: low less the nPeriods EMA of the close.</summary>
@@ -667,35 +667,35 @@ Public MustInherit Class CIndicatorLibBase
 
   ''' <summary>Chaikin volatility: percent change over nPeriods bars of the nPeriods EMA of High - Low.</summary>
   Public Function indChaikinVolatility(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal nPeriods As Integer, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer, afRange() As Single = Nothing
-    If Bad(nStart, nCount, e, {nPeriods}, afHigh, afLow) Then Return False
+    Dim nEnd As Integer, afRange() As Single = Nothing
+    If Bad(nStart, nCount, nEnd, {nPeriods}, afHigh, afLow) Then Return False
     indTradingRange(nStart, nCount, afHigh, afLow, afRange)
-    Return indPriceRateOfChange(nStart, nCount, Ema(afRange, nStart, e, nPeriods), nPeriods, afOutput)
+    Return indPriceRateOfChange(nStart, nCount, Ema(afRange, nStart, nEnd, nPeriods), nPeriods, afOutput)
   End Function
 
   ''' <summary>Mass index: sum over nPeriods2 of EMA(High - Low) / EMA(EMA(High - Low)), both EMAs over nPeriods1.</summary>
   Public Function indMassIndex(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer, afRange() As Single = Nothing
-    If Bad(nStart, nCount, e, {nPeriods1, nPeriods2}, afHigh, afLow) Then Return False
+    Dim nEnd As Integer, afRange() As Single = Nothing
+    If Bad(nStart, nCount, nEnd, {nPeriods1, nPeriods2}, afHigh, afLow) Then Return False
     indTradingRange(nStart, nCount, afHigh, afLow, afRange)
-    Dim afE1() As Single = Ema(afRange, nStart, e, nPeriods1), afE2() As Single = Ema(afE1, nStart, e, nPeriods1)
-    afOutput = Win(Each1(afHigh.Length, nStart, e, Function(i) Q(afE1(i), afE2(i))), nStart, e, nPeriods2, AddressOf Tot) : Return True
+    Dim afE1() As Single = Ema(afRange, nStart, nEnd, nPeriods1), afE2() As Single = Ema(afE1, nStart, nEnd, nPeriods1)
+    afOutput = Win(Each1(afHigh.Length, nStart, nEnd, Function(i) Q(afE1(i), afE2(i))), nStart, nEnd, nPeriods2, AddressOf Tot) : Return True
   End Function
 
   ''' <summary>Inertia: nMovAvgPeriods regression end point of the relative volatility index of highs and lows (their mean).</summary>
   Public Function indInertia(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal nRVIPeriods As Integer, ByVal nStdDevs As Integer, ByVal nMovAvgPeriods As Integer, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nRVIPeriods, nStdDevs, nMovAvgPeriods}, afHigh, afLow) Then Return False
-    Dim afH() As Single = Rvi(afHigh, nStart, e, nRVIPeriods, nStdDevs), afL() As Single = Rvi(afLow, nStart, e, nRVIPeriods, nStdDevs)
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nRVIPeriods, nStdDevs, nMovAvgPeriods}, afHigh, afLow) Then Return False
+    Dim afH() As Single = Rvi(afHigh, nStart, nEnd, nRVIPeriods, nStdDevs), afL() As Single = Rvi(afLow, nStart, nEnd, nRVIPeriods, nStdDevs)
     Dim n0 As Integer = nStart + Max(nStdDevs - 1, 1) + nRVIPeriods - 1
-    afOutput = Win(Each1(afHigh.Length, n0, e, Function(i) (afH(i) + afL(i)) / 2), n0, e, nMovAvgPeriods, Function(x, i0, i1) Lr(x, i0, i1, 0)) : Return True
+    afOutput = Win(Each1(afHigh.Length, n0, nEnd, Function(i) (afH(i) + afL(i)) / 2), n0, nEnd, nMovAvgPeriods, Function(x, i0, i1) Lr(x, i0, i1, 0)) : Return True
   End Function
 
   ''' <summary>Accumulation/distribution: running total of volume * ((C - L) - (H - C)) / (H - L).</summary>
   Public Function indAccumDist(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal afVolume() As Single, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {}, afHigh, afLow, afClose, afVolume) Then Return False
-    afOutput = Cum(Mfv(afHigh, afLow, afClose, afVolume, nStart, e), nStart, e) : Return True
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {}, afHigh, afLow, afClose, afVolume) Then Return False
+    afOutput = Cum(Mfv(afHigh, afLow, afClose, afVolume, nStart, nEnd), nStart, nEnd) : Return True
   End Function
 
   ''' <summary>Chaikin oscillator: 3-bar less 10-bar EMA of the accumulation/distribution line.</summary>
@@ -707,103 +707,103 @@ Public MustInherit Class CIndicatorLibBase
 
   ''' <summary>Chaikin money flow: money flow volume summed over nPeriods / volume summed over nPeriods.</summary>
   Public Function indChaikinMoneyFlow(ByVal nStart As Integer, ByVal nCount As Integer, ByVal nPeriods As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal afVolume() As Single, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nPeriods}, afHigh, afLow, afClose, afVolume) Then Return False
-    Dim afMF() As Single = Mfv(afHigh, afLow, afClose, afVolume, nStart, e)
-    afOutput = Each1(afHigh.Length, nStart + nPeriods - 1, e, Function(i) Q(Tot(afMF, i - nPeriods + 1, i), Tot(afVolume, i - nPeriods + 1, i))) : Return True
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nPeriods}, afHigh, afLow, afClose, afVolume) Then Return False
+    Dim afMF() As Single = Mfv(afHigh, afLow, afClose, afVolume, nStart, nEnd)
+    afOutput = Each1(afHigh.Length, nStart + nPeriods - 1, nEnd, Function(i) Q(Tot(afMF, i - nPeriods + 1, i), Tot(afVolume, i - nPeriods + 1, i))) : Return True
   End Function
 
   ''' <summary>Money flow index: 100 - 100 / (1 + rising / falling money flow (typical price * volume)) over nPeriods.</summary>
   Public Function indMoneyFlowIndex(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal afVolume() As Single, ByVal nPeriods As Integer, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer, afTP() As Single = Nothing
-    If Bad(nStart, nCount, e, {nPeriods}, afHigh, afLow, afClose, afVolume) Then Return False
+    Dim nEnd As Integer, afTP() As Single = Nothing
+    If Bad(nStart, nCount, nEnd, {nPeriods}, afHigh, afLow, afClose, afVolume) Then Return False
     indTypicalPrice(nStart, nCount, afHigh, afLow, afClose, afTP)
-    Dim afUp() As Single = Each1(afHigh.Length, nStart + 1, e, Function(i) If(afTP(i) > afTP(i - 1), afTP(i) * afVolume(i), 0))
-    Dim afDn() As Single = Each1(afHigh.Length, nStart + 1, e, Function(i) If(afTP(i) < afTP(i - 1), afTP(i) * afVolume(i), 0))
-    afOutput = Each1(afHigh.Length, nStart + nPeriods, e, Function(i) If(Tot(afDn, i - nPeriods + 1, i) = 0, 100, 100 - 100 / (1 + Tot(afUp, i - nPeriods + 1, i) / Tot(afDn, i - nPeriods + 1, i))))
+    Dim afUp() As Single = Each1(afHigh.Length, nStart + 1, nEnd, Function(i) If(afTP(i) > afTP(i - 1), afTP(i) * afVolume(i), 0))
+    Dim afDn() As Single = Each1(afHigh.Length, nStart + 1, nEnd, Function(i) If(afTP(i) < afTP(i - 1), afTP(i) * afVolume(i), 0))
+    afOutput = Each1(afHigh.Length, nStart + nPeriods, nEnd, Function(i) If(Tot(afDn, i - nPeriods + 1, i) = 0, 100, 100 - 100 / (1 + Tot(afUp, i - nPeriods + 1, i) / Tot(afDn, i - nPeriods + 1, i))))
     Return True
   End Function
 
   ''' <summary>Ease of movement: move of the midpoint * (High - Low) * 10000 / volume, averaged over nPeriods.</summary>
   Public Function indEaseOfMovement(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afVolume() As Single, ByVal nPeriods As Integer, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nPeriods}, afHigh, afLow, afVolume) Then Return False
-    afOutput = Sma(Each1(afHigh.Length, nStart + 1, e, Function(i) Q(((afHigh(i) + afLow(i)) - (afHigh(i - 1) + afLow(i - 1))) / 2 * (afHigh(i) - afLow(i)) * 10000, afVolume(i))), nStart + 1, e, nPeriods)
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nPeriods}, afHigh, afLow, afVolume) Then Return False
+    afOutput = Sma(Each1(afHigh.Length, nStart + 1, nEnd, Function(i) Q(((afHigh(i) + afLow(i)) - (afHigh(i - 1) + afLow(i - 1))) / 2 * (afHigh(i) - afLow(i)) * 10000, afVolume(i))), nStart + 1, nEnd, nPeriods)
     Return True
   End Function
 
   ''' <summary>Market facilitation index: (High - Low) / volume.</summary>
   Public Function indMarketFacilitationIndex(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afVolume() As Single, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {}, afHigh, afLow, afVolume) Then Return False
-    afOutput = Each1(afHigh.Length, nStart, e, Function(i) Q(afHigh(i) - afLow(i), afVolume(i))) : Return True
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {}, afHigh, afLow, afVolume) Then Return False
+    afOutput = Each1(afHigh.Length, nStart, nEnd, Function(i) Q(afHigh(i) - afLow(i), afVolume(i))) : Return True
   End Function
 
   ''' <summary>Force index: (close - close before) * volume.</summary>
   Public Function indForceIndex(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afClose() As Single, ByVal afVolume() As Single, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {}, afClose, afVolume) Then Return False
-    afOutput = Each1(afClose.Length, nStart + 1, e, Function(i) (afClose(i) - afClose(i - 1)) * afVolume(i)) : Return True
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {}, afClose, afVolume) Then Return False
+    afOutput = Each1(afClose.Length, nStart + 1, nEnd, Function(i) (afClose(i) - afClose(i - 1)) * afVolume(i)) : Return True
   End Function
 
   ''' <summary>On-balance volume: running total adding the volume of up closes and taking that of down closes.</summary>
   Public Function indOnBalanceVol(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afClose() As Single, ByVal afVolume() As Single, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {}, afClose, afVolume) Then Return False
-    afOutput = Cum(Each1(afClose.Length, nStart + 1, e, Function(i) Sign(afClose(i) - afClose(i - 1)) * afVolume(i)), nStart, e) : Return True
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {}, afClose, afVolume) Then Return False
+    afOutput = Cum(Each1(afClose.Length, nStart + 1, nEnd, Function(i) Sign(afClose(i) - afClose(i - 1)) * afVolume(i)), nStart, nEnd) : Return True
   End Function
 
   ''' <summary>Negative volume index from 1000: moves with the close's percent change on bars whose volume fell.</summary>
   Public Function indNegVolumeIndex(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afClose() As Single, ByVal afVolume() As Single, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {}, afClose, afVolume) Then Return False
-    afOutput = VolIndex(afClose, afVolume, nStart, e, -1) : Return True
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {}, afClose, afVolume) Then Return False
+    afOutput = VolIndex(afClose, afVolume, nStart, nEnd, -1) : Return True
   End Function
 
   ''' <summary>Positive volume index from 1000: moves with the close's percent change on bars whose volume rose.</summary>
   Public Function indPosVolumeIndex(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afClose() As Single, ByVal afVolume() As Single, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {}, afClose, afVolume) Then Return False
-    afOutput = VolIndex(afClose, afVolume, nStart, e, 1) : Return True
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {}, afClose, afVolume) Then Return False
+    afOutput = VolIndex(afClose, afVolume, nStart, nEnd, 1) : Return True
   End Function
 
   ''' <summary>Volume price trend: volume * percent change of the close, summed over nPeriods.</summary>
   Public Function indVolumePriceTrend(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afClose() As Single, ByVal afVolume() As Single, ByVal nPeriods As Integer, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nPeriods}, afClose, afVolume) Then Return False
-    afOutput = Win(Each1(afClose.Length, nStart + 1, e, Function(i) afVolume(i) * Q(afClose(i) - afClose(i - 1), afClose(i - 1))), nStart + 1, e, nPeriods, AddressOf Tot) : Return True
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nPeriods}, afClose, afVolume) Then Return False
+    afOutput = Win(Each1(afClose.Length, nStart + 1, nEnd, Function(i) afVolume(i) * Q(afClose(i) - afClose(i - 1), afClose(i - 1))), nStart + 1, nEnd, nPeriods, AddressOf Tot) : Return True
   End Function
 
   ''' <summary>Volume accumulation: volume * (close - open) / (high - low); nType 0 sums it over nPeriods, any other keeps a running total.</summary>
   Public Function indVolAccumulation(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afOpen() As Single, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal afVolume() As Single, ByVal nPeriods As Integer, ByVal nType As Integer, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nPeriods}, afOpen, afHigh, afLow, afClose, afVolume) Then Return False
-    Dim afVA() As Single = Each1(afOpen.Length, nStart, e, Function(i) afVolume(i) * Q(afClose(i) - afOpen(i), afHigh(i) - afLow(i)))
-    afOutput = If(nType = 0, Win(afVA, nStart, e, nPeriods, AddressOf Tot), Cum(afVA, nStart, e)) : Return True
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nPeriods}, afOpen, afHigh, afLow, afClose, afVolume) Then Return False
+    Dim afVA() As Single = Each1(afOpen.Length, nStart, nEnd, Function(i) afVolume(i) * Q(afClose(i) - afOpen(i), afHigh(i) - afLow(i)))
+    afOutput = If(nType = 0, Win(afVA, nStart, nEnd, nPeriods, AddressOf Tot), Cum(afVA, nStart, nEnd)) : Return True
   End Function
 
   ''' <summary>Klinger: 34-bar less 55-bar EMA of the volume force, and the oscillator's nPeriods EMA as trigger.</summary>
   Public Function indKlingerOscillator(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal nPeriods As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal afVolume() As Single, ByRef afOscillator() As Single, ByRef afTrigger() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nEnd - nStart + 1, e, {nPeriods}, afHigh, afLow, afClose, afVolume) Then Return False
+    Dim nLast As Integer
+    If Bad(nStart, nEnd - nStart + 1, nLast, {nPeriods}, afHigh, afLow, afClose, afVolume) Then Return False
     Dim afVF(afHigh.Length - 1) As Single, nTrend As Integer, nTrendP As Integer, dCM As Double
-    For i As Integer = nStart + 1 To e
+    For i As Integer = nStart + 1 To nLast
       nTrend = If(afHigh(i) + afLow(i) + afClose(i) > afHigh(i - 1) + afLow(i - 1) + afClose(i - 1), 1, -1)
       dCM = If(nTrend = nTrendP, dCM, afHigh(i - 1) - afLow(i - 1)) + afHigh(i) - afLow(i) : nTrendP = nTrend
       afVF(i) = afVolume(i) * Abs(2 * Q(afHigh(i) - afLow(i), dCM) - 1) * nTrend * 100
     Next
-    afOscillator = Diff(Ema(afVF, nStart + 1, e, 34), Ema(afVF, nStart + 1, e, 55), nStart + 1, e)
-    afTrigger = Ema(afOscillator, nStart + 1, e, nPeriods) : Return True
+    afOscillator = Diff(Ema(afVF, nStart + 1, nLast, 34), Ema(afVF, nStart + 1, nLast, 55), nStart + 1, nLast)
+    afTrigger = Ema(afOscillator, nStart + 1, nLast, nPeriods) : Return True
   End Function
 
   ''' <summary>Counts over nPeriods bars the gaps (open against the close before) wider than fValue in enuUnits (ATR over nATRPeriods, percent, points); bUp counts up gaps, bDn down gaps.</summary>
   Public Function indGapCounter(ByVal nStart As Integer, ByVal nCount As Integer, ByVal afOpen() As Single, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nPeriods As Integer, ByVal fValue As Single, ByVal enuUnits As enuPriceUnit, ByVal nATRPeriods As Integer, ByVal bUp As Boolean, ByVal bDn As Boolean, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nCount, e, {nPeriods, nATRPeriods}, afOpen, afHigh, afLow, afClose) Then Return False
-    Dim afATR() As Single = Wild(Tr(afHigh, afLow, afClose, nStart, e), nStart, e, nATRPeriods), n0 As Integer = nStart + If(enuUnits = enuPriceUnit.enuPriceUnitATR, nATRPeriods, 1)
+    Dim nEnd As Integer
+    If Bad(nStart, nCount, nEnd, {nPeriods, nATRPeriods}, afOpen, afHigh, afLow, afClose) Then Return False
+    Dim afATR() As Single = Wild(Tr(afHigh, afLow, afClose, nStart, nEnd), nStart, nEnd, nATRPeriods), n0 As Integer = nStart + If(enuUnits = enuPriceUnit.enuPriceUnitATR, nATRPeriods, 1)
     Dim Thr As Func(Of Integer, Double) = Function(i) Choose(enuUnits + 1, 0, fValue * afATR(i - 1), fValue / 100 * afClose(i - 1), fValue)
-    Dim afGap() As Single = Each1(afOpen.Length, n0, e, Function(i) If((bUp AndAlso afOpen(i) - afClose(i - 1) > Thr(i)) OrElse (bDn AndAlso afClose(i - 1) - afOpen(i) > Thr(i)), 1, 0))
-    afOutput = Win(afGap, n0, e, nPeriods, AddressOf Tot) : Return True
+    Dim afGap() As Single = Each1(afOpen.Length, n0, nEnd, Function(i) If((bUp AndAlso afOpen(i) - afClose(i - 1) > Thr(i)) OrElse (bDn AndAlso afClose(i - 1) - afOpen(i) > Thr(i)), 1, 0))
+    afOutput = Win(afGap, n0, nEnd, nPeriods, AddressOf Tot) : Return True
   End Function
 
 #End Region
@@ -865,21 +865,21 @@ Public MustInherit Class CIndicatorLibBase
     Return Apply(nStart, nEnd, afInput, afOutput, Function(d) Pow(d, dExponent))
   End Function
   Public Function indATan2(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afInput1() As Single, ByVal afInput2() As Single, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nEnd - nStart + 1, e, {}, afInput1, afInput2) Then Return False
-    afOutput = Each1(afInput1.Length, nStart, e, Function(i) Atan2(afInput1(i), afInput2(i))) : Return True
+    Dim nLast As Integer
+    If Bad(nStart, nEnd - nStart + 1, nLast, {}, afInput1, afInput2) Then Return False
+    afOutput = Each1(afInput1.Length, nStart, nLast, Function(i) Atan2(afInput1(i), afInput2(i))) : Return True
   End Function
   Public Function indCumulativeSum(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afInput() As Single, ByRef afOutput() As Single) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nEnd - nStart + 1, e, {}, afInput) Then Return False
-    afOutput = Cum(afInput, nStart, e) : Return True
+    Dim nLast As Integer
+    If Bad(nStart, nEnd - nStart + 1, nLast, {}, afInput) Then Return False
+    afOutput = Cum(afInput, nStart, nLast) : Return True
   End Function
   ''' <summary>The whole-number part (toward zero).</summary>
   Public Function indInteger(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afInput() As Single, ByRef anOutput() As Integer) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nEnd - nStart + 1, e, {}, afInput) Then Return False
+    Dim nLast As Integer
+    If Bad(nStart, nEnd - nStart + 1, nLast, {}, afInput) Then Return False
     anOutput = New Integer(afInput.Length - 1) {}
-    For i As Integer = nStart To e : anOutput(i) = CInt(Truncate(afInput(i))) : Next
+    For i As Integer = nStart To nLast : anOutput(i) = CInt(Truncate(afInput(i))) : Next
     Return True
   End Function
 
@@ -902,19 +902,19 @@ Public MustInherit Class CIndicatorLibBase
       aaf(j) = BreadthData(nExchange, asSeries(j), oDP, n0, n)
       If aaf(j) Is Nothing OrElse n0 < 0 OrElse n0 + n > aaf(j).Length Then Return False
     Next
-    Dim e As Integer = n0 + n - 1, a() As Single = aaf(0)
+    Dim nEnd As Integer = n0 + n - 1, a() As Single = aaf(0)
     Select Case nIndicator
       Case enuMarketBreadthIndicator.conmkAdvanceDecline
-        a = Cum(Diff(aaf(0), aaf(1), n0, e), n0, e)
+        a = Cum(Diff(aaf(0), aaf(1), n0, nEnd), n0, nEnd)
       Case enuMarketBreadthIndicator.conmkHighLowRatio2Week, enuMarketBreadthIndicator.conmkHighLowRatio4Week, _
            enuMarketBreadthIndicator.conmkPutCallRatioEquities, enuMarketBreadthIndicator.conmkPutCallRatioIndexes, enuMarketBreadthIndicator.conmkPutCallRatioTotal
-        a = Each1(a.Length, n0, e, Function(i) Q(aaf(0)(i), aaf(1)(i)))
+        a = Each1(a.Length, n0, nEnd, Function(i) Q(aaf(0)(i), aaf(1)(i)))
       Case enuMarketBreadthIndicator.conmkTraderIndex
-        a = Each1(a.Length, n0, e, Function(i) Q(Q(aaf(0)(i), aaf(1)(i)), Q(aaf(2)(i), aaf(3)(i))))
+        a = Each1(a.Length, n0, nEnd, Function(i) Q(Q(aaf(0)(i), aaf(1)(i)), Q(aaf(2)(i), aaf(3)(i))))
       Case enuMarketBreadthIndicator.conmkMcClellanOscillator, enuMarketBreadthIndicator.conmkMcClellanSummationIndex
-        Dim afNet() As Single = Diff(aaf(0), aaf(1), n0, e)
-        a = Diff(Ema(afNet, n0, e, 19), Ema(afNet, n0, e, 39), n0, e)
-        If nIndicator = enuMarketBreadthIndicator.conmkMcClellanSummationIndex Then a = Cum(a, n0, e)
+        Dim afNet() As Single = Diff(aaf(0), aaf(1), n0, nEnd)
+        a = Diff(Ema(afNet, n0, nEnd, 19), Ema(afNet, n0, nEnd, 39), n0, nEnd)
+        If nIndicator = enuMarketBreadthIndicator.conmkMcClellanSummationIndex Then a = Cum(a, n0, nEnd)
     End Select
     afIndicator = a : lOffset = n0 : lNumRec = n : Return True
   End Function
@@ -932,18 +932,18 @@ Public MustInherit Class CIndicatorLibBase
 
 #Region "Shared helpers"
 
-  ''' <summary>True (the call fails) when the range nStart..nStart + nCount - 1 is past any series, a series is missing or a period is below 1; sets e to the range's last bar.</summary>
-  Private Shared Function Bad(ByVal nStart As Integer, ByVal nCount As Integer, ByRef e As Integer, ByVal anPeriods() As Integer, ByVal ParamArray aafSeries()() As Single) As Boolean
+  ''' <summary>True (the call fails) when the range nStart..nStart + nCount - 1 is past any series, a series is missing or a period is below 1; sets nEnd to the range's last bar.</summary>
+  Private Shared Function Bad(ByVal nStart As Integer, ByVal nCount As Integer, ByRef nEnd As Integer, ByVal anPeriods() As Integer, ByVal ParamArray aafSeries()() As Single) As Boolean
     Dim nLast As Integer = nStart + nCount - 1
-    e = nLast
+    nEnd = nLast
     Return nStart < 0 OrElse nCount < 0 OrElse anPeriods.Any(Function(n) n < 1) OrElse aafSeries.Any(Function(af) af Is Nothing OrElse af.Length <= nLast)
   End Function
 
   ''' <summary>Each element from the start to the end through a math function.</summary>
   Private Shared Function Apply(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal afInput() As Single, ByRef afOutput() As Single, ByVal f As Func(Of Double, Double)) As Boolean
-    Dim e As Integer
-    If Bad(nStart, nEnd - nStart + 1, e, {}, afInput) Then Return False
-    afOutput = Each1(afInput.Length, nStart, e, Function(i) f(afInput(i))) : Return True
+    Dim nLast As Integer
+    If Bad(nStart, nEnd - nStart + 1, nLast, {}, afInput) Then Return False
+    afOutput = Each1(afInput.Length, nStart, nLast, Function(i) f(afInput(i))) : Return True
   End Function
 
   ''' <summary>An array of n values, f(i) for the bars s to e and 0 elsewhere.</summary>
