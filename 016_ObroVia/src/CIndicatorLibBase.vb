@@ -786,11 +786,11 @@ Public MustInherit Class CIndicatorLibBase
   Public Function indKlingerOscillator(ByVal nStart As Integer, ByVal nEnd As Integer, ByVal nPeriods As Integer, ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal afVolume() As Single, ByRef afOscillator() As Single, ByRef afTrigger() As Single) As Boolean
     Dim nLast As Integer
     If InvalidArguments(nStart, nEnd - nStart + 1, nLast, {nPeriods}, afHigh, afLow, afClose, afVolume) Then Return False
-    Dim afVF(afHigh.Length - 1) As Single, nTrend As Integer, nTrendP As Integer, dCM As Double
+    Dim afVF(afHigh.Length - 1) As Single, nTrend As Integer, nTrendP As Integer, dTrendRangeSum As Double
     For i As Integer = nStart + 1 To nLast
       nTrend = If(afHigh(i) + afLow(i) + afClose(i) > afHigh(i - 1) + afLow(i - 1) + afClose(i - 1), 1, -1)
-      dCM = If(nTrend = nTrendP, dCM, afHigh(i - 1) - afLow(i - 1)) + afHigh(i) - afLow(i) : nTrendP = nTrend
-      afVF(i) = afVolume(i) * Abs(2 * SafeDivide(afHigh(i) - afLow(i), dCM) - 1) * nTrend * 100
+      dTrendRangeSum = If(nTrend = nTrendP, dTrendRangeSum, afHigh(i - 1) - afLow(i - 1)) + afHigh(i) - afLow(i) : nTrendP = nTrend
+      afVF(i) = afVolume(i) * Abs(2 * SafeDivide(afHigh(i) - afLow(i), dTrendRangeSum) - 1) * nTrend * 100
     Next
     afOscillator = Diff(Ema(afVF, nStart + 1, nLast, 34), Ema(afVF, nStart + 1, nLast, 55), nStart + 1, nLast)
     afTrigger = Ema(afOscillator, nStart + 1, nLast, nPeriods) : Return True
@@ -801,8 +801,8 @@ Public MustInherit Class CIndicatorLibBase
     Dim nEnd As Integer
     If InvalidArguments(nStart, nCount, nEnd, {nPeriods, nATRPeriods}, afOpen, afHigh, afLow, afClose) Then Return False
     Dim afATR() As Single = WilderSmooth(TrueRange(afHigh, afLow, afClose, nStart, nEnd), nStart, nEnd, nATRPeriods), n0 As Integer = nStart + If(enuUnits = enuPriceUnit.enuPriceUnitATR, nATRPeriods, 1)
-    Dim Thr As Func(Of Integer, Double) = Function(i) Choose(enuUnits + 1, 0, fValue * afATR(i - 1), fValue / 100 * afClose(i - 1), fValue)
-    Dim afGap() As Single = ForBars(afOpen.Length, n0, nEnd, Function(i) If((bUp AndAlso afOpen(i) - afClose(i - 1) > Thr(i)) OrElse (bDn AndAlso afClose(i - 1) - afOpen(i) > Thr(i)), 1, 0))
+    Dim GapThreshold As Func(Of Integer, Double) = Function(i) Choose(enuUnits + 1, 0, fValue * afATR(i - 1), fValue / 100 * afClose(i - 1), fValue)
+    Dim afGap() As Single = ForBars(afOpen.Length, n0, nEnd, Function(i) If((bUp AndAlso afOpen(i) - afClose(i - 1) > GapThreshold(i)) OrElse (bDn AndAlso afClose(i - 1) - afOpen(i) > GapThreshold(i)), 1, 0))
     afOutput = OverWindows(afGap, n0, nEnd, nPeriods, AddressOf SumOf) : Return True
   End Function
 
@@ -897,26 +897,26 @@ Public MustInherit Class CIndicatorLibBase
   Public Function indMarketBreadth(ByVal nIndicator As enuMarketBreadthIndicator, ByVal nExchange As enuMarketBreadthExchange, ByVal oDP As CNSDPBase, ByRef afIndicator() As Single, ByRef lOffset As Integer, ByRef lNumRec As Integer) As Boolean
     Dim asSeries() As String = Split(Choose(nIndicator + 1, "ADV,DEC", "ABOVE50", "ABOVE150", "ABOVE200", "NEWHIGH2W,NEWLOW2W", "NEWHIGH4W,NEWLOW4W", _
       "ADV,DEC,ADVVOL,DECVOL", "BPI", "ADV,DEC", "ADV,DEC", "PUTEQUITY,CALLEQUITY", "PUTINDEX,CALLINDEX", "PUTTOTAL,CALLTOTAL", "VIX"), ",")
-    Dim aaf(asSeries.Length - 1)() As Single, n0 As Integer, n As Integer
+    Dim aafSeries(asSeries.Length - 1)() As Single, n0 As Integer, n As Integer
     For j As Integer = 0 To asSeries.Length - 1
-      aaf(j) = BreadthData(nExchange, asSeries(j), oDP, n0, n)
-      If aaf(j) Is Nothing OrElse n0 < 0 OrElse n0 + n > aaf(j).Length Then Return False
+      aafSeries(j) = BreadthData(nExchange, asSeries(j), oDP, n0, n)
+      If aafSeries(j) Is Nothing OrElse n0 < 0 OrElse n0 + n > aafSeries(j).Length Then Return False
     Next
-    Dim nEnd As Integer = n0 + n - 1, a() As Single = aaf(0)
+    Dim nEnd As Integer = n0 + n - 1, afResult() As Single = aafSeries(0)
     Select Case nIndicator
       Case enuMarketBreadthIndicator.conmkAdvanceDecline
-        a = RunningTotal(Diff(aaf(0), aaf(1), n0, nEnd), n0, nEnd)
+        afResult = RunningTotal(Diff(aafSeries(0), aafSeries(1), n0, nEnd), n0, nEnd)
       Case enuMarketBreadthIndicator.conmkHighLowRatio2Week, enuMarketBreadthIndicator.conmkHighLowRatio4Week, _
            enuMarketBreadthIndicator.conmkPutCallRatioEquities, enuMarketBreadthIndicator.conmkPutCallRatioIndexes, enuMarketBreadthIndicator.conmkPutCallRatioTotal
-        a = ForBars(a.Length, n0, nEnd, Function(i) SafeDivide(aaf(0)(i), aaf(1)(i)))
+        afResult = ForBars(afResult.Length, n0, nEnd, Function(i) SafeDivide(aafSeries(0)(i), aafSeries(1)(i)))
       Case enuMarketBreadthIndicator.conmkTraderIndex
-        a = ForBars(a.Length, n0, nEnd, Function(i) SafeDivide(SafeDivide(aaf(0)(i), aaf(1)(i)), SafeDivide(aaf(2)(i), aaf(3)(i))))
+        afResult = ForBars(afResult.Length, n0, nEnd, Function(i) SafeDivide(SafeDivide(aafSeries(0)(i), aafSeries(1)(i)), SafeDivide(aafSeries(2)(i), aafSeries(3)(i))))
       Case enuMarketBreadthIndicator.conmkMcClellanOscillator, enuMarketBreadthIndicator.conmkMcClellanSummationIndex
-        Dim afNet() As Single = Diff(aaf(0), aaf(1), n0, nEnd)
-        a = Diff(Ema(afNet, n0, nEnd, 19), Ema(afNet, n0, nEnd, 39), n0, nEnd)
-        If nIndicator = enuMarketBreadthIndicator.conmkMcClellanSummationIndex Then a = RunningTotal(a, n0, nEnd)
+        Dim afNet() As Single = Diff(aafSeries(0), aafSeries(1), n0, nEnd)
+        afResult = Diff(Ema(afNet, n0, nEnd, 19), Ema(afNet, n0, nEnd, 39), n0, nEnd)
+        If nIndicator = enuMarketBreadthIndicator.conmkMcClellanSummationIndex Then afResult = RunningTotal(afResult, n0, nEnd)
     End Select
-    afIndicator = a : lOffset = n0 : lNumRec = n : Return True
+    afIndicator = afResult : lOffset = n0 : lNumRec = n : Return True
   End Function
 
   ''' <summary>
