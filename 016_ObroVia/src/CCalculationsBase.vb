@@ -47,7 +47,7 @@ Public MustInherit Class CCalculationsBase
     Public MustOverride Sub Calculate(ByVal oDP As CNSDPBase, Optional ByVal lStartRec As Integer = 0)
 
     Private Sub INSCalculations_Calculate(ByVal oDP As IOTDP, ByVal lStartRec As Integer) Implements INSCalculations.Calculate
-        Calculate(CType(CObj(oDP), CNSDPBase), lStartRec)
+        Calculate(CType(oDP, CNSDPBase), lStartRec)
     End Sub
 
     Public ReadOnly Property Name() As String Implements INSCalculations.Name
