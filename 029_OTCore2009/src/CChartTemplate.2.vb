@@ -330,7 +330,7 @@ Partial Public Class CChartTemplate
 
     Public ReadOnly Property VBAScriptNotifyPriority() As enumNotifyPriority Implements IOTVBAScriptNotify.VBAScriptNotifyPriority
         Get
-            Return CType(0, enumNotifyPriority)
+            Return enumNotifyPriority.enuLowest
         End Get
     End Property
 
