@@ -782,21 +782,21 @@ Partial Public Class CRTData
 
     Private Sub SetWeeklyDPByDPW(ByRef oDPW As CDP)
         Dim nIndex As Integer
-        Dim oDPWW As CDP
+        Dim oDPDaily As CDP
 
         ' Requires the EndOfDay/1 entry and its DP to exist; a Nothing DP throws on NumRec.
         nIndex = PCRecord(enuPeriodicity.EndOfDay, 1, 0)
-        oDPWW = maryPCS(nIndex).oDP
-        SetWeeklyDPFromLoadOTData(oDPWW, oDPW)
+        oDPDaily = maryPCS(nIndex).oDP
+        SetWeeklyDPFromLoadOTData(oDPDaily, oDPW)
     End Sub
 
     Private Sub SetWeeklyDPByDPD(ByVal oDPD As CDP)
         Dim nIndex As Integer
-        Dim oDPWW As CDP
+        Dim oDPWeekly As CDP
         ' Pushes the given daily DP's bars into the EndOfWeek/1 DP, which must already exist.
         nIndex = PCRecord(enuPeriodicity.EndOfWeek, 1, 0)
-        oDPWW = maryPCS(nIndex).oDP
-        SetWeeklyDPFromLoadOTData(oDPD, oDPWW)
+        oDPWeekly = maryPCS(nIndex).oDP
+        SetWeeklyDPFromLoadOTData(oDPD, oDPWeekly)
     End Sub
 
     ''' <summary>

@@ -265,18 +265,18 @@ Partial Friend Class frmStrategyFinder
         Me.cmdAddParam.Enabled = (Me.cmbStrategy.Items.Count > 0)
 	End Sub
 	Sub InitTimeFrames(ByVal oStrategyMgr As OTVotingEngine2009.CStrategyManager)
-		Dim apc() As enuPeriodicity
+		Dim anPeriodicities() As enuPeriodicity
 		Dim aiCompressions() As Short
 		Dim i As Integer
 		Dim oPeriod As CPeriod
 
-		oStrategyMgr.PCArrays(apc, aiCompressions)
+		oStrategyMgr.PCArrays(anPeriodicities, aiCompressions)
 		Me.cmbTimeFrame.Items.Clear()
-		For i = 0 To apc.Length - 1
-			oPeriod = oStrategyMgr.Period(apc(i), aiCompressions(i))
+		For i = 0 To anPeriodicities.Length - 1
+			oPeriod = oStrategyMgr.Period(anPeriodicities(i), aiCompressions(i))
 			' Only periods flagged for analysis are offered.
 			If oPeriod.Analyze Then
-				Me.cmbTimeFrame.Items.Add(CPeriod.GetDescription(apc(i), aiCompressions(i)))
+				Me.cmbTimeFrame.Items.Add(CPeriod.GetDescription(anPeriodicities(i), aiCompressions(i)))
 			End If
 		Next
 	End Sub
@@ -443,25 +443,25 @@ Partial Friend Class frmStrategyFinder
     ''' </summary>
     Private Sub Calculate2DAvg(ByVal afX() As Single, ByVal afY() As Single, ByRef afXAvg() As Single, ByRef afYAvg() As Single)
         Dim i As Integer
-        Dim sl As New System.Collections.Generic.SortedList(Of Single, Single)
-        Dim sl2 As New System.Collections.Generic.SortedList(Of Single, Integer)
+        Dim colYSumByX As New System.Collections.Generic.SortedList(Of Single, Single)
+        Dim colCountByX As New System.Collections.Generic.SortedList(Of Single, Integer)
 
         For i = 0 To afX.Length - 1
-            If sl.ContainsKey(afX(i)) = False Then
-                sl.Add(afX(i), afY(i))
-                sl2.Add(afX(i), 1)
+            If colYSumByX.ContainsKey(afX(i)) = False Then
+                colYSumByX.Add(afX(i), afY(i))
+                colCountByX.Add(afX(i), 1)
             Else
-                sl(afX(i)) = sl(afX(i)) + afY(i)
-                sl2(afX(i)) = sl2(afX(i)) + 1
+                colYSumByX(afX(i)) = colYSumByX(afX(i)) + afY(i)
+                colCountByX(afX(i)) = colCountByX(afX(i)) + 1
             End If
         Next
 
-        ReDim afXAvg(sl.Count - 1)
-        ReDim afYAvg(sl.Count - 1)
-        For i = 0 To sl.Count - 1
-            afXAvg(i) = sl.Keys(i)
+        ReDim afXAvg(colYSumByX.Count - 1)
+        ReDim afYAvg(colYSumByX.Count - 1)
+        For i = 0 To colYSumByX.Count - 1
+            afXAvg(i) = colYSumByX.Keys(i)
             ' Every key was added with a count of 1, so the divisor is never zero.
-            afYAvg(i) = sl(afXAvg(i)) / sl2(afXAvg(i))
+            afYAvg(i) = colYSumByX(afXAvg(i)) / colCountByX(afXAvg(i))
         Next
     End Sub
 

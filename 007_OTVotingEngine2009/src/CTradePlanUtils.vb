@@ -164,7 +164,7 @@ Public Class CTradePlanUtils
   ''' <summary>
   ''' Runs one side's plan from the signal bar as a virtual strategy, fills oOrder and writes
   ''' codes back into anSig. It returns False only when nStartRec is 0 or less or the template has
-  ''' no plan for that side, because bBetrayal is never set; oOrder is then untouched.
+  ''' no plan for that side, because bApplied is never set; oOrder is then untouched.
   ''' </summary>
   Friend Function ApplyPlan(ByVal bLong As Boolean, _
                             ByVal oDP As CNSDPBase, _
@@ -186,7 +186,7 @@ Public Class CTradePlanUtils
                             ByRef fAPRNet As Single, _
                             ByRef fAPRGross As Single) As Boolean
     'Apply a Trade Plan strategy starting at the given signal
-    Dim bBetrayal As Boolean
+    Dim bApplied As Boolean
     Dim bPartialOrders As Boolean
     Dim nEntryCode As Integer
     Dim nExitCode As Integer
@@ -214,7 +214,7 @@ Public Class CTradePlanUtils
     oStrategyOrder = New COrderStrategy
 
     If nStartRec <= 0 Then
-      Return bBetrayal
+      Return bApplied
     End If
 
     If bLong Then
@@ -224,7 +224,7 @@ Public Class CTradePlanUtils
     End If
 
     If oTradePlan Is Nothing Then
-      Return bBetrayal
+      Return bApplied
     End If
 
     ' With an initial quantity of 1, each condition's QuantityPercent becomes a fraction of one

@@ -198,20 +198,20 @@ Imports BradaTia
 
     End Function
     '----------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------
-    Public Function GalvevanSymbol(ByVal nVendorID As Integer, ByVal sVendorID As String, ByVal sOTsymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nType As ObroVia.enuSymbolType) As String
+    Public Function GalvevanSymbol(ByVal nVendorID As Integer, ByVal sVendorID As String, ByVal sVendorSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nType As ObroVia.enuSymbolType) As String
         Dim sErrorString As String = String.Empty
 
         Try
             Dim sSymbol As String = ""
 
             If InitDBInternal() = False Then
-                GalvevanSymbol = sOTsymbol
+                GalvevanSymbol = sVendorSymbol
                 Exit Function
             End If
 
             If nVendorID < 0 Then
                 If sVendorID.Length = 0 Then
-                    GalvevanSymbol = sOTsymbol
+                    GalvevanSymbol = sVendorSymbol
                     Exit Function
                 End If
                 ' This goes through the public wrapper, which checks the database again before the
@@ -224,8 +224,8 @@ Imports BradaTia
             End If
 
             ' Falls back to the input symbol when the database has no mapping.
-            If moVendorDB.GalvevanSymbol(nVendorID, sVendorID, sOTsymbol, sCountry, sExchange, nType, sSymbol) = False Then
-                sSymbol = sOTsymbol
+            If moVendorDB.GalvevanSymbol(nVendorID, sVendorID, sVendorSymbol, sCountry, sExchange, nType, sSymbol) = False Then
+                sSymbol = sVendorSymbol
             End If
 
             GalvevanSymbol = sSymbol

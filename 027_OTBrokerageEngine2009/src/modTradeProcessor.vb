@@ -49,16 +49,16 @@ Friend Class CTradeProcessorClient
             If bEliteTrader = True Then sBroker = "EliteTrader_" & sBroker
 
             If mcolSend.ContainsKey(sBroker) = False Then mcolSend.Add(sBroker, New SortedList(Of String, Boolean)(StringComparer.CurrentCultureIgnoreCase))
-            Dim dic As SortedList(Of String, Boolean) = mcolSend(sBroker)
-            If dic.ContainsKey(sAccountName) = False Then
+            Dim colAccountSend As SortedList(Of String, Boolean) = mcolSend(sBroker)
+            If colAccountSend.ContainsKey(sAccountName) = False Then
                 Dim oIni As New CIni(CDBUtils.BrokerageDBPath, CDBUtils.INITableName)
                 ' An account with no stored setting defaults to False, so trades are not
                 ' forwarded until it is enabled.
-                dic.Add(sAccountName, oIni.LoadData("TradeProcessor_" & sBroker, sAccountName, False))
+                colAccountSend.Add(sAccountName, oIni.LoadData("TradeProcessor_" & sBroker, sAccountName, False))
                 oIni.Dispose()
                 oIni = Nothing
             End If
-            Return dic(sAccountName)
+            Return colAccountSend(sAccountName)
         End Get
         Set(ByVal Value As Boolean)
             ' The getter is called with the unprefixed broker because it adds the prefix
@@ -68,15 +68,15 @@ Friend Class CTradeProcessorClient
             ' make the getter look up "EliteTrader_EliteTrader_<broker>".
             If bEliteTrader = True Then sBroker = "EliteTrader_" & sBroker
 
-            Dim dic As SortedList(Of String, Boolean)
+            Dim colAccountSend As SortedList(Of String, Boolean)
             Dim oIni As New CIni(CDBUtils.BrokerageDBPath, CDBUtils.INITableName)
             oIni.SaveData("TradeProcessor_" & sBroker, sAccountName, Value)
             oIni.Dispose()
             oIni = Nothing
 
             If mcolSend.ContainsKey(sBroker) = False Then mcolSend.Add(sBroker, New SortedList(Of String, Boolean)(StringComparer.CurrentCultureIgnoreCase))
-            dic = mcolSend(sBroker)
-            dic(sAccountName) = Value
+            colAccountSend = mcolSend(sBroker)
+            colAccountSend(sAccountName) = Value
         End Set
     End Property
 
