@@ -373,10 +373,10 @@ Public Class MainWindowTests
 
     <Fact>
     Public Sub ToolsAndFileItemsOpenThePartsWindowsBehindTheLicence()
-        Dim oProfile As New CProfile With {.Name = "JoinsProfile"}
+        Dim oProfile As New CProfile With {.Name = "ToolsProfile"}
         Try
             oProfile.Save()
-            moMain.OpenProfile("JoinsProfile")
+            moMain.OpenProfile("ToolsProfile")
             Assert.Equal("frmIDE", Opened(moMain.mnuToolsIDE, "frmIDE"))
             Assert.Equal("frmMain", Opened(moMain.mnuToolsOmniPilot, "frmMain"))
             Assert.Equal("frmCriteriaLibrary", Opened(moMain.mnuToolsCriteriaLibrary, "frmCriteriaLibrary"))

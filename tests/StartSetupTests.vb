@@ -9,13 +9,13 @@ Imports BradaTia
 Imports OTCore2009
 
 ''' <summary>
-''' The joins the start makes: the web service (its stand-in started on a free loopback port before
+''' What the start sets up: the web service (its stand-in started on a free loopback port before
 ''' the program), the process, seasonality and COT globals, and the vote probe of the Strategy menu.
 ''' </summary>
-Public Class StartJoinsTests
+Public Class StartSetupTests
     Implements IDisposable
 
-    Private ReadOnly msData As String = Path.Combine(Path.GetTempPath(), "startjoins" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly msData As String = Path.Combine(Path.GetTempPath(), "startsetup" & Guid.NewGuid().ToString("N"))
     Private moServer As HttpListener
     Private moMain As mdiMain
 
