@@ -42,22 +42,10 @@ Imports BradaTia
         Dim sErrorString As String = String.Empty
 
         Try
-            Dim sPath As String
-
             ' Once a database is open, any later path is ignored, including a different one, until
             ' Dispose clears the flag.
             If mbDBInitialized Then
                 Exit Sub
-            End If
-
-            ' The path is compared ignoring case and doubled backslashes. msPath stores the
-            ' argument as it was passed.
-            sPath = sDatabasePath.Replace("\\", "\")
-
-            If StrComp(msPath, sPath, CompareMethod.Text) = 0 Then
-                If Not (moVendorDB Is Nothing) AndAlso mbDBInitialized Then
-                    Exit Sub
-                End If
             End If
 
             ' The previous database is released before it is replaced, so two databases are never
