@@ -107,15 +107,16 @@ Partial Public Class CRTData
             nLowerCompression = nCompression
 
             ' The loop stops when a load returns records, when the lower periodicity is
-            ' Unknown, or when an Intraday request has reached compression 1.
+            ' Unknown, or when no lower series is left: a weekly request after its daily load,
+            ' any other after compression 1.
             Do While nNumExtraRecs = 0 And nLowerPeriodicity <> enuPeriodicity.Unknown And Not (nPeriodicity = enuPeriodicity.Intraday And nLowerCompression = 1)
                 If nPeriodicity = enuPeriodicity.EndOfWeek Then
                     If nLowerPeriodicity = enuPeriodicity.EndOfDay Then Exit Do
                     nLowerPeriodicity = enuPeriodicity.EndOfDay
                 Else
+                    If nLowerCompression = 1 Then Exit Do
                     ' Stops when the computed compression equals the requested one, so the
                     ' first pass never reloads the series that already came back empty.
-                    If nLowerCompression = 1 Then Exit Do
                     nLowerCompression = CalcLowerCompression(nLowerCompression)
                     If nLowerCompression = nCompression Then Exit Do
                 End If
