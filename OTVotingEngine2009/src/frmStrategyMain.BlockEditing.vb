@@ -213,6 +213,7 @@ Friend Partial Class frmStrategyMain : Inherits ObroVia.frmBase
 		Try
 		abyData = oData.GetData("System.Byte[]")
 		oMs = New System.IO.MemoryStream(abyData)
+		oBF.Binder = New CBlockBinder
 		oBlock = CType(oBF.Deserialize(oMs), ObroVia.CStrategyBlockBase)
 		goProcess.ProcessMajor = TL("Copying block: %1", oBlock.Name())
 		oTree = GetTopParent(moTree.GetTreeCollection(), msBlockID)
@@ -235,6 +236,24 @@ Friend Partial Class frmStrategyMain : Inherits ObroVia.frmBase
 		goProcess.ProcessMajor = ""
 		End Try
 	End Sub
+
+	''' <summary>
+	''' Lets a paste make only what a copied block holds: a block and the sorted list of its
+	''' settings. Bytes that another program put on the clipboard are refused before any object is
+	''' made from them.
+	''' </summary>
+	Private Class CBlockBinder
+		Inherits System.Runtime.Serialization.SerializationBinder
+
+		Public Overrides Function BindToType(ByVal sAssemblyName As String, ByVal sTypeName As String) As Type
+			Dim oBlockType As Type = GetType(CBlockBase).Assembly.GetType(sTypeName)
+			Dim oListType As Type = GetType(SortedList).Assembly.GetType(sTypeName)
+			If sAssemblyName = GetType(CBlockBase).Assembly.FullName AndAlso oBlockType IsNot Nothing AndAlso oBlockType.IsSubclassOf(GetType(ObroVia.CStrategyBlockBase)) Then Return oBlockType
+			If sAssemblyName = GetType(SortedList).Assembly.FullName AndAlso oListType IsNot Nothing AndAlso (oListType Is GetType(SortedList) OrElse oListType.DeclaringType Is GetType(SortedList) OrElse _
+				oListType Is GetType(CaseInsensitiveComparer) OrElse oListType Is GetType(Globalization.CompareInfo)) Then Return oListType
+			Throw New System.Runtime.Serialization.SerializationException(sTypeName)
+		End Function
+	End Class
 
 	Private Function DragAddBlock(ByVal oBlock As ObroVia.CStrategyBlockBase, ByVal sLastChildBlockID As String, ByVal sLastParentBlockID As String) As String
 		Dim sBlockID As String
