@@ -34,6 +34,23 @@ Public Class ScriptIDETests
         Return Nothing
     End Function
 
+    ''' <summary>
+    ''' Answers the next input box with sName, or cancels it when sName is Nothing.
+    ''' </summary>
+    Private Shared Function AnswerInputBox(ByVal sName As String) As Timer
+        Dim oTimer As New Timer With {.Interval = 50}
+        AddHandler oTimer.Tick, Sub()
+                                    Dim oBox As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(o) o.Modal)
+                                    If oBox Is Nothing Then Exit Sub
+                                    oTimer.Stop()
+                                    If sName Is Nothing Then oBox.CancelButton.PerformClick() : Exit Sub
+                                    oBox.Controls.OfType(Of TextBox)().First().Text = sName
+                                    oBox.AcceptButton.PerformClick()
+                                End Sub
+        oTimer.Start()
+        Return oTimer
+    End Function
+
     <Fact>
     Public Sub IDEListsEditsSavesAndDeletesAScript()
         Dim sDir As String = NewProject("IdeProj")
@@ -50,6 +67,14 @@ Public Class ScriptIDETests
             oForm.TreeView1.SelectedNode = oScript
             Assert.Contains("Return 0", oForm.moTextEditorControl.Text)
             oForm.moTextEditorControl.Text = "#Indicator" & vbCrLf & "Return 7" & vbCrLf
+            ' Save As, cancelled: the edits stay in the editor, unsaved.
+            Using AnswerInputBox(Nothing)
+                oForm.mnuFileSaveAs.PerformClick()
+            End Using
+            ' The box took the focus; the user's next click gives it back to the tree.
+            oForm.TreeView1.Focus()
+            Assert.Contains("Return 7", oForm.moTextEditorControl.Text)
+            Assert.Contains("Return 0", File.ReadAllText(sDir & "\Ind1.txt"))
             oForm.SaveCode(False)
             Assert.Contains("Return 7", File.ReadAllText(sDir & "\Ind1.txt"))
 
@@ -66,17 +91,9 @@ Public Class ScriptIDETests
         ' A fresh install: the program's folder has no VBA folders, so the IDE's tree is empty.
         Dim sKept As String = msVBA & ".kept"
         If Directory.Exists(msVBA) Then Directory.Move(msVBA, sKept)
-        Dim oTimer As New Timer With {.Interval = 50}
-        AddHandler oTimer.Tick, Sub()
-                                    Dim oBox As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(o) o.Modal)
-                                    If oBox Is Nothing Then Exit Sub
-                                    oTimer.Stop()
-                                    oBox.Controls.OfType(Of TextBox)().First().Text = "FreshSys"
-                                    oBox.AcceptButton.PerformClick()
-                                End Sub
+        Dim oTimer As Timer = AnswerInputBox("FreshSys")
         Try
             CIDE.GetInstance().ShowIDE(False)
-            oTimer.Start()
             CIDE.GetInstance().IDEForm.mnuFileNewSystem.PerformClick()
             Assert.Contains(CIDE.GetScriptFiles(enumVBAScriptType.enuSystem), Function(s) Path.GetFileName(s) = "FreshSys.txt")
             Assert.Equal(enumVBAScriptType.enuSystem, CIDE.DetermineScriptType(msVBA & "\Systems\FreshSys.txt"))

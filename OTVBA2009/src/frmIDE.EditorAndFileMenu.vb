@@ -260,14 +260,16 @@ Public Event Delete As DeleteEventHandler
             ' the original.
             oScriptToSave = CIDE.DetermineScriptType(Me.msFileName)
             If CreateNewFile(oScriptToSave) = True Then  'exits sub if user cancels file save dialog
-                ' The edited text is put back only after a new file was created. SaveCode(True)
-                ' then writes the edits under the new name. On cancel the editor keeps showing
-                ' msCode.
+                ' The edited text is put back after a new file was created. SaveCode(True) then
+                ' writes the edits under the new name. On cancel the edits are put back in the
+                ' original file's editor, still unsaved.
                 moTextEditorControl.Text = oCurText
                 Me.SaveCode(True)
 
                 mbDirty = True
 
+            Else
+                moTextEditorControl.Text = oCurText
             End If
 
 
