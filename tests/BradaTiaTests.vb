@@ -184,6 +184,9 @@ Public Class BradaTiaTests
         Dim tyA, tyB As TypePoint
         Assert.True(IntersectLineRect(Pt(1, -5), Pt(3, 15), Pt(0, 0), Pt(100, 10), tyA, tyB))
         Assert.Equal({1.5, 0.0, 2.5, 10.0}, {tyA.dX, tyA.dY, tyB.dX, tyB.dY})
+
+        ' A highlight turns each channel to its other end: red gives cyan.
+        Assert.Equal(Color.Cyan.ToArgb(), HighLightColor(Color.Red.ToArgb()))
     End Sub
 
     Private Shared Function Pt(ByVal dX As Double, ByVal dY As Double) As TypePoint

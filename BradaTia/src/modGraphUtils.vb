@@ -664,10 +664,9 @@ Public Function HighLightColor(ByVal lColor As Int32) As Int32
                 
         End If
         
-        ' -&H1000000 is &HFF000000, so alpha is always FF; iB goes to bits 16-23 and iR to bits
-        ' 0-7. Example: &H102030 turns all channels to FF, then iR = 64, giving &HFFFFFF40, the
-        ' same value as SELECTEDCOLOR.
-        HighLightColor = -&H1000000 + iB * &H10000 + iG * &H100 + iR
+        ' -&H1000000 is &HFF000000, so alpha is always FF; iR goes back to bits 16-23 and iB to
+        ' bits 0-7. Example: &H102030 turns all channels to FF, then iR = 64, giving &HFF40FFFF.
+        HighLightColor = -&H1000000 + iR * &H10000 + iG * &H100 + iB
          
     Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNatExcInfo)
         Call LogError(ex, Err.Number, Err.Description, _
