@@ -554,6 +554,7 @@ Public Class CEODNSData
 
                 Return True
             Catch ex As Exception
+                moDistrConn.AbortGetQuote()
                 SetStatusMsg(ex.Message)
                 CheckAbortException(ex)
                 Return False
