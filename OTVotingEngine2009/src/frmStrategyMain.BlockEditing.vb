@@ -246,11 +246,15 @@ Friend Partial Class frmStrategyMain : Inherits ObroVia.frmBase
 		Inherits System.Runtime.Serialization.SerializationBinder
 
 		Public Overrides Function BindToType(ByVal sAssemblyName As String, ByVal sTypeName As String) As Type
-			Dim oBlockType As Type = GetType(CBlockBase).Assembly.GetType(sTypeName)
-			Dim oListType As Type = GetType(SortedList).Assembly.GetType(sTypeName)
-			If sAssemblyName = GetType(CBlockBase).Assembly.FullName AndAlso oBlockType IsNot Nothing AndAlso oBlockType.IsSubclassOf(GetType(ObroVia.CStrategyBlockBase)) Then Return oBlockType
-			If sAssemblyName = GetType(SortedList).Assembly.FullName AndAlso oListType IsNot Nothing AndAlso (oListType Is GetType(SortedList) OrElse oListType.DeclaringType Is GetType(SortedList) OrElse _
-				oListType Is GetType(CaseInsensitiveComparer) OrElse oListType Is GetType(Globalization.CompareInfo)) Then Return oListType
+			Dim oType As Type
+			If sAssemblyName = GetType(CBlockBase).Assembly.FullName Then
+				oType = GetType(CBlockBase).Assembly.GetType(sTypeName)
+				If oType IsNot Nothing AndAlso oType.IsSubclassOf(GetType(ObroVia.CStrategyBlockBase)) Then Return oType
+			ElseIf sAssemblyName = GetType(SortedList).Assembly.FullName Then
+				oType = GetType(SortedList).Assembly.GetType(sTypeName)
+				If oType IsNot Nothing AndAlso (oType Is GetType(SortedList) OrElse oType.DeclaringType Is GetType(SortedList) OrElse _
+					oType Is GetType(CaseInsensitiveComparer) OrElse oType Is GetType(Globalization.CompareInfo)) Then Return oType
+			End If
 			Throw New System.Runtime.Serialization.SerializationException(sTypeName)
 		End Function
 	End Class
